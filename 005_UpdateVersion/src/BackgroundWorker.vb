@@ -1,0 +1,91 @@
+Imports System.ComponentModel
+Imports System.Threading
+
+Public Class BackgroundWorker
+    Private WithEvents BackgroundWorker1 As System.ComponentModel.BackgroundWorker = New System.ComponentModel.BackgroundWorker()
+    Private WithEvents objBW As System.ComponentModel.BackgroundWorker
+    Private isProcessing As Boolean
+
+    Public Sub subRun()
+        isProcessing = False
+        Dim intI As Integer = 0
+        ' Inclusive bounds: 10001 lines here plus one after, 10002 in all.
+        For intI = 0 To 10000
+            Console.WriteLine("subSend" & Now.ToString)
+        Next
+        Console.WriteLine("subSend" & Now.ToString)
+        isProcessing = True
+    End Sub
+
+
+    Private Sub BackgroundWorker1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker1.DoWork
+        Try
+            Dim worker As System.ComponentModel.BackgroundWorker = CType(sender, System.ComponentModel.BackgroundWorker)
+            ' Cancellation is checked only here, before subRun starts; subRun never reads it, so a
+            ' later CancelAsync does not stop the loop.
+            If worker.CancellationPending = True Then
+                e.Cancel = True
+                Dim cancel As New RunWorkerCompletedEventArgs(sender, Nothing, True)
+                BackgroundWorker1_RunWorkerCompleted(sender, cancel)
+            Else
+                e.Cancel = False
+                subRun()
+            End If
+
+        Catch ex As Exception
+            MsgBox(ex.Message & "1")
+        End Try
+    End Sub
+
+    Public Sub startBackgroundTask(ByVal sender As System.ComponentModel.BackgroundWorker)
+        Try
+            ' The parameter is already typed, so this is only False for Nothing, which is then
+            ' ignored silently.
+            If TypeOf (sender) Is System.ComponentModel.BackgroundWorker Then
+                ' Throws InvalidOperationException if the worker is already busy; the Catch below
+                ' shows it.
+                sender.RunWorkerAsync()
+            End If
+
+        Catch ex As Exception
+            MsgBox(ex.Message & "2")
+        End Try
+    End Sub
+
+    Public Sub cancelBackgroundTask(ByVal sender As System.ComponentModel.BackgroundWorker)
+        Try
+            If TypeOf (sender) Is System.ComponentModel.BackgroundWorker Then
+                Thread.Sleep(100)
+                sender.CancelAsync()
+                ' Reports cancellation at once, without waiting for the worker to stop.
+                Dim cancel As New RunWorkerCompletedEventArgs(sender, Nothing, True)
+                BackgroundWorker1_RunWorkerCompleted(sender, cancel)
+
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message & "21")
+        End Try
+    End Sub
+
+    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        Try
+
+            ' Cancelled is tested first, so a cancelled run never shows its error.
+            If (e.Cancelled) Then
+                MessageBox.Show("Operation was canceled")
+            ElseIf (e.Error IsNot Nothing) Then
+                Dim msg As String = String.Format("An error occurred: {0}", e.Error.Message)
+                MessageBox.Show(msg)
+
+            ElseIf (TypeOf (sender) Is System.ComponentModel.BackgroundWorker) Then
+
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message & "3")
+        Finally
+            If objBW IsNot Nothing Then objBW = Nothing
+        End Try
+    End Sub
+
+
+End Class

@@ -1,0 +1,41 @@
+using System;
+namespace CITAD.Core.Domain
+{
+    /// <summary>
+    /// BO cho table [TBLSTATUS_LIST].
+    /// </summary>
+    [Serializable]
+    public class TBLSTATUS_LIST : DomainObject<long>
+    {
+        public TBLSTATUS_LIST() { }
+
+        /// <summary>
+        /// Status code, used as the numeric key.
+        /// </summary>
+        public TBLSTATUS_LIST(long id)
+        {
+            this.ID = id;
+        }
+
+        private string _NAME_E;
+        public virtual string NAME_E
+        {
+            get { return _NAME_E; }
+            set { _NAME_E = value; }
+        }
+        private string _NAME_V;
+        public virtual string NAME_V
+        {
+            get { return _NAME_V; }
+            set { _NAME_V = value; }
+        }
+
+        /// <summary>
+        /// Hash depends only on the id.
+        /// </summary>
+        public override int GetHashCode()
+        {
+            return this.ID.GetHashCode();
+        }
+    }
+}

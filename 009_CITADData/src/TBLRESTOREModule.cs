@@ -1,0 +1,13 @@
+#region
+
+using CITAD.Core.Domain;
+using NHibernate.Expression;
+
+#endregion
+
+namespace CITAD.Data
+{
+    public class TBLRESTOREModule : BusinessObject<TBLRESTORE, long>
+    {
+    }
+}

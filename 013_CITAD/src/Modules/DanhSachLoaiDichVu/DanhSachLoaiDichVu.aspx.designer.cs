@@ -1,0 +1,10 @@
+namespace CITAD.Modules.DanhSachLoaiDichVu
+{
+    public partial class DanhSachLoaiDichVu
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form1;
+        protected global::AjaxControlToolkit.ToolkitScriptManager ScriptManager1;
+        protected global::System.Web.UI.UpdatePanel UpdatePanel1;
+        protected global::System.Web.UI.WebControls.GridView grvLoaiDichVu;
+    }
+}

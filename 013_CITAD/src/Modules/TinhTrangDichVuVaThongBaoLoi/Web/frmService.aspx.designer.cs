@@ -1,0 +1,13 @@
+namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
+{
+    public partial class frmService
+    {
+        protected global::AjaxControlToolkit.ToolkitScriptManager ScriptManager1;
+        protected global::System.Web.UI.WebControls.Menu Menu1;
+        protected global::System.Web.UI.UpdatePanel UpdatePanel1;
+        protected global::System.Web.UI.WebControls.Label lblTongSoTrang;
+        protected global::System.Web.UI.WebControls.Label lblCountRecord;
+        protected global::System.Web.UI.WebControls.GridView dgvList;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
+    }
+}
