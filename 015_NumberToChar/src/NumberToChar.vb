@@ -13,11 +13,10 @@ Public Class NumberToChar
         Dim Int2 As Long
         Dim Int3 As Long
         Try
-            Num = objNum.ToString
+            ' Read with the invariant culture, so the decimal separator is "." under every culture.
+            Num = Convert.ToString(objNum, Globalization.CultureInfo.InvariantCulture)
             strKetQua = ""
             strSoLe = ""
-            ' The separator is fixed to ".", but objNum.ToString follows the current culture, so
-            ' the text must already use ".".
             strPhay = "."
             blnFull = True
             strTuyen = ""
@@ -307,7 +306,7 @@ Public Class NumberToChar
         Dim Int2 As Long
         Dim Int3 As Long
         Try
-            Num = objNum.ToString
+            Num = Convert.ToString(objNum, Globalization.CultureInfo.InvariantCulture)
             strKetQua = ""
             strSoLe = ""
             strPhay = "."
