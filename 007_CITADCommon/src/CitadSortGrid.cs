@@ -96,7 +96,7 @@ namespace CITAD.Common
             // converting orders it by value. Any type other than SQL takes the Oracle form.
             if (ConvertToNumber)
             {
-                if (DBType == eDataBaseType.SQL)
+                if (DBType == eDataBaseType.MSSQL)
                     order = " CONVERT(float," + order + ") ";
                 else
                     order = " TO_NUMBER(" + order + ") ";
@@ -142,7 +142,7 @@ namespace CITAD.Common
 
             if (hasNum)
             {
-                if (eDBType == eDataBaseType.SQL)
+                if (eDBType == eDataBaseType.MSSQL)
                     order = " CONVERT(float," + order + ") ";
                 else
                     order = " TO_NUMBER(" + order + ") ";

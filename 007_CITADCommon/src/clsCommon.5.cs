@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Resources;
-using CITAD.Core.Util;
 using CITAD.Core.Domain;
 using CITAD.Data;
 using System.Data;
@@ -387,7 +386,7 @@ namespace CITAD.Common
                 // syntax.
                 string sum = "SUM(TO_NUMBER(AMOUNT)) AS AMOUNT";
                 string substr = "SUBSTR";
-                if (objDAL.DataBaseType == eDataBaseType.SQL)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     sum = "SUM(CONVERT(BIGINT,AMOUNT)) AS AMOUNT";
                     substr = "SUBSTRING";
@@ -569,7 +568,7 @@ namespace CITAD.Common
 
                 string sum = "SUM(TO_NUMBER(AMOUNT)) AS AMOUNT";
                 string substr = "SUBSTR";
-                if (objDAL.DataBaseType == eDataBaseType.SQL)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     sum = "SUM(CONVERT(BIGINT,AMOUNT)) AS AMOUNT";
                     substr = "SUBSTRING";

@@ -355,7 +355,7 @@ namespace CITAD.Common
         strQry = "SELECT e_sign FROM TBLTRANSACTIONMSG_ORG WHERE trx_date='" + fcnEscapeSql(i_strTrxDate) + "' AND substring(e_sign,1,172) = '" + fcnEscapeSql(i_strEsign) + "'";
 
         // Oracle 일 경우...
-        if (objClsDAL.DataBaseType == eDataBaseType.Oracle)
+        if (objClsDAL.DataBaseType == eDataBaseType.ORACLE)
         {
           strQry = "SELECT e_sign FROM TBLTRANSACTIONMSG_ORG WHERE trx_date='" + fcnEscapeSql(i_strTrxDate) + "' AND substr(e_sign,1,172) = '" + fcnEscapeSql(i_strEsign) + "'";
         }
@@ -779,15 +779,6 @@ namespace CITAD.Common
             ";
 
       return (strObject);
-    }
-
-    private static string fcnEscapeSql(string i_strValue)
-    {
-      if (i_strValue == null)
-      {
-        return (null);
-      }
-      return (i_strValue.Replace("'", "''"));
     }
   }
 }

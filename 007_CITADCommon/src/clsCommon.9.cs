@@ -1,6 +1,5 @@
 using CITAD.Core.Domain;
 using CITAD.Data;
-using CITAD.DTO;
 using CITAD.MaHoa;
 using NHibernate.Linq;
 using System;
@@ -11,8 +10,6 @@ using System.Web;
 using System.Xml;
 using System.Xml.Serialization;
 using System.IO;
-using CITAD.Core.Lib;
-using CITAD.Domain;
 namespace CITAD.Common
 {
     public partial class clsCommon

@@ -403,7 +403,7 @@ namespace CITAD.Common
                 string sTRX_STATUS = "";
                 clsDAL obj_DAL = new clsDAL();
                 DataSet ds = new DataSet();
-                string checkDataType = obj_DAL.DataBaseType;
+                string checkDataType = obj_DAL.DataBaseType.ToString();
                 string sSQL1 = "";
                 sSQL1 = "SELECT MSG_KEY, PROCESS, TRX_STATUS FROM " + strTableName + " WHERE MSG_KEY = '" + fcnEscapeSql(strMsgKey) + "'";
                 ds = obj_DAL.fcnExecQuery(sSQL1);

@@ -1,6 +1,5 @@
 using System;
 
-using Liquid.Domain;
 
 namespace CITAD.Core.Domain
 {

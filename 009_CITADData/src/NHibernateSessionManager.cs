@@ -161,7 +161,7 @@ namespace CITAD.Data
 
 
                 // All mappings are read from the CITAD.Core assembly.
-                m_objSessionFactory = new Configuration().Configure(xmlReader).BuildSessionFactory();
+                m_objSessionFactory = new NHibernate.Cfg.Configuration().Configure(xmlReader).BuildSessionFactory();
             }
             catch (Exception ex)
             {

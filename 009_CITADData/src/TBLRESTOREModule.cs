@@ -1,7 +1,7 @@
 #region
 
 using CITAD.Core.Domain;
-using NHibernate.Expression;
+using NHibernate.Criterion;
 
 #endregion
 

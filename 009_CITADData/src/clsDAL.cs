@@ -35,7 +35,7 @@ namespace CITAD.Data
         private eDataBaseType fcnGetDatabaseType()
         {
             eDataBaseType _eType = eDataBaseType.MSSQL;
-            string _strDB = NHibernateSession.SessionFactory.Dialect.ToString();
+            string _strDB = ((NHibernate.Engine.ISessionFactoryImplementor)NHibernateSession.SessionFactory).Dialect.ToString();
             // Any dialect name not listed falls back to MSSQL.
             switch (_strDB)
             {
@@ -92,7 +92,7 @@ namespace CITAD.Data
 
                 // SqlClient rejects a command on a connection with an active transaction unless
                 // the command carries it; Enlist assigns it.
-                objTrans.Enlist(cmd);
+                objTrans.Enlist((System.Data.Common.DbCommand)cmd);
                 cmd.CommandText = i_strSQL;
                 switch (dbtype)
                 {
@@ -145,7 +145,7 @@ namespace CITAD.Data
                 IDbCommand cmd = NHibernateSession.Connection.CreateCommand();
                 cmd.Connection = NHibernateSession.Connection;
 
-                objTrans.Enlist(cmd);
+                objTrans.Enlist((System.Data.Common.DbCommand)cmd);
                 cmd.CommandText = i_strSQL;
                 switch (i_eDBType)
                 {
@@ -198,7 +198,7 @@ namespace CITAD.Data
 
                 cmd.Connection = NHibernateSession.Connection;
 
-                objTrans.Enlist(cmd);
+                objTrans.Enlist((System.Data.Common.DbCommand)cmd);
                 cmd.CommandText = i_strSQL;
                 recordsAffected = cmd.ExecuteNonQuery();
 

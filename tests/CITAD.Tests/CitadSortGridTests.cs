@@ -1,0 +1,24 @@
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using CITAD.Common;
+using CITAD.Data;
+using Xunit;
+
+namespace CITAD.Tests
+{
+    public class CitadSortGridTests
+    {
+        [Fact]
+        public void OrderStringFollowsTheGridSortForEachDatabase()
+        {
+            StateBag state = new StateBag();
+            state["_SortExpression"] = "AMOUNT";
+            state["_SortDirection"] = SortDirection.Descending;
+            state["_ConvertToNumber"] = true;
+            Assert.Equal(" CONVERT(float,AMOUNT)  DESC", CitadSortGrid.OrderString(eDataBaseType.MSSQL, state));
+            Assert.Equal(" TO_NUMBER(AMOUNT)  DESC", CitadSortGrid.OrderString(eDataBaseType.ORACLE, state));
+            state["_SortExpression"] = "AMOUNT; DROP TABLE X";
+            Assert.Equal("", CitadSortGrid.OrderString(eDataBaseType.ORACLE, state));
+        }
+    }
+}
