@@ -108,7 +108,7 @@ namespace CITAD.Data
                 }
                 if (dbtype.ToUpper() == "ORACLE")
                 {
-                    dialect = "NHibernate.Dialect.OracleDialect";
+                    dialect = "NHibernate.Dialect.Oracle10gDialect";
                     connection_provider = "NHibernate.Connection.DriverConnectionProvider";
                     connection_driver_class = "NHibernate.Driver.OracleDataClientDriver";
                     // For Oracle, initial_catalog is used as the Data Source and server is not
@@ -136,7 +136,7 @@ namespace CITAD.Data
                       <property name='connection.isolation'><PROPERTY_NAME_CONNECTION_ISOLATION></property>
                       <property name='default_schema'><PROPERTY_NAME_DEFAULT_SCHEMA></property>
                       <property name='command_timeout'>444</property>
-                      <property name='hibernate.show_sql'>false</property>
+                      <property name='show_sql'>false</property>
                       <mapping assembly='CITAD.Core'/>
                     </session-factory>
                   </hibernate-configuration>

@@ -45,7 +45,7 @@ namespace CITAD.Data
                 case "NHibernate.Dialect.MsSql2005Dialect":
                     _eType = eDataBaseType.MSSQL;
                     break;
-                case "NHibernate.Dialect.OracleDialect":
+                case "NHibernate.Dialect.Oracle10gDialect":
                     _eType = eDataBaseType.ORACLE;
                     break;
                 case "NHibernate.Dialect.Oracle9Dialect":

@@ -1,0 +1,30 @@
+-- The rows a start of the gateway part of 006 needs on the gateway schema (loaded by
+-- scripts/db.sh after db/schema_gw.sql): its settings in TBLCI_PARA_GTW (folders relative to the
+-- program's folder) and the code tables it joins there, as in db/seed.sql.
+INSERT INTO TBLCI_PARA_GTW (PARA_NAME, PARA_VALUE) VALUES
+('PATH_FILE_INCOMING', 'GTW/INCOMING'),
+('PATH_FILE_OUTGOING', 'GTW/OUTGOING'),
+('PATH_FILE_OUTGOING_APP', 'GTW/OUTGOING_APP'),
+('PATH_LETTER_INCOMING', 'GTW/LETTER_INCOMING'),
+('PATH_LETTER_OUTGOING', 'GTW/LETTER_OUTGOING'),
+('IMPORT_TYPE', '01'),
+('EXPORT_TYPE', '01'),
+('IMPORT_STYLE', '01'),
+('EXPORT_STYLE', '01'),
+('ALLOW_CHECK_ESIGN', '0'),
+('ALLOW_CHECK_MAC', '0'),
+('ALLOW_PACKAGE', '0'),
+('ALLOW_PASS_1_STEP', '0'),
+('CONVERT_INCOMING_UNICODE', '0'),
+('CONVERT_OUTGOING_UNICODE', '0');
+
+INSERT INTO TBLCI_LIST (CI_ID, CI_CODE, CI_SYSTEM_ID, SERVER_ID, PROVINCE_ID, USED, CI_TYPE, CI_CLASS, CI_NAME, BRANCH_NAME, ADDRESS, PHONE_NUMBER, DIRECT_TYPE) VALUES
+(1202001, '01202001', 1, 1, '01', 'U', '1', '1', 'Ngan hang thu nghiem', 'Hoi so', 'Ha Noi', '', 'D'),
+(1101014, '01101014', 1, 1, '01', 'U', '1', '1', 'So giao dich NHNN', 'So giao dich', 'Ha Noi', '', 'D');
+INSERT INTO TBLFEE (FEE_CODE, FEE_NAME_V, FEE_NAME_E) VALUES ('0', 'Nguoi chuyen tra', 'Sender pays'), ('1', 'Nguoi nhan tra', 'Receiver pays');
+INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('01', 'Chuyen tien');
+INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('001', 'Thanh toan');
+INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
+('101001', 'LF', 'Low value credit transfer', 'Chuyen tien gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('105001', 'HF', 'High value credit transfer', 'Chuyen tien gia tri cao', 'HF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('501001', 'LM', 'Letter', 'Tra soat', 'LM', '2', 'TBLLETTER_MSG', '2');

@@ -1,0 +1,317 @@
+// Stands in for System.Data.OracleClient.OracleCommand, OracleDataAdapter, OracleParameter,
+// OracleParameterCollection and OracleType: each execution runs the Oracle SQL text, with ":name"
+// bind variables, as a MySqlConnector command on the connection's MariaDB session.
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.Common;
+using MySqlConnector;
+using OracleStandIn;
+
+namespace System.Data.OracleClient
+{
+    public sealed class OracleCommand : DbCommand
+    {
+        private OracleConnection _connection;
+        private OracleTransaction _transaction;
+        private readonly OracleParameterCollection _parameters = new OracleParameterCollection();
+        private int _commandTimeout = 30;
+        private CommandType _commandType = CommandType.Text;
+
+        public OracleCommand()
+        {
+        }
+
+        public OracleCommand(string commandText, OracleConnection connection)
+        {
+            CommandText = commandText;
+            _connection = connection;
+        }
+
+        public override string CommandText { get; set; }
+
+        public override int CommandTimeout
+        {
+            get { return _commandTimeout; }
+            set { _commandTimeout = value; }
+        }
+
+        public override CommandType CommandType
+        {
+            get { return _commandType; }
+            set { _commandType = value; }
+        }
+
+        public new OracleConnection Connection
+        {
+            get { return _connection; }
+            set { _connection = value; }
+        }
+
+        public new OracleTransaction Transaction
+        {
+            get { return _transaction; }
+            set { _transaction = value; }
+        }
+
+        public new OracleParameterCollection Parameters { get { return _parameters; } }
+
+        public override bool DesignTimeVisible { get; set; }
+        public override UpdateRowSource UpdatedRowSource { get; set; }
+
+        protected override DbConnection DbConnection
+        {
+            get { return _connection; }
+            set { _connection = (OracleConnection)value; }
+        }
+
+        protected override DbTransaction DbTransaction
+        {
+            get { return _transaction; }
+            set { _transaction = (OracleTransaction)value; }
+        }
+
+        protected override DbParameterCollection DbParameterCollection { get { return _parameters; } }
+
+        protected override DbParameter CreateDbParameter()
+        {
+            return new OracleParameter();
+        }
+
+        public override void Cancel()
+        {
+        }
+
+        public override void Prepare()
+        {
+        }
+
+        private MySqlCommand Build()
+        {
+            MySqlCommand command = new MySqlCommand(OracleToMySql.Sql(CommandText), _connection == null ? null : _connection.Inner);
+            command.Transaction = _transaction == null ? null : _transaction.Inner;
+            command.CommandTimeout = _commandTimeout;
+            command.CommandType = _commandType;
+            foreach (OracleParameter parameter in _parameters)
+                command.Parameters.Add(parameter.ToMySql());
+            return command;
+        }
+
+        public override int ExecuteNonQuery()
+        {
+            using (MySqlCommand command = Build())
+            {
+                try
+                {
+                    return command.ExecuteNonQuery();
+                }
+                catch (MySqlException ex)
+                {
+                    throw OracleToMySql.Error(ex);
+                }
+            }
+        }
+
+        public override object ExecuteScalar()
+        {
+            using (MySqlCommand command = Build())
+            {
+                try
+                {
+                    return command.ExecuteScalar();
+                }
+                catch (MySqlException ex)
+                {
+                    throw OracleToMySql.Error(ex);
+                }
+            }
+        }
+
+        protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior)
+        {
+            try
+            {
+                return Build().ExecuteReader(behavior);
+            }
+            catch (MySqlException ex)
+            {
+                throw OracleToMySql.Error(ex);
+            }
+        }
+    }
+
+    public sealed class OracleDataAdapter : DbDataAdapter
+    {
+        public OracleDataAdapter()
+        {
+        }
+
+        public OracleDataAdapter(OracleCommand selectCommand)
+        {
+            SelectCommand = selectCommand;
+        }
+
+        public OracleDataAdapter(string selectCommandText, OracleConnection selectConnection)
+        {
+            SelectCommand = new OracleCommand(selectCommandText, selectConnection);
+        }
+    }
+
+    /// <summary>The Oracle column kind a parameter is declared with (DBTools passes its number); the
+    /// value alone is handed on.</summary>
+    public enum OracleType
+    {
+    }
+
+    public sealed class OracleParameter : DbParameter
+    {
+        private DbType? _dbType;
+
+        public OracleParameter()
+        {
+        }
+
+        public OracleParameter(string name, object value)
+        {
+            ParameterName = name;
+            Value = value;
+        }
+
+        public OracleParameter(string name, OracleType oracleType, int size)
+        {
+            ParameterName = name;
+            OracleType = oracleType;
+            Size = size;
+        }
+
+        public OracleType OracleType { get; set; }
+
+        public override DbType DbType
+        {
+            get { return _dbType ?? DbType.String; }
+            set { _dbType = value; }
+        }
+
+        public override ParameterDirection Direction { get; set; } = ParameterDirection.Input;
+        public override bool IsNullable { get; set; }
+        public override string ParameterName { get; set; }
+        public override int Size { get; set; }
+        public override string SourceColumn { get; set; }
+        public override bool SourceColumnNullMapping { get; set; }
+        public override object Value { get; set; }
+
+        public override void ResetDbType()
+        {
+            _dbType = null;
+        }
+
+        internal MySqlParameter ToMySql()
+        {
+            MySqlParameter parameter = new MySqlParameter(OracleToMySql.ParameterName(ParameterName), Value ?? DBNull.Value);
+            if (_dbType.HasValue) parameter.DbType = _dbType.Value;
+            parameter.Direction = Direction;
+            return parameter;
+        }
+    }
+
+    public sealed class OracleParameterCollection : DbParameterCollection
+    {
+        private readonly List<OracleParameter> _items = new List<OracleParameter>();
+
+        public override int Count { get { return _items.Count; } }
+        public override object SyncRoot { get { return ((ICollection)_items).SyncRoot; } }
+
+        public OracleParameter Add(OracleParameter value)
+        {
+            _items.Add(value);
+            return value;
+        }
+
+        public override int Add(object value)
+        {
+            _items.Add((OracleParameter)value);
+            return _items.Count - 1;
+        }
+
+        public override void AddRange(Array values)
+        {
+            foreach (object value in values) Add(value);
+        }
+
+        public override void Clear()
+        {
+            _items.Clear();
+        }
+
+        public override bool Contains(object value)
+        {
+            return _items.Contains((OracleParameter)value);
+        }
+
+        public override bool Contains(string value)
+        {
+            return IndexOf(value) >= 0;
+        }
+
+        public override void CopyTo(Array array, int index)
+        {
+            ((ICollection)_items).CopyTo(array, index);
+        }
+
+        public override IEnumerator GetEnumerator()
+        {
+            return _items.GetEnumerator();
+        }
+
+        public override int IndexOf(object value)
+        {
+            return _items.IndexOf((OracleParameter)value);
+        }
+
+        public override int IndexOf(string parameterName)
+        {
+            string name = OracleToMySql.ParameterName(parameterName);
+            return _items.FindIndex(p => string.Equals(OracleToMySql.ParameterName(p.ParameterName), name, StringComparison.OrdinalIgnoreCase));
+        }
+
+        public override void Insert(int index, object value)
+        {
+            _items.Insert(index, (OracleParameter)value);
+        }
+
+        public override void Remove(object value)
+        {
+            _items.Remove((OracleParameter)value);
+        }
+
+        public override void RemoveAt(int index)
+        {
+            _items.RemoveAt(index);
+        }
+
+        public override void RemoveAt(string parameterName)
+        {
+            RemoveAt(IndexOf(parameterName));
+        }
+
+        protected override DbParameter GetParameter(int index)
+        {
+            return _items[index];
+        }
+
+        protected override DbParameter GetParameter(string parameterName)
+        {
+            return _items[IndexOf(parameterName)];
+        }
+
+        protected override void SetParameter(int index, DbParameter value)
+        {
+            _items[index] = (OracleParameter)value;
+        }
+
+        protected override void SetParameter(string parameterName, DbParameter value)
+        {
+            _items[IndexOf(parameterName)] = (OracleParameter)value;
+        }
+    }
+}
