@@ -9,7 +9,6 @@ using System.Web.UI.WebControls.WebParts;
 using System.Web.Configuration;
 using CITAD.Data;
 using CITAD.Core.Domain;
-using CITAD.Core.Service;
 using CITAD.Common;
 using CITAD.Core;
 

@@ -1,6 +1,4 @@
-<%@ Control Language="C#" AutoEventWireup="true" CodeFile="MessageBox.ascx.cs" Inherits="CITAD.Controls.MessageBox" %>
-<asp:ScriptManager ID="ScriptManager1" runat="server">
-</asp:ScriptManager>
+<%@ Control Language="C#" AutoEventWireup="true" CodeBehind="MessageBox.ascx.cs" Inherits="CITAD.Controls.MessageBox" %>
 <asp:Label ID="Messages" runat="server"></asp:Label>
 <!-- ModalPopup -->
 <asp:Panel ID="Panel1" runat="server" CssClass="cls-panel-alert alert" align="center">

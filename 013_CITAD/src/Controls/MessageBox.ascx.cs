@@ -71,7 +71,7 @@ namespace CITAD.Controls
 
         public void Show(string i_strMessage)
         {
-            this.Show(i_strMessage, MessageBoxType.Information);
+            this.Show(i_strMessage, MessageBoxType.Info);
         }
 
         public void Show(ArrayList i_listStr)
@@ -152,7 +152,7 @@ namespace CITAD.Controls
             string strIcon = "";
             switch (boxType)
             {
-                case MessageBoxType.Information:
+                case MessageBoxType.Info:
                     strIcon = "Info.jpg";
                     break;
                 case MessageBoxType.Error:
@@ -175,7 +175,7 @@ namespace CITAD.Controls
             {
                 switch (boxType)
                 {
-                    case MessageBoxType.Information:
+                    case MessageBoxType.Info:
                         Title = "Thông báo";
                         break;
                     case MessageBoxType.Error:
@@ -196,7 +196,7 @@ namespace CITAD.Controls
             {
                 switch (boxType)
                 {
-                    case MessageBoxType.Information:
+                    case MessageBoxType.Info:
                         Title = "Message";
                         break;
                     case MessageBoxType.Error:

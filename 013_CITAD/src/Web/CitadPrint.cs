@@ -67,7 +67,7 @@ namespace CITAD.Web
                 var param = new string[41];
                 var values = new string[41];
                 var objLETTER_MSG = new TBLLETTER_MSGModule();
-                var objTBLLETTER_MSG = new CITAD.Core.Domain.TBLLETTER_MSG();
+                var objTBLLETTER_MSG = new global::CITAD.Core.Domain.TBLLETTER_MSG();
                 objTBLLETTER_MSG = objLETTER_MSG.GetById(i_strMSG_KEY);
                 if (objTBLLETTER_MSG == null)
                 {
@@ -268,7 +268,7 @@ namespace CITAD.Web
             var param = new string[41];
             var values = new string[41];
             var objLetter_MSGX = new TBLLETTER_MSGXModule();
-            var objLetter_MSGX_Reply = new CITAD.Core.Domain.TBLLETTER_MSGX();
+            var objLetter_MSGX_Reply = new global::CITAD.Core.Domain.TBLLETTER_MSGX();
             objLetter_MSGX_Reply = objLetter_MSGX.GetById(i_strMSG_KEY);
             if (objLetter_MSGX_Reply == null)
             {
@@ -276,7 +276,7 @@ namespace CITAD.Web
                 return;
             }
             var objTBLLETTER_MSGModule = new TBLLETTER_MSGModule();
-            var objTBLLETTER_MSG_lst = new List<CITAD.Core.Domain.TBLLETTER_MSG>();
+            var objTBLLETTER_MSG_lst = new List<global::CITAD.Core.Domain.TBLLETTER_MSG>();
             String strWhere = "";
             strWhere += " FROM TBLLETTER_MSG";
             strWhere += " WHERE SERIAL_NO = '" + fcnSqlValue(objLetter_MSGX_Reply.LET_SERIAL_NO) + "' ";
@@ -290,7 +290,7 @@ namespace CITAD.Web
                 Error = "Không tồn tại lệnh tra soát gốc serial_no: " + objLetter_MSGX_Reply.LET_SERIAL_NO;
                 return;
             }
-            var objTBLLETTER_MSG = new CITAD.Core.Domain.TBLLETTER_MSG();
+            var objTBLLETTER_MSG = new global::CITAD.Core.Domain.TBLLETTER_MSG();
             objTBLLETTER_MSG = objTBLLETTER_MSG_lst[0];
 
             var objTRANSACTIONMSG_ORGModule = new TBLTRANSACTIONMSG_ORGModule();

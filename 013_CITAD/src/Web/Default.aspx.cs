@@ -152,7 +152,7 @@ namespace CITAD.Web
                         + " WHERE O_CI_ID ='" + l_strR_CI_ID + "' and TRX_DATE = '" + l_strTRX_DATE + @"' and SUBSTRING(MSG_KEY,1,2) IN('" + strArrServ_Code.Replace(",", "','") + "')";
                         break;
                 }                
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     l_strTABLE_NAME = l_strTABLE_NAME.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -205,7 +205,7 @@ namespace CITAD.Web
                 }
                 string l_strQUEUE = "SELECT COUNT(MSG_KEY) FROM " + clsCITAD.TBLMESSAGE_QUEUE + " WHERE TRX_DATE = '" + l_strTRX_DATE + @"' and SUBSTRING(MSG_KEY,1,2) IN('" + strArrServ_Code.Replace(",", "','") + "') and PROCESS='F'";
 
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     l_strQUEUE = l_strQUEUE.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -365,7 +365,7 @@ namespace CITAD.Web
                         + " WHERE R_CI_ID ='" + l_strR_CI_ID + "' and TRX_DATE = '" + l_strTRX_DATE + @"' and SUBSTRING(MSG_KEY,1,2) IN('" + strArrServ_Code.Replace(",", "','") + "')";
                         break;
                 }
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     l_strTABLE_NAME = l_strTABLE_NAME.Replace("SUBSTRING", "SUBSTR");
                 }

@@ -195,7 +195,7 @@ namespace CITAD.Web
         }
         protected void Application_EndRequest(Object sender, EventArgs e)
         {
-            NHibernate.ISession session = CITAD.Data.NHibernateSessionManager.Instance.GetSession();
+            NHibernate.ISession session = global::CITAD.Data.NHibernateSessionManager.Instance.GetSession();
             if(session != null)
             {
                 // A transaction still open at the end of a request is rolled back, not committed.

@@ -10,10 +10,7 @@ using System.Threading;
 
 using System.Security.Cryptography;
 
-using CITAD.Core.BO;
-using CITAD.Core.DAO;
 using CITAD.Data;
-using CITAD.Core.ExceptionHandlers;
 using CITAD.Web;
 
 namespace CITAD.Web

@@ -2,12 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Text.RegularExpressions;
-using BRIVANEX.Data;
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Common;
+using CITAD.Data;
+using CITAD.Core.Domain;
+using CITAD.Common;
 using NHibernate;
-using BRIVANEX.Data.Config;
-namespace BRIVANEX.Web
+namespace CITAD.Web
 {
     /// <summary>
     /// Approves, confirms and re-checks one stored message per call. Every public method returns
@@ -1063,7 +1062,7 @@ namespace BRIVANEX.Web
             try
             {
                 // Amount must be an integer string before any further check.
-                if (!BrivanexRegex.IsInteger(objTBLTRANSACTIONMSG_ORG.AMOUNT))
+                if (!CitadRegex.IsInteger(objTBLTRANSACTIONMSG_ORG.AMOUNT))
                 {
                     strMessage = objTBLTRANSACTIONMSG_ORG.SERIAL_NO + " (" + clsCommon.fcnGetMessage("MSG100") + ") " + objTBLTRANSACTIONMSG_ORG.AMOUNT;
                     v_objTBLTRANSACTIONMSG_ORGModule.Rollback();
@@ -1304,7 +1303,7 @@ namespace BRIVANEX.Web
             }
             try
             {
-                if (!BrivanexRegex.IsInteger(objTBLTRANSACTIONMSG_ORG.AMOUNT))
+                if (!CitadRegex.IsInteger(objTBLTRANSACTIONMSG_ORG.AMOUNT))
                 {
                     strMessage = objTBLTRANSACTIONMSG_ORG.SERIAL_NO + " (" + clsCommon.fcnGetMessage("MSG100") + ") " + objTBLTRANSACTIONMSG_ORG.AMOUNT;
                     v_objTBLTRANSACTIONMSG_ORGModule.Rollback();

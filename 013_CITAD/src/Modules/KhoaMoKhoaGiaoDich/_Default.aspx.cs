@@ -36,10 +36,10 @@ namespace CITAD.Modules.KhoaMoKhoaGiaoDich
             DataSet dst = new DataSet();
             String MID = "SUBSTR";
 
-            if (DAL.DataBaseType == eDataBaseType.MsSql)
+            if (DAL.DataBaseType == eDataBaseType.MSSQL)
                 MID = "SUBSTRING";
 
-            if (DAL.DataBaseType == eDataBaseType.Oracle)
+            if (DAL.DataBaseType == eDataBaseType.ORACLE)
                 MID = "SUBSTR";
 
             String strJoinCondition = "";

@@ -34,7 +34,7 @@ namespace CITAD.Modules.TaoLenhTraSoat
 					{
 						break;
 					}
-				case CITAD.Data.eDataBaseType.SQL_SERVER:
+				case CITAD.Data.eDataBaseType.MSSQL:
 					{
 						break;
 					}

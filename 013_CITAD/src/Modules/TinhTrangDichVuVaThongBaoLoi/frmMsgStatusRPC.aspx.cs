@@ -11,7 +11,6 @@ using CITAD.Common;
 using CITAD.Data;
 using CITAD.Core;
 using CITAD.Core.Domain;
-using CITAD.BAOCAO ;
 
 namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi
 {
@@ -153,7 +152,7 @@ namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("TinhTrangDichVuVaThongBaoLoi.Menu1_MenuItemClick", ex.Message);
-                MessageBox1.Show(clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Exclaimation);
+                MessageBox1.Show(clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Warning);
             }
         }
 

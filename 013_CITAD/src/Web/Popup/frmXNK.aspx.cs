@@ -46,8 +46,8 @@ namespace CITAD.Web.Popup
 
         private void subGetData()
         {
-            CITAD.Data.TBLVST_XNKModule bo = new Data.TBLVST_XNKModule();
-            System.Collections.Generic.List<CITAD.Core.Domain.TBLVST_XNK> lst = bo.GetAll();            
+            global::CITAD.Data.TBLVST_XNKModule bo = new Data.TBLVST_XNKModule();
+            System.Collections.Generic.List<global::CITAD.Core.Domain.TBLVST_XNK> lst = bo.GetAll();            
             string sTen = "";
             for (int i = 0; i < lst.Count; i++)
             {
@@ -61,7 +61,7 @@ namespace CITAD.Web.Popup
                 {
                     sTen = lst[i].NAME_V;
                 }
-                item.Text = CITAD.Common.clsCommon.fcnPadLeft(lst[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + sTen;
+                item.Text = global::CITAD.Common.clsCommon.fcnPadLeft(lst[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + sTen;
                 if (i % 2 == 1)
                 {
                     item.Attributes.Add("class", "grid-row");
@@ -81,9 +81,9 @@ namespace CITAD.Web.Popup
         private void subGetData(string sMa, string sTen)
         {
             this.lsb.Items.Clear();
-            CITAD.Data.TBLVST_XNKModule bo = new Data.TBLVST_XNKModule();
+            global::CITAD.Data.TBLVST_XNKModule bo = new Data.TBLVST_XNKModule();
             string strQuery = "FROM TBLVST_XNK WHERE MA_LH like '%" + sMa.Replace("'", "") + "%' AND NAME_V like '%" + txtTen.Text.Replace("'", "") + "%'";
-            System.Collections.Generic.List<CITAD.Core.Domain.TBLVST_XNK> lst = bo.GetByQueryString(strQuery);
+            System.Collections.Generic.List<global::CITAD.Core.Domain.TBLVST_XNK> lst = bo.GetByQueryString(strQuery);
             string sTenHienThi = "";
             for (int i = 0; i < lst.Count; i++)
             {
@@ -97,7 +97,7 @@ namespace CITAD.Web.Popup
                 {
                     sTenHienThi = lst[i].NAME_V;
                 }
-                item.Text = CITAD.Common.clsCommon.fcnPadLeft(lst[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + sTenHienThi;
+                item.Text = global::CITAD.Common.clsCommon.fcnPadLeft(lst[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + sTenHienThi;
                 if (i % 2 == 1)
                 {
                     item.Attributes.Add("class", "grid-row");

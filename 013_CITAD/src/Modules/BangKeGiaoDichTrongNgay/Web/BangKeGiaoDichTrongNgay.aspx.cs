@@ -145,7 +145,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
 
                 clsDAL objDAL = new clsDAL();
 
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSql = strSql.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -179,7 +179,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
 
                 clsDAL objDAL = new clsDAL();
 
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSql = strSql.Replace("SUBSTRING", "SUBSTR");
 
@@ -384,12 +384,12 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             {
                 clsDAL objDAL = new clsDAL();
                 DataSet dts = new DataSet();
-                eDataBaseType typeDB = eDataBaseType.SqlServer;
+                eDataBaseType typeDB = eDataBaseType.MSSQL;
                 switch (typeDB)
                 {
-                    case eDataBaseType.SqlServer:
+                    case eDataBaseType.MSSQL:
                         break;
-                    case eDataBaseType.Oracle:
+                    case eDataBaseType.ORACLE:
                         break;
                     default:
                         break;
@@ -443,13 +443,13 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 DataSet dts = new DataSet();
                 string Fomat_Date = "substring";
 
-                eDataBaseType typeDB = eDataBaseType.SqlServer;
+                eDataBaseType typeDB = eDataBaseType.MSSQL;
                 switch (typeDB)
                 {
-                    case eDataBaseType.SqlServer:
+                    case eDataBaseType.MSSQL:
                         Fomat_Date = "substring";
                         break;
-                    case eDataBaseType.Oracle:
+                    case eDataBaseType.ORACLE:
                         Fomat_Date = "substr";
                         break;
                     default:
@@ -505,13 +505,13 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 DataSet dts = new DataSet();
                 string Fomat_Date = "substring";
 
-                eDataBaseType typeDB = eDataBaseType.SqlServer;
+                eDataBaseType typeDB = eDataBaseType.MSSQL;
                 switch (typeDB)
                 {
-                    case eDataBaseType.SqlServer:
+                    case eDataBaseType.MSSQL:
                         Fomat_Date = "substring";
                         break;
-                    case eDataBaseType.Oracle:
+                    case eDataBaseType.ORACLE:
                         Fomat_Date = "substr";
                         break;
                     default:
@@ -606,12 +606,12 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 if (dts.Tables[0].Rows.Count <= 0)
                     return false;
                 //2.Connect
-                eDataBaseType typeDB = eDataBaseType.SqlServer;
+                eDataBaseType typeDB = eDataBaseType.MSSQL;
                 switch (typeDB)
                 {
-                    case eDataBaseType.SqlServer:
+                    case eDataBaseType.MSSQL:
                         break;
-                    case eDataBaseType.Oracle:
+                    case eDataBaseType.ORACLE:
                         break;
                     default:
                         break;
@@ -651,7 +651,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
 
                     Sql = "";
                     Sql = " SELECT * FROM tblService_List WHERE Serv_Code = SUBSTRING('" + strMsgKey + "', 1, 2) ";
-                    if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                    if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                     {
                         Sql = Sql.Replace("SUBSTRING", "SUBSTR");
                     }
@@ -758,7 +758,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                             break;
                     }
                 }
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSql = strSql.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -813,7 +813,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         strSql += "";
                         break;
                 }
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSql = strSql.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -936,7 +936,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strSql = strSql + strFrom + strSqlDet;
                    
                     strSql += " ORDER BY O.RELATION_NO ";
-                    if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                    if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                     {
                         strSql = strSql.Replace("SUBSTRING", "SUBSTR");
                     }
@@ -1002,7 +1002,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strSql += " ORDER BY RELATION_NO ";
                 }
                 #endregion
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSql = strSql.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -1159,7 +1159,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 strSqlLV = strSqlLV + strSql + " FROM TBLHLV_COMPARE " + strSqlDet;
                 strSqlHV = strSqlHV + strSql + " FROM TBLHHV_COMPARE " + strSqlDet;
                 
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSqlLV = strSqlLV.Replace("SUBSTRING", "SUBSTR");
                     strSqlHV = strSqlHV.Replace("SUBSTRING", "SUBSTR");
@@ -1492,7 +1492,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             string FNCName = "SUBSTRING";
 
             clsDAL objDAL = new clsDAL();
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 FNCName = "SUBSTR";
             }
@@ -1600,7 +1600,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             string FNCName = "SUBSTRING";
 
             clsDAL objDAL = new clsDAL();
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 FNCName = "SUBSTR";
             }
@@ -2010,7 +2010,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             clsDAL objDAL = new clsDAL();
             string FNCName = "SUBSTRING";
             string strConvertVDNToDecimal = "";
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 strConvertVDNToDecimal = " NVL(SUM(TO_NUMBER(AMOUNT)),0) AS TOTAL ";
                 FNCName = "SUBSTR";
@@ -2267,13 +2267,13 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
 
             clsDAL objDAL = new clsDAL();
             string lvNVL = "ISNULL";
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 lvNVL = "NVL";
             }
             string strTotalCo = Session["TONG_NO"].ToString();
             string strTotalDi = Session["TONG_CO"].ToString();
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 string strLikeFromDate = strTrxDateTo.Substring(0, 4) + "0000";
                 if (rdbDi.Checked)
@@ -2326,7 +2326,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 sqlThangco += " FROM         TBLPROGRESS ";
                 sqlThangco += " WHERE TODATE >= '" + strLikeFromDate + "' AND TODATE < '" + strTrxDateTo + "' ";
             }
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 sqlThangno = sqlThangno.Replace("CONVERT(float,", "TO_NUMBER(");
                 sqlThangco = sqlThangco.Replace("CONVERT(float,", "TO_NUMBER(");
@@ -2528,13 +2528,13 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
 
             clsDAL objDAL = new clsDAL();
             string lvNVL = "ISNULL";
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 lvNVL = "NVL";
             }
             string strTotalCo = Session["TONG_NO"].ToString();
             string strTotalDi = Session["TONG_CO"].ToString();
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 string strLikeFromDate = strTrxDateFromTo.Substring(0, 4) + "0000";
                 if (rdbDi.Checked)
@@ -2587,7 +2587,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 sqlThangco += " FROM         TBLPROGRESS ";
                 sqlThangco += " WHERE TODATE >= '" + strLikeFromDate + "' AND TODATE < '" + strTrxDateFromTo + "' ";
             }
-            if (objDAL.DataBaseType == eDataBaseType.Oracle)
+            if (objDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 sqlThangno = sqlThangno.Replace("CONVERT(float,", "TO_NUMBER(");
                 sqlThangco = sqlThangco.Replace("CONVERT(float,", "TO_NUMBER(");

@@ -109,7 +109,7 @@ namespace CITAD.Modules.BangMaNganHang.Web
                 clsDAL l_clsDAL = new clsDAL();
 
                 string strSQL="";
-                if (l_clsDAL.DataBaseType == eDataBaseType.Sql)
+                if (l_clsDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSQL = @" SELECT PROVINCE_ID, PROVINCE_ID + ' : ' + PROVINCE_NAME AS PROVINCE_NAME ";
                 }
@@ -183,7 +183,7 @@ namespace CITAD.Modules.BangMaNganHang.Web
             try
             {
                 l_mdlTBLCI_LISTModule.Save(l_tblCI_LIST);
-                MessageBox1.Show("IGB00R7: " + clsCommon.fcnGetMessage("IGB00R7"), MessageBoxType.Information);
+                MessageBox1.Show("IGB00R7: " + clsCommon.fcnGetMessage("IGB00R7"), MessageBoxType.Info);
                 return true;
             }
             catch (Exception)
@@ -242,7 +242,7 @@ namespace CITAD.Modules.BangMaNganHang.Web
             {
                 l_mdlTBLCI_LISTModule.SaveOrUpdate(l_tblCI_LIST);
                 hidCIID.Value = txtCi_ID.Text;
-                this.MessageBox1.Show("IGB00R5: " + clsCommon.fcnGetMessage("IGB00R5"), MessageBoxType.Information);
+                this.MessageBox1.Show("IGB00R5: " + clsCommon.fcnGetMessage("IGB00R5"), MessageBoxType.Info);
             }
             catch (Exception)
             {

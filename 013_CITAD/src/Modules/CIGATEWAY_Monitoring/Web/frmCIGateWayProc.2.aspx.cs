@@ -8,7 +8,7 @@ using System.Web.UI.HtmlControls;
 using CITAD.Common;
 using System.Data.SqlClient;
 using CIGATEWAY;
-using CITAD.PREFIX;
+using BRIVANEX.PREFIX;
 using System.Text.RegularExpressions;
 
 
@@ -19,31 +19,18 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
         #region "Form Parameters"
 
-        protected System.Web.UI.WebControls.TextBox txtDate;
-        protected AjaxControlToolkit.TabContainer TabContainer1;
 
         //Outgoing Files
-        protected System.Web.UI.WebControls.RadioButton rdbOutgoingFiles;
-        protected System.Web.UI.WebControls.RadioButton rdbOutgoingFilesResult;
-        protected System.Web.UI.WebControls.GridView dgvOutgoingFile;
 
 
         //Outgoing Trans.
-        protected System.Web.UI.WebControls.GridView dgvOutgoingTransaction;
 
 
         //Incoming
-        protected System.Web.UI.WebControls.RadioButton rdbIncomingTrx;
-        protected System.Web.UI.WebControls.RadioButton rdbCompareTrx;
-        protected System.Web.UI.WebControls.GridView dgvIncomingFileResult;
-        protected System.Web.UI.WebControls.GridView dgvIncomingTransaction;
 
         //Process by DB
-        protected System.Web.UI.WebControls.GridView grvOutgoingProcessByDB;
-        protected System.Web.UI.WebControls.GridView grvIncomingProcessByDB;
 
         //Sumamry
-        protected System.Web.UI.WebControls.GridView grvTrans_OutgoingFileResult;
 
         #endregion
 

@@ -652,7 +652,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     }
                 }
             }
-            else if (datAccess.DataBaseType == eDataBaseType.SQLSERVER)
+            else if (datAccess.DataBaseType == eDataBaseType.MSSQL)
             {
 
                 if (i_strWhereForm != "")

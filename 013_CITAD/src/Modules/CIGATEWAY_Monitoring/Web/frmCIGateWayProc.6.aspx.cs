@@ -10,10 +10,8 @@ using System.Web.UI.HtmlControls;
 using System.Text.RegularExpressions;
 
 using CITAD.Common;
-using CITAD.Data.DAO;
 using CITAD.Data;
-using CITAD.BAOCAO;
-using CITAD.PREFIX;
+using BRIVANEX.PREFIX;
 using CIGATEWAY;
 
 namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
@@ -102,7 +100,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
 			sqlIncomingFile = sqlIncomingFile + i_strWhereForm;
 			CITAD.Data.clsDAL objDL = new CITAD.Data.clsDAL();
-			if ((objDL.DataBaseType == CITAD.Data.eDataBaseType.SQLServer))
+			if ((objDL.DataBaseType == CITAD.Data.eDataBaseType.MSSQL))
 			{
 				if (i_strWhereForm != "")
 				{
@@ -131,7 +129,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 				}
 			}
 
-			else if ((objDL.DataBaseType == CITAD.Data.eDataBaseType.Oracle))
+			else if ((objDL.DataBaseType == CITAD.Data.eDataBaseType.ORACLE))
 			{
 				if (i_strWhereForm != "")
 				{

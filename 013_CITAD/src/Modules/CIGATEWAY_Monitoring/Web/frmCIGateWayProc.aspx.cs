@@ -11,9 +11,8 @@ using System.Security.Cryptography;
 using System.Text.RegularExpressions;
 using System.Data.SqlClient;
 
-using CITAD.BAOCAO.VICAD;
 using CITAD.MaHoa;
-using CITAD.PREFIX;
+using BRIVANEX.PREFIX;
 using CITAD.Common;
 
 namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
@@ -85,11 +84,6 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
         protected Panel Panel2;
         protected GridView grvTrans_OutgoingFileResult;
         protected CITAD.Controls.MessageBox MessageBox1;
-
-        private static string fcnSqlEscape(string i_strValue)
-        {
-            return i_strValue == null ? null : i_strValue.Replace("'", "''");
-        }
 
         private void subLoadTrxStatus(DropDownList i_ddlTrxStatus)
         {

@@ -320,9 +320,9 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             }
             strSQL = strSQL + i_strWhereForm;
             clsDAL clsdal = new clsDAL();
-            if (clsdal.DataBaseType != eDataBaseType.MsSQL)
+            if (clsdal.DataBaseType != eDataBaseType.MSSQL)
             {
-                if (clsdal.DataBaseType == eDataBaseType.Oracle)
+                if (clsdal.DataBaseType == eDataBaseType.ORACLE)
                 {
                     if (i_strWhereForm != "")
                     {
@@ -674,7 +674,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             string strIN = "";
             string strRelationNo = "";
             string substring = "SUBSTRING";
-            if (clsdal.DataBaseType == eDataBaseType.Oracle)
+            if (clsdal.DataBaseType == eDataBaseType.ORACLE)
             {
                 substring = "SUBSTR";
             }

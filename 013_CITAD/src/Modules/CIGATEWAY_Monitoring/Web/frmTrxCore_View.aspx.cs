@@ -477,7 +477,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             catch (Exception ex)
             {
                 MessageBox1.Show("MORG153: " + clsCommon.fcnGetMessage("MORG153"),
-                                            MessageBoxType.Alert);
+                                            MessageBoxType.Warning);
                 clsCommon.fcnWriteLogFile("CIGATEWAY_Monitoring.web.frmTrxCore_View.subLoadTrx", ex.Message);
                 return null;
 

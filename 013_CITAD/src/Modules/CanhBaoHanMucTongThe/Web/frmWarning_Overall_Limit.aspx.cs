@@ -286,7 +286,7 @@ namespace CITAD.Modules.CanhBaoHanMucTongThe.Web
                 else
                 {
                     subClearForm();
-                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), CITAD.Common.MessageBoxType.Msg_Information);
+                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), CITAD.Common.MessageBoxType.Info);
                 }
             }
             catch (Exception ex)

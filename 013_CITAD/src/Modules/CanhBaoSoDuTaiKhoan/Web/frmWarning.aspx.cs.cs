@@ -7,7 +7,6 @@ using System.Globalization;
 using System.Threading;
 using CITAD.Common;
 using CITAD.Data;
-using CITAD.BAOCAO;
 using CITAD.Core.Domain;
 
 
@@ -182,7 +181,7 @@ namespace CITAD.Modules.CanhBaoSoDuTaiKhoan.Web
                 else
                 {
                     subClearForm();
-                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Information);
+                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Info);
                 }
             }
             catch (Exception ex)
@@ -299,7 +298,7 @@ namespace CITAD.Modules.CanhBaoSoDuTaiKhoan.Web
                 else
                 {
                     subClearForm();
-                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Information);
+                    MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Info);
                 }
             }
             catch (Exception ex)

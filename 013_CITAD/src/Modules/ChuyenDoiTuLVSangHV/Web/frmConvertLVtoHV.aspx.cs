@@ -134,7 +134,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
 
                 if (strWHERE.Length == 0)
                 {
-                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Information);
+                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Info);
                     return false;
                 }
 
@@ -253,7 +253,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
 
                 if (strWHERE.Length == 0)
                 {
-                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Information);
+                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Info);
                     return false;
                 }
 
@@ -790,7 +790,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
 
                 if (TabContainer1.ActiveTabIndex == 1)
                 {
-                    if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                    if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                     {
                         strSQL += " SELECT tbltrx.TRX_DATE A1, tbltrx.SERIAL_NO A2, tbltrx.RELATION_NO A3,To_Char(tbltrx.O_CI_ID) A4, To_Char(tbltrx.R_CI_ID) A5, To_Number(tbltrx.AMOUNT) C1 ";
                     }
@@ -898,7 +898,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 }
                 else if (TabContainer1.ActiveTabIndex == 2)
                 {
-                    if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                    if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                     {
                         strSQL += " SELECT tbltrx.TRX_DATE A1, tbltrx.SERIAL_NO A2, tbltrx.RELATION_NO A3,To_Char(tbltrx.O_CI_ID) A4, To_Char(tbltrx.R_CI_ID) A5, To_Number(tbltrx.AMOUNT) C1 ";
                     }
@@ -1173,7 +1173,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                         }
                         if (objCITADSession.Count == 0)
                         {
-                            MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Information);
+                            MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Info);
                             return;
                         }
                         Response.Redirect(_strDetailForm, false);
@@ -1190,7 +1190,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV.Menu1_MenuItemClick", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Information);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
             }
         }
 
@@ -1270,7 +1270,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("KiemTraLenhChuyenTien.frmConf.grvListTrx_SelectedIndexChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Information);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
             }
 
         }
@@ -1453,7 +1453,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("KiemTraLenhChuyenTien.frmConf.dgvListTrxError_SelectedIndexChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Information);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
             }
         }
 

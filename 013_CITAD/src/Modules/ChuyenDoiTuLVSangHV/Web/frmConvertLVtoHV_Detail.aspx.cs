@@ -31,7 +31,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
         private TBLPRE_AUTH_DEBITXModule mdlTBLPRE_AUTH_DEBITX = new TBLPRE_AUTH_DEBITXModule();
         private TBLCI_LISTModule mdlTBLCI_LIST = new TBLCI_LISTModule();
 
-        private CITAD.Common.PersonAs pPersonAs = CITAD.Common.PersonAs.Sender;
+        private CITAD.Common.PersonAs pPersonAs = CITAD.Common.PersonAs.Orign;
         private CITAD.Common.CITADSession objCITADSession;
 
         #endregion " Form Field"
@@ -83,7 +83,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 string strCol = (Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E");
 
                 string strSQL = "";
-                if (objDAL.DataBaseType == eDataBaseType.Microsoft_SQL_Server)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSQL = " SELECT TRX_TYPE, SERV_CODE + ' - ' + " + strCol + " AS SERV_CODE_NAME ";
                 }
@@ -337,7 +337,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             if (lsttbltrx.Count == 0)
             {
                 objCITADSession.Remove(i_strMSG_KEY);
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                 subUpdateUI(CitadDBAction.INPUT);
                 return;
             }
@@ -353,7 +353,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 if (!fcnIsSERVICE_CODE(tbltrx.TRX_TYPE))
                 {
                     objCITADSession.Remove(tbltrx.ID);
-                    MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100") + tbltrx.RELATION_NO, CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100") + tbltrx.RELATION_NO, CITAD.Common.MessageBoxType.Error);
                     return;
                 }
 
@@ -597,7 +597,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 if (!CITAD.Common.CitadRegex.IsInteger(tbltrx.AMOUNT))
                 {
                     string warningMsg = tbltrx.SERIAL_NO + " (" + clsCommon.fcnGetMessage("MSG100") + ") " + tbltrx.AMOUNT;
-                    MessageBox1.Show(warningMsg, CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(warningMsg, CITAD.Common.MessageBoxType.Error);
                     action = CitadDBAction.READONLY;
                 }
 
@@ -860,7 +860,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                     }
 
                     txtRelation_No.Text = i_strRELATION_NO;
-                    MessageBox1.Show("VMSG4: " + clsCommon.fcnGetMessage("VMSG4"), CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show("VMSG4: " + clsCommon.fcnGetMessage("VMSG4"), CITAD.Common.MessageBoxType.Error);
                     ScriptManager1.SetFocus(txtRelation_No);
                 }
             }
@@ -1075,7 +1075,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.Page_Load", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1148,7 +1148,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.btnConvert_Click", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1162,7 +1162,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.btnPrevios_Click", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1175,7 +1175,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.btnNext_Click", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1189,7 +1189,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.btnClose_Click", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1234,7 +1234,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.txtRCI_Code_TextChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1275,7 +1275,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.txtO_Indirect_Code_TextChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1312,7 +1312,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.txtR_Indirect_Code_TextChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -1333,7 +1333,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV_Detail.txtRelation_No_TextChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 

@@ -48,7 +48,7 @@ namespace CITAD.Modules.DoiChieu.Web
             {
                 s += " AND TBLSERVICE_LIST.SERV_CODE IN ('LF','PA') ";
             }
-            if (new clsDAL().DataBaseType == eDataBaseType.ORCLE)
+            if (new clsDAL().DataBaseType == eDataBaseType.ORACLE)
             {
                 s = s.Replace("SUBSTRING", "SUBSTR");
             }
@@ -83,7 +83,7 @@ namespace CITAD.Modules.DoiChieu.Web
             }
             s += " AND SUBSTRING(C.RESPONSE_CODE,2,3)= '000' AND C.RESPONSE_CODE <> '0000' ";
 
-            if (new clsDAL().DataBaseType == eDataBaseType.ORCLE)
+            if (new clsDAL().DataBaseType == eDataBaseType.ORACLE)
             {
                 s = s.Replace("SUBSTRING", "SUBSTR");
             }
@@ -176,7 +176,7 @@ namespace CITAD.Modules.DoiChieu.Web
 
                 // The Oracle dialect has SUBSTR, not SUBSTRING. The rename is a plain text replace
                 // over the whole statement.
-                if (objDAL.DataBaseType == eDataBaseType.ORCLE)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSQL = strSQL.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -1058,7 +1058,7 @@ namespace CITAD.Modules.DoiChieu.Web
             if (clsCommon.fcnValidDate(txtNgayGiaoDich.Text.Trim()) == false)
             {
                 MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20")    // Ngay giao dich khong hop le
-                    , MessageBoxType.ErrorOnly);
+                    , MessageBoxType.Error);
                 return;
             }
             
@@ -1078,7 +1078,7 @@ namespace CITAD.Modules.DoiChieu.Web
                 if (clsCommon.fcnCheckExistsFile(strNgayGiaoDich, "RLV_CR") == false)
                 {
                     MessageBox1.Show("SVMSG23: " + clsCommon.fcnGetMessage("SVMSG23") + " FILE RLV_CR "
-                        , MessageBoxType.ErrorOnly);
+                        , MessageBoxType.Error);
                     return;
                 }
                 strServiceType = "LV";
@@ -1088,7 +1088,7 @@ namespace CITAD.Modules.DoiChieu.Web
                 if (clsCommon.fcnCheckExistsFile(strNgayGiaoDich, "RHV_CR") == false)
                 {
                     MessageBox1.Show("SVMSG23: " + clsCommon.fcnGetMessage("SVMSG23") + " FILE RHV_CR "
-                        , MessageBoxType.ErrorOnly);
+                        , MessageBoxType.Error);
                     return;
                 }
                 strServiceType = "HV";
@@ -1100,13 +1100,13 @@ namespace CITAD.Modules.DoiChieu.Web
                 if (clsCommon.fcnCheckExistsFile(strNgayGiaoDich, "RLV_CR") == false)
                 {
                     MessageBox1.Show("SVMSG23: " + clsCommon.fcnGetMessage("SVMSG23") + " FILE RLV_CR "
-                        , MessageBoxType.ErrorOnly);
+                        , MessageBoxType.Error);
                     return;
                 }
                 if (clsCommon.fcnCheckExistsFile(strNgayGiaoDich, "RHV_CR") == false)
                 {
                     MessageBox1.Show("SVMSG23: " + clsCommon.fcnGetMessage("SVMSG23") + " FILE RHV_CR "
-                        , MessageBoxType.ErrorOnly);
+                        , MessageBoxType.Error);
                     return;
                 }
             }
@@ -1118,7 +1118,7 @@ namespace CITAD.Modules.DoiChieu.Web
             if (clsCommon.fcnCheckCollect(strNgayGiaoDich, strCiID, strServiceType, strInOut) == false)
             {
                 MessageBox1.Show("MSG400: " + clsCommon.fcnGetMessage("MSG400")
-                    , MessageBoxType.ErrorOnly);
+                    , MessageBoxType.Error);
                 return;
             }
             

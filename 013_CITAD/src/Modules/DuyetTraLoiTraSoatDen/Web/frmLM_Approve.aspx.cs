@@ -9,6 +9,7 @@ using NHibernate;
 using CITAD.Common;
 using CITAD.Core.Domain;
 using CITAD.Data;
+using CITAD.Web;
 
 
 namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
@@ -199,7 +200,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                 isValid = clsCommon.fcnCheckMAC(objLMX.ID, objLMX.TRX_STATUS, (int)objLMX.PROCESS.Value, objLMX.MAC, objLMX.APPR_IN_ID, objLMX.APPR_IN_TIME);
                 if (!isValid)
                 {
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType._Error);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                     btnPrint.Enabled = false;
                 }
                 //Message env
@@ -525,7 +526,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
 
                     if (hidMsg_Reason.Value.Trim().Length == 0)
                     {
-                        MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), CITAD.Common.MessageBoxType._Error);
+                        MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), CITAD.Common.MessageBoxType.Error);
                         return;
                     }
                     try
@@ -594,7 +595,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                         }
                         else
                         {
-                            MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType._Error);
+                            MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                             subObjectToForm(strMsgKey);
                         }
                     }
@@ -725,7 +726,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                     }
                     else
                     {
-                        MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType._Error);
+                        MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                         subObjectToForm(strMsgKey);
                     }
                 }
@@ -786,11 +787,11 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                     {
                         if (strKey_Time.Length == 0)
                         {
-                            MessageBox1.Show("MSG262: " + clsCommon.fcnGetMessage("MSG262"), CITAD.Common.MessageBoxType._Information);
+                            MessageBox1.Show("MSG262: " + clsCommon.fcnGetMessage("MSG262"), CITAD.Common.MessageBoxType.Info);
                             return;
                         }
 
-                        TBLUSER_CERTIFICATE userCertificate = clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(), Application["gstrCI_ID"].ToString());
+                        TBLCERT_INFO userCertificate = clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(), Application["gstrCI_ID"].ToString());
                         cI_CertID = userCertificate.ID;
                     }
                     strKey_Time = strKey_Time + Application["gstrCI_Date"].ToString() + DateTime.Now.ToString("HHmmss") + cI_CertID;
@@ -886,11 +887,11 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
 
-                case -1: MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType._Information); break;
-                case -2: MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType._Information); break;
-                case -3: MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), CITAD.Common.MessageBoxType._Information); break;
-                case -4: MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType._Information); break;
-                case -5: MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType._Information); break;
+                case -1: MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType.Info); break;
+                case -2: MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType.Info); break;
+                case -3: MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), CITAD.Common.MessageBoxType.Info); break;
+                case -4: MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType.Info); break;
+                case -5: MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType.Info); break;
             }
 
             if ((int)Session["ESIGN_IS_APPROVE"] != 1)

@@ -119,7 +119,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                         }
                         else
                         {
-                            MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Information);
+                            MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                         }
 
                     }
@@ -237,7 +237,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                 string strWhere = "";
                 string strSUBSTRING = "SUBSTRING";
                 DataSet objActSet = new DataSet();
-                if (m_objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (m_objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSUBSTRING = "SUBSTR";
                 }

@@ -128,11 +128,11 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 clsDAL db = new clsDAL();
                 DataSet dstFundReturn = new DataSet();
                 string strSubStr = "SUBSTR";
-                if (db.DataBaseType == eDataBaseType.Microsoft)
+                if (db.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSubStr = "SUBSTRING";
                 }
-                else if (db.DataBaseType == eDataBaseType.Oracle)
+                else if (db.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strSubStr = "SUBSTR";
                 }
@@ -353,7 +353,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 }
                 else
                 {
-                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Success);
+                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                 }
             }
             else

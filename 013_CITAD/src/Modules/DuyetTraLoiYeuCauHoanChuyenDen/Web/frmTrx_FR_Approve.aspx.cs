@@ -259,7 +259,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
 
                 if (!clsCommon.fcnCheckMAC(tblFund_RTurnInfo.ID, tblFund_RTurnInfo.TRX_STATUS, int.Parse(tblFund_RTurnInfo.PROCESS.ToString()), tblFund_RTurnInfo.MAC, tblFund_RTurnInfo.APPR_IN_ID, tblFund_RTurnInfo.APPR_IN_TIME))
                 {
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Information);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Info);
                     btnApprove.Enabled = false;
                     btnReturn.Enabled = false;
                     btnPrint.Enabled = false;
@@ -563,7 +563,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
 
                 if (!clsCommon.fcnCheckMAC(tblFund_RTurnXInfo.ID, tblFund_RTurnXInfo.TRX_STATUS, int.Parse(tblFund_RTurnXInfo.PROCESS.ToString()), tblFund_RTurnXInfo.MAC, tblFund_RTurnXInfo.APPR_IN_ID, tblFund_RTurnXInfo.APPR_IN_TIME))
                 {
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Information);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Info);
                     btnApprove.Enabled = false;
                     btnReturn.Enabled = false;
                     btnPrint.Enabled = false;
@@ -1135,7 +1135,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
         {
             if (hidMsg_Reason.Value == "")
             {
-                MessageBox1.Show("VMSG22: " + clsCommon.fcnGetMessage("Vmsg22"), MessageBoxType.Information);
+                MessageBox1.Show("VMSG22: " + clsCommon.fcnGetMessage("Vmsg22"), MessageBoxType.Info);
                 return;
             }
 

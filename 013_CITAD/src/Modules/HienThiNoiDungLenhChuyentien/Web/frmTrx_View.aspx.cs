@@ -10,7 +10,6 @@ using CITAD.Core.Domain;
 using CITAD.Data;
 using System.Globalization;
 using CITAD.Common;
-using CITAD.BAOCAO;
 using System.Data.Odbc;
 
 namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
@@ -935,7 +934,7 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                 string columnName = Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E";
                 string strSQLSelect = "";
                 //Check database type
-                if (objdal.DataBaseType == eDataBaseType.SQL)
+                if (objdal.DataBaseType == eDataBaseType.MSSQL)
                 {
                     // SQL Server concatenates strings with '+', while the other supported
                     // databases use '||'.

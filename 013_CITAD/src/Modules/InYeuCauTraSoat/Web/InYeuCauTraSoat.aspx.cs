@@ -14,7 +14,7 @@ using CrystalDecisions.Shared;
 using System.Globalization;
 using System.IO;
 using System.Collections;
-using CITAD.PREFIX;
+using BRIVANEX.PREFIX;
 namespace CITAD.Modules.InYeuCauTraSoat.Web
 {
 	public partial class InYeuCauTraSoat : System.Web.UI.Page
@@ -284,12 +284,12 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 			// The substring function name differs by database: SUBSTRING on SQL Server, SUBSTR on
 			// Oracle. Only the print-flag filters built with strSUBSTR follow this choice.
 			string strSUBSTR = "SUBSTR";
-			if (objDAL.DataBaseType == eDataBaseType.SQL)
+			if (objDAL.DataBaseType == eDataBaseType.MSSQL)
 			{
 				strSUBSTR = "SUBSTRING";
 			}
 			else
-				if (objDAL.DataBaseType == eDataBaseType.ORA)
+				if (objDAL.DataBaseType == eDataBaseType.ORACLE)
 				{
 					strSUBSTR = "SUBSTR";
 				}

@@ -13,7 +13,6 @@ using NHibernate;
 using CITAD.Core.Domain;
 using CITAD.Common;
 using CITAD.Data;
-using CITAD.Core.Interfaces;
 using NumberToChar;
 using CITAD.Controls;
 using CITAD.Web;

@@ -121,7 +121,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
         
         protected System.Web.UI.WebControls.HiddenField hidMAC;
-        protected CITAD.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
 
         protected System.Web.UI.WebControls.HiddenField hidUSER_CERT_APPR;
         protected System.Web.UI.WebControls.HiddenField hidESIGN_CONTENT;
@@ -146,7 +146,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
         {
             get
             {
-                return CITAD.Data.NHibernateSessionManager.Instance.GetSession();
+                return global::CITAD.Data.NHibernateSessionManager.Instance.GetSession();
             }
         }
         #endregion
@@ -240,11 +240,11 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
             if (objPRE_AUTH_DEBITX.SD_TIME + "" != "")
             {
-                txtDisplaySDTime.Text = CITAD.Common.clsCommon.fcnDateExact(objPRE_AUTH_DEBITX.SD_TIME + "").ToString("dd/MM/yyyy HH:mm:ss");
+                txtDisplaySDTime.Text = global::CITAD.Common.clsCommon.fcnDateExact(objPRE_AUTH_DEBITX.SD_TIME + "").ToString("dd/MM/yyyy HH:mm:ss");
             }
 
             // Get STATUS
-            txtStatus.Text = CITAD.Common.clsCommon.fcnGetStatus_R_Trx(i_strMsgKey, "TBLPRE_AUTH_DEBITX");
+            txtStatus.Text = global::CITAD.Common.clsCommon.fcnGetStatus_R_Trx(i_strMsgKey, "TBLPRE_AUTH_DEBITX");
 
             if (objPRE_AUTH_DEBITX.PROCESS == 8 && objPRE_AUTH_DEBITX.PROCESS != null)
             {
@@ -276,7 +276,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             {
                 if (objTBLTRANSACTIONMSG_ORG.AMOUNT != null)
                 {
-                    txtAmount.Text = CITAD.Common.clsCommon.fcnFomatAmount(objTBLTRANSACTIONMSG_ORG.AMOUNT);
+                    txtAmount.Text = global::CITAD.Common.clsCommon.fcnFomatAmount(objTBLTRANSACTIONMSG_ORG.AMOUNT);
                 }
 
                 txtRelation_No.Text = objTBLTRANSACTIONMSG_ORG.RELATION_NO;
@@ -311,12 +311,12 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 if (objTBLTRANSACTIONMSG_ORG.OPERT1 + "" != "")
                 {
                     txtOPRT1.Text = objTBLTRANSACTIONMSG_ORG.OPERT1;
-                    lblDisplay_OP1.Text = CITAD.Common.clsCommon.fcnGetOperationName(objTBLTRANSACTIONMSG_ORG.OPERT1,1);
+                    lblDisplay_OP1.Text = global::CITAD.Common.clsCommon.fcnGetOperationName(objTBLTRANSACTIONMSG_ORG.OPERT1,1);
                 }
                 if (objTBLTRANSACTIONMSG_ORG.OPERT2 + "" != "")
                 {
                     txtOPRT2.Text = objTBLTRANSACTIONMSG_ORG.OPERT2;
-                    lblDisplay_OP2.Text = CITAD.Common.clsCommon.fcnGetOperationName(objTBLTRANSACTIONMSG_ORG.OPERT2, 2);
+                    lblDisplay_OP2.Text = global::CITAD.Common.clsCommon.fcnGetOperationName(objTBLTRANSACTIONMSG_ORG.OPERT2, 2);
                 }
                 txtFeeFlag.Text = objTBLTRANSACTIONMSG_ORG.FEE_FLAG;
                 if (objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.HasValue)
@@ -329,7 +329,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             hidMAC.Value = objPRE_AUTH_DEBITX.MAC;
             // Check MAC
-            if (!CITAD.Common.clsCommon.fcnCheckMAC(obj_thisTrx.ID,
+            if (!global::CITAD.Common.clsCommon.fcnCheckMAC(obj_thisTrx.ID,
                                             obj_thisTrx.TRX_STATUS,
                                             (int)obj_thisTrx.PROCESS.Value,
                                             obj_thisTrx.MAC,
@@ -337,7 +337,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                                             obj_thisTrx.APPR_IN_TIME )
                 )
             {
-                MessageBox1.Show("Trxmsg4: " + CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning);
+                MessageBox1.Show("Trxmsg4: " + global::CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), global::CITAD.Common.MessageBoxType.Warning);
                 btnApprove.Enabled = false;
                 return;
             }
@@ -427,15 +427,15 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                     if (hidMAC.Value != objPRE_AUTH_DEBITX.MAC)
                     {
                         btnApprove.Enabled = false;
-                        txtStatus.Text = CITAD.Common.clsCommon.fcnGetStatus_R_Trx(objPRE_AUTH_DEBITX.ID, "TBLPRE_AUTH_DEBITX");
-                        MessageBox1.Show("Trxmsg4: " + CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning);
+                        txtStatus.Text = global::CITAD.Common.clsCommon.fcnGetStatus_R_Trx(objPRE_AUTH_DEBITX.ID, "TBLPRE_AUTH_DEBITX");
+                        MessageBox1.Show("Trxmsg4: " + global::CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), global::CITAD.Common.MessageBoxType.Warning);
                         return;
                     }
 
                     if (objPRE_AUTH_DEBITX.TRX_STATUS != "000000000000000" || objPRE_AUTH_DEBITX.PROCESS != 8)
                     {
-                        txtStatus.Text = CITAD.Common.clsCommon.fcnGetStatus_R_Trx(objPRE_AUTH_DEBITX.ID, "TBLPRE_AUTH_DEBITX");
-                        MessageBox1.Show("Trxmsg4: " + CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning);
+                        txtStatus.Text = global::CITAD.Common.clsCommon.fcnGetStatus_R_Trx(objPRE_AUTH_DEBITX.ID, "TBLPRE_AUTH_DEBITX");
+                        MessageBox1.Show("Trxmsg4: " + global::CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), global::CITAD.Common.MessageBoxType.Warning);
                         btnApprove.Enabled = false;
                         return;
                     }
@@ -472,7 +472,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                     objPRE_AUTH_DEBITXModule.SaveOrUpdate(objPRE_AUTH_DEBITX);
                     objPRE_AUTH_DEBITXModule.Flush();
 
-                    objPRE_AUTH_DEBITX.MAC = CITAD.Common.clsCommon.fcnCreateMAC(CITAD.Common.clsCommon.fcnMakeMessage(objPRE_AUTH_DEBITX.ID), // Msg_Key
+                    objPRE_AUTH_DEBITX.MAC = global::CITAD.Common.clsCommon.fcnCreateMAC(global::CITAD.Common.clsCommon.fcnMakeMessage(objPRE_AUTH_DEBITX.ID), // Msg_Key
                                                     objPRE_AUTH_DEBITX.TRX_STATUS, // Trx_status
                                                     (int)objPRE_AUTH_DEBITX.PROCESS, // Process
                                                     objPRE_AUTH_DEBITX.APPR_IN_ID,
@@ -480,7 +480,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
                     objPRE_AUTH_DEBITXModule.SaveOrUpdate(objPRE_AUTH_DEBITX);
 
-                    CITAD.Common.clsCommon.fcnAudit(
+                    global::CITAD.Common.clsCommon.fcnAudit(
                                             objPRE_AUTH_DEBITX.ID,// i_strMsgKey,
                                             (long)objPRE_AUTH_DEBITX.O_CI_ID, // i_strCi_ID,
                                             (string)Session["gstrLoginID"], // i_strUser_ID,
@@ -488,7 +488,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                                             (string)Application["gstrCI_Date"], // i_strCi_Date,
                                             objPRE_AUTH_DEBITX.TRX_STATUS,//i_strTrx_Status,
                                             objPRE_AUTH_DEBITX.MAC, // i_strMAC
-                                            CITAD.Common.clsCommon.fcnMakeMessage(objPRE_AUTH_DEBITX.ID), // i_strMsg,
+                                            global::CITAD.Common.clsCommon.fcnMakeMessage(objPRE_AUTH_DEBITX.ID), // i_strMsg,
                                             objPRE_AUTH_DEBITX.MSG_REASON, // i_strMsg_Reason,
                                             "F", // i_strFrom,
                                             (long)objPRE_AUTH_DEBITX.PROCESS,//i_strProcess,
@@ -509,7 +509,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             catch (Exception odbcError)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.DuyetTraLoiTraSoatDen.frmAppIncom_PAD.Approve", odbcError.Message);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.DuyetTraLoiTraSoatDen.frmAppIncom_PAD.Approve", odbcError.Message);
             }
         }
         #endregion
@@ -541,7 +541,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             catch (Exception odbcError)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.KiemSoatLenhChuyenDen.frmAppIncom_PAD.Previous", odbcError.Message);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.KiemSoatLenhChuyenDen.frmAppIncom_PAD.Previous", odbcError.Message);
                 throw new Exception(odbcError.Message);
             }
         }
@@ -573,7 +573,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             catch (Exception odbcError)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.KiemSoatLenhChuyenDen.frmAppIncom_PAD.Next", odbcError.Message);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("CITAD.Modules.KiemSoatLenhChuyenDen.frmAppIncom_PAD.Next", odbcError.Message);
                 throw new Exception(odbcError.Message);
             }
         }
@@ -720,7 +720,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning);
+                MessageBox1.Show("MSG001: " + global::CITAD.Common.clsCommon.fcnGetMessage("MSG001"), global::CITAD.Common.MessageBoxType.Warning);
             }
         }
 
@@ -745,19 +745,19 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
                 case -1:
-                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), global::CITAD.Common.MessageBoxType.Error);
                     break;
                 case -2:
-                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), global::CITAD.Common.MessageBoxType.Error);
                     break;
                 case -3:
-                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), CITAD.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), global::CITAD.Common.MessageBoxType.Error);
                     break;
                 case -4:
-                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), global::CITAD.Common.MessageBoxType.Error);
                     break;
                 case -5:
-                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), global::CITAD.Common.MessageBoxType.Error);
                     break;
             }
 

@@ -9,7 +9,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
     using System.Threading;
     using System.Web.UI;
     using CITAD.Web;
-    using CITAD.PREFIX;
+    using BRIVANEX.PREFIX;
     using NHibernate;
 
     public partial class frmApprove_FR : Page
@@ -25,7 +25,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
         {
             get
             {
-                return CITAD.Data.NHibernateSessionManager.Instance.GetSession();
+                return global::CITAD.Data.NHibernateSessionManager.Instance.GetSession();
             }
         }
         #endregion
@@ -122,7 +122,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 {
                     btnApprove.Enabled = false;
                     MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"),
-                        CITAD.Common.MessageBoxType.Information);
+                        global::CITAD.Common.MessageBoxType.Info);
                     return;
                 }
 
@@ -200,7 +200,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 {
                     btnApprove.Enabled = false;
                     MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"),
-                        CITAD.Common.MessageBoxType.Information);
+                        global::CITAD.Common.MessageBoxType.Info);
                     txtTrxStatus.Text = clsCommon.fcnGetStatus_R_Trx(objTBLFUND_RETURN.ID, "TBLFUND_RETURN");
                     return;
                 }
@@ -229,7 +229,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                     btnApprove.Enabled = false;
                     txtTrxStatus.Text = clsCommon.fcnGetStatus_R_Trx(objTBLFUND_RETURN.ID, "TBLFUND_RETURN");
                     MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"),
-                        CITAD.Common.MessageBoxType.Information);
+                        global::CITAD.Common.MessageBoxType.Info);
                     return;
                 }
 
@@ -453,7 +453,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 {
                     txtTrxStatus.Text = clsCommon.fcnGetStatus_R_Trx(strMsgKey, "TBLFUND_RETURN");
                     MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"),
-                        CITAD.Common.MessageBoxType.Information);
+                        global::CITAD.Common.MessageBoxType.Info);
                     btnApprove.Enabled = false;
                     return;
                 }
@@ -513,7 +513,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             catch (Exception)
             {
                 MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"),
-                CITAD.Common.MessageBoxType.Information);
+                global::CITAD.Common.MessageBoxType.Info);
             }
         }
 
@@ -552,19 +552,19 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
                 case -1:
-                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType.Warning);
+                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), global::CITAD.Common.MessageBoxType.Warning);
                     break;
                 case -2:
-                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType.Warning);
+                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), global::CITAD.Common.MessageBoxType.Warning);
                     break;
                 case -3:
-                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), CITAD.Common.MessageBoxType.Warning);
+                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), global::CITAD.Common.MessageBoxType.Warning);
                     break;
                 case -4:
-                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType.Warning);
+                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), global::CITAD.Common.MessageBoxType.Warning);
                     break;
                 case -5:
-                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType.Warning);
+                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), global::CITAD.Common.MessageBoxType.Warning);
                     break;
             }
 

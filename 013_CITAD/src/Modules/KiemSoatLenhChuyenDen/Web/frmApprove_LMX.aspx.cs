@@ -15,7 +15,6 @@ using NHibernate.Criterion;
 using CITAD.Common;
 using CITAD.Data;
 using CITAD.Core.Domain;
-using CITAD.Core.DAL;
 
 using System.Xml.Serialization;
 using System.Xml.XPath;

@@ -204,7 +204,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             catch(Exception ex)
             {
                 clsCommon.fcnWriteLogFile("KiemSoatLenhChuyenDen.frmApprove_ORG.Page_Load", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.ERROR);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
             }
         }
           
@@ -347,7 +347,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             if (arrTrans.Count == 0)
             {
                 objCITADSession.Remove(i_strMSG_KEY);
-                MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.ERROR);
+                MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                 subUpdateUI(CitadDBAction.INPUT);
                 return;
             }
@@ -385,7 +385,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 }
                 else
                 {
-                    MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.ERROR);
+                    MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                 }
 
                 this.hidMsg_Key.Value = tbltrx.ID;
@@ -741,7 +741,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             }
             catch (Exception)
             {
-                this.MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.ERROR);
+                this.MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
             }
 
         }
@@ -807,19 +807,19 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             switch (((int)Session["ESIGN_IS_APPROVE"]))
             {
                 case -1:
-                    this.MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.WARNING);
+                    this.MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Warning);
                     break;
                 case -2:
-                    this.MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.WARNING);
+                    this.MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Warning);
                     break;
                 case -3:
-                    this.MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), MessageBoxType.WARNING);
+                    this.MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), MessageBoxType.Warning);
                     break;
                 case -4:
-                    this.MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.WARNING);
+                    this.MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Warning);
                     break;
                 case -5:
-                    this.MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.WARNING);
+                    this.MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Warning);
                     break;
             }
             if (((int)Session["ESIGN_IS_APPROVE"]) != 1)

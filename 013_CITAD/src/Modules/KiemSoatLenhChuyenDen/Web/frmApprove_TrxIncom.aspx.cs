@@ -107,7 +107,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             try
             {
                 clsDAL objDAL = new clsDAL();
-                string strSubString = objDAL.DataBaseType == eDataBaseType.ACCESS ? "SUBSTR" : "SUBSTRING";
+                string strSubString = objDAL.DataBaseType == eDataBaseType.ORACLE ? "SUBSTR" : "SUBSTRING";
 
                 String strTRX_TYPE_ACCESS = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)UserRight.ViewIncoming).Replace(",", "','");
                 string strTRX_TYPE_SQL_SELECT = " AND tbl.TRX_TYPE IN ('" + strTRX_TYPE_ACCESS + "') ";
@@ -316,7 +316,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
                 if (iRow == 0)
                 {
-                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Critical);
+                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Error);
                     return;
                 }
 
@@ -326,7 +326,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 }
                 else
                 {
-                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Information);
+                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                 }
             }
             catch (Exception ex)
@@ -605,7 +605,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("KiemSoatLenhChuyenDen.frmApprove_TrxIncom.Page_Load", ex.Message);
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Critical);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
             }
 
         }
@@ -684,7 +684,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                         }
                         else
                         {
-                            MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Critical);
+                            MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Error);
                         }
                         break;
                     case ("mnuQuery"):
@@ -983,19 +983,19 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
                 case (-1):
-                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Critical);
+                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Error);
                     break;
                 case (-2):
-                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Critical);
+                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Error);
                     break;
                 case (-3):
-                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), MessageBoxType.Critical);
+                    MessageBox1.Show("MSG277: " + clsCommon.fcnGetMessage("MSG277"), MessageBoxType.Error);
                     break;
                 case (-4):
-                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Critical);
+                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Error);
                     break;
                 case (-5):
-                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Critical);
+                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Error);
                     break;
             }
             //không được ký
@@ -1475,7 +1475,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
                 string strAPPR_NUM = clsCommon.fcnGetENVControl("APPR_NUM", "50");
                 clsDAL objDAL = new clsDAL();
-                string strSubString = objDAL.DataBaseType == eDataBaseType.ACCESS ? "SUBSTR" : "SUBSTRING";
+                string strSubString = objDAL.DataBaseType == eDataBaseType.ORACLE ? "SUBSTR" : "SUBSTRING";
 
 
                 string strOrderString = CITAD.Common.CitadSortGrid.OrderString(objDAL.DataBaseType, this.ViewState);
@@ -1497,12 +1497,12 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 SQLWhere = SQLWhere + " AND " + strSubString + "(tbl.TRX_STATUS, 6, 1)='0'";
 
 
-                if (objDAL.DataBaseType == eDataBaseType.ACCESS)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     SQLWhere = SQLWhere + " AND ROWNUM <= '" + strAPPR_NUM + "'";
                 }
 
-                if (objDAL.DataBaseType == eDataBaseType.SQLSERVER)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     SQLSelect = SQLSelect + "SELECT TOP " + strAPPR_NUM + " ";
                 }
@@ -1553,7 +1553,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                             break;
                     }
 
-                    if (objDAL.DataBaseType == eDataBaseType.SQLSERVER)
+                    if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                     {
                         strSQLQuery = strSQLQuery + "SELECT TOP " + strAPPR_NUM + " ";
                     }
@@ -1679,7 +1679,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
                 if (iRow == 0)
                 {
-                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Critical);
+                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Error);
                     return;
                 }
 
@@ -1689,7 +1689,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 }
                 else
                 {
-                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Information);
+                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                 }
             }
             catch (Exception ex)

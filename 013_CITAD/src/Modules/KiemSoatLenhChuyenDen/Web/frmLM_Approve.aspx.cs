@@ -1,4 +1,3 @@
-using CITAD.BAOCAO;
 using CITAD.Common;
 using CITAD.Core.Domain;
 using CITAD.Data;

@@ -508,7 +508,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                         }
                         else
                         {
-                            MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), CITAD.Common.MessageBoxType.Info);
                         }
                     }
                     else
@@ -884,7 +884,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                         Session["TypeQueryApprInc"] = 1;
                     }
 
-                    if (delc.DataBaseType == CITAD.Data.eDataBaseType.SQLSERVER)
+                    if (delc.DataBaseType == CITAD.Data.eDataBaseType.MSSQL)
                     {
                         strSQL += "SELECT TOP " + strAPPNUM + " ";
                     }
@@ -1012,7 +1012,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     }
                     else
                     {
-                        MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), CITAD.Common.MessageBoxType.Success);
+                        MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), CITAD.Common.MessageBoxType.Info);
                     }
                 }
             }

@@ -51,7 +51,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         private CITAD.Data.TBLPRE_AUTH_DEBITXModule mdlTBLPRE_AUTH_DEBITX = new CITAD.Data.TBLPRE_AUTH_DEBITXModule();
         private const string PHI_LEPHI_BO_NGANH = "02";
 
-        CITAD.Common.PersonAs pPersonAs = CITAD.Common.PersonAs.CHECKER_2;
+        CITAD.Common.PersonAs pPersonAs = CITAD.Common.PersonAs.App;
         /// <summary>
         /// Loại action có thể sảy ra trên giao dịch
         /// </summary>
@@ -940,7 +940,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                 if (!CitadRegex.IsInteger(tbltrx.AMOUNT))
                 {
                     string strMsg = tbltrx.SERIAL_NO + " (" + clsCommon.fcnGetMessage("MSG100") + ") " + tbltrx.AMOUNT;
-                    MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.Error);
                     iActionID = CitadDBAction.READONLY;
                 }
                 //Neu thong tin cau truc khong hop le
@@ -949,7 +949,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     if (string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                     {
                         string strMsg = "Giao dịch không đúng cấu trúc.";
-                        MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.ERROR);
+                        MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.Error);
                         iActionID = CitadDBAction.READONLY;
                     }
                     else
@@ -1066,7 +1066,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                             if (!string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                             {
                                 string strMsg = "Giao dịch không đúng cấu trúc.";
-                                MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.ERROR);
+                                MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.Error);
                                 iActionID = CitadDBAction.READONLY;
                             }
                             lblReference.Visible = true;
@@ -1082,7 +1082,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                         if (!string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                         {
                             string strMsg = "Giao dịch không đúng cấu trúc.";
-                            MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.ERROR);
+                            MessageBox1.Show(strMsg, CITAD.Common.MessageBoxType.Error);
                             iActionID = CitadDBAction.READONLY;
                         }
                         fdsKBNN.Visible = false;
@@ -1264,7 +1264,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                             subUpdateUI(CitadDBAction.INPUT);
                         }
                         this.txtRelation_No.Text = i_strRELATION_NO;
-                        MessageBox1.Show(clsCommon.fcnGetMessage("VMSG4"), CITAD.Common.MessageBoxType.ERROR);
+                        MessageBox1.Show(clsCommon.fcnGetMessage("VMSG4"), CITAD.Common.MessageBoxType.Error);
                     }
                 }
             }
@@ -1596,19 +1596,19 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
                 case -1:
-                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType.ERROR);                    
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG275"), CITAD.Common.MessageBoxType.Error);                    
                     break;
                 case -2:
-                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG276"), CITAD.Common.MessageBoxType.Error);
                     break;
                 case -3:
-                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG271"), CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG271"), CITAD.Common.MessageBoxType.Error);
                     break;
                 case -4:
-                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG272"), CITAD.Common.MessageBoxType.Error);
                     break;
                 case -5:
-                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType.ERROR);
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG273"), CITAD.Common.MessageBoxType.Error);
                     break;
             }
             if(((int)Session["ESIGN_IS_APPROVE"]) != 1)

@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Data.SqlClient;
 using AjaxControlToolkit;
@@ -168,7 +169,7 @@ namespace CITAD.Modules.KiemSoatLenhDangKyCanhBao.Web
                         MessageBox1.Show("MSG262: " + CITAD.Common.clsCommon.fcnGetMessage("MSG262"), CITAD.Common.MessageBoxType.Error);
                         return;
                     }
-                    strUser = ((CITAD.Core.Domain.USER_CERT)CITAD.Common.clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(), Application["gstrCI_ID"].ToString())).ID;
+                    strUser = ((CITAD.Core.Domain.TBLCERT_INFO)CITAD.Common.clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(), Application["gstrCI_ID"].ToString())).ID;
                 }
 
                 // Without e-sign, strUser and the signed content are both empty. The stored value
@@ -478,7 +479,7 @@ namespace CITAD.Modules.KiemSoatLenhDangKyCanhBao.Web
             clsDAL mydal = new clsDAL();
             DataSet myDataSet = new DataSet();
             string strSQL = "";
-            if (mydal.DataBaseType == eDataBaseType.Oracle)
+            if (mydal.DataBaseType == eDataBaseType.ORACLE)
             {
                 // In Oracle, rownum is applied before ORDER BY. The row returned is therefore not
                 // surely the latest SD_TIME; only the SQL Server TOP 1 query sorts first.

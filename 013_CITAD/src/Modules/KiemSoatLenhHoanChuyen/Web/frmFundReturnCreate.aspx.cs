@@ -39,11 +39,11 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
 
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
-                case -1: MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.OkOnly); break; //NSD ky so chua dang ky khuon mat
-                case -2: MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.OkOnly); break; //NSD ky so chua du
-                case -3: MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), MessageBoxType.OkOnly); break; //NSD chua dang ky ky so cho ngan hang / NSD chua the ky vao chung tu cua ngan hang
-                case -4: MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.OkOnly); break; //NSD chua dang ky ky so
-                case -5: MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.OkOnly); break; //NSD ky so het han su dung
+                case -1: MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Info); break; //NSD ky so chua dang ky khuon mat
+                case -2: MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Info); break; //NSD ky so chua du
+                case -3: MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), MessageBoxType.Info); break; //NSD chua dang ky ky so cho ngan hang / NSD chua the ky vao chung tu cua ngan hang
+                case -4: MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Info); break; //NSD chua dang ky ky so
+                case -5: MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Info); break; //NSD ky so het han su dung
             }
 
             if ((int)Session["ESIGN_IS_APPROVE"] != 1)//Neu khong du dieu kien ki so
@@ -734,7 +734,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                 {
                     if (strErrESN != "")
                     {
-                        MessageBox1.Show(strErrESN, MessageBoxType.OkOnly);
+                        MessageBox1.Show(strErrESN, MessageBoxType.Info);
                     }
                     return false;
                 }

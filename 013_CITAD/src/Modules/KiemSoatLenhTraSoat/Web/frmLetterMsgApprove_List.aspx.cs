@@ -15,9 +15,8 @@ using System.Data.OleDb;
 using CITAD.Common;
 using CITAD.Data;
 using CITAD.Core.Domain;
-using CITAD.Data.Common;
 using CITAD.Web;
-using CITAD.SignerControl;
+using CITAD.Modules.TaoLenhTraSoat;
 
 namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
 {
@@ -450,7 +449,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
             {
                 string strESIGN_APP_ID = "";
                 if (USE_ESIGN)
-                    strESIGN_APP_ID = ((USER_CERT)clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(),Application["gstrCI_ID"].ToString())).ID;
+                    strESIGN_APP_ID = ((TBLCERT_INFO)clsCommon.fcnGetUSER_CERT(Session["gstrLoginID"].ToString(),Application["gstrCI_ID"].ToString())).ID;
 
                 clsApproveTransaction objApproveTrans = new clsApproveTransaction();
                 string strMessage = "";

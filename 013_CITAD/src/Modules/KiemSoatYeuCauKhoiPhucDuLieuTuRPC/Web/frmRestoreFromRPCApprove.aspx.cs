@@ -224,7 +224,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
                 }
                 if (
                      (!clsCommon.fcnCheckMAC(objTBLRECOVERY.ID, objTBLRECOVERY.TRX_STATUS, (int)objTBLRECOVERY.PROCESS.Value, objTBLRECOVERY.MAC))
-                     || (!clsCommon.fcnIsReject((int)PersonAs.Checker, objTBLRECOVERY.TRX_STATUS))
+                     || (!clsCommon.fcnIsReject((int)PersonAs.Conf, objTBLRECOVERY.TRX_STATUS))
                  )
                 {
                     MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error); ;
@@ -617,7 +617,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
         }
 
         TBLRECOVERYModule mdlTBLRECOVERY = new TBLRECOVERYModule();
-        PersonAs pPersonAs = PersonAs.Checker;
+        PersonAs pPersonAs = PersonAs.Conf;
         #endregion Private Function
 
     }

@@ -8,7 +8,6 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
     using System.Data;
     using System.Collections;
     using CITAD.Web;
-    using CITAD.Core.BussinessLogic;
     using CITAD.Core.Domain;
     using CITAD.Data;
     using System.Globalization;
@@ -17,7 +16,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
     public partial class frmRestoreFromRPCApprove_List : System.Web.UI.Page
     {
         private TBLRECOVERYModule mdlTBLRECOVERY = new TBLRECOVERYModule();
-        private PersonAs pPersonAs = PersonAs.ORIGINATOR;
+        private PersonAs pPersonAs = PersonAs.Orign;
         private enum DBAction
         {
             INPUT,
@@ -110,7 +109,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
                 }
                 sqlStmt += " ORDER BY CREATE_TIME ASC";
                 clsDAL conn = new clsDAL();
-                if (conn.DataBaseType == eDataBaseType.DB2)
+                if (conn.DataBaseType == eDataBaseType.ORACLE)
                 {
                     sqlStmt = sqlStmt.Replace("SUBSTRING", "SUBSTR");
                 }
@@ -194,7 +193,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
             }
             catch (Exception)
             {
-                this.MessageBox1.Show("Vmsg20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ValidationError);
+                this.MessageBox1.Show("Vmsg20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                 return false;
             }
             return true;
@@ -298,7 +297,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
                             else
                             {
                                 subQuery(0);
-                                MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Success);
+                                MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                             }
                         }
                         break;
@@ -319,7 +318,7 @@ namespace CITAD.Modules.KiemSoatYeuCauKhoiPhucDuLieuTuRPC.Web
                         }
                         else
                         {
-                            this.MessageBox1.Show("IGB00R30: " + clsCommon.fcnGetMessage("IGB00R30"), MessageBoxType.ValidationError);
+                            this.MessageBox1.Show("IGB00R30: " + clsCommon.fcnGetMessage("IGB00R30"), MessageBoxType.Error);
                         }
                         break;
                     }

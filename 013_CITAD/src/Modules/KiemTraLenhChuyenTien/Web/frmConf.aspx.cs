@@ -13,7 +13,6 @@ using CITAD.Data;
 using CITAD.Web;
 using NHibernate;
 using CITAD.Core.Domain;
-using CITAD.BAOCAO;
 using System.Threading;
 using System.Globalization;
 using System.Text.RegularExpressions;
@@ -434,7 +433,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                                 }
                                 else
                                 {
-                                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Information);
+                                    MessageBox1.Show("MORG41: " + clsCommon.fcnGetMessage("MORG41"), MessageBoxType.Info);
                                 }
                             }
                             else

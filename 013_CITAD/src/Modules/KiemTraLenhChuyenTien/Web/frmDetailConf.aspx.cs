@@ -25,7 +25,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
         private TBLCI_LISTModule mdlTBLCI_LIST = new TBLCI_LISTModule();
         private CITADSession objCITADSession;
 
-        private PersonAs pPersonAs = PersonAs.INPUTER;
+        private PersonAs pPersonAs = PersonAs.Conf;
 
         private const string C_arrID = "arrID_KIEMTRALENHCHUYENTIEN";
 
@@ -76,7 +76,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                 string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','");
                 string NAME = Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E";
                 string strSQL = "";
-                if (objdal.DataBaseType == eDataBaseType.MS_SQL)
+                if (objdal.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSQL = " SELECT TRX_TYPE, SERV_CODE + ' - ' + " + NAME + " AS SERV_CODE_NAME ";
                 }
@@ -1261,7 +1261,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                 var strSQL = "";
 
                 //Database type
-                if (objdal.DataBaseType == eDataBaseType.MS_SQL)
+                if (objdal.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSQL = $" SELECT CODE, CODE + ' - ' + {NAME} AS TAX_CODE_NAME ";
                 }

@@ -178,7 +178,7 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
 
             }
             strQueryFrom = strQueryFrom + strQueryWhere;
-            if (clsDAL.DataBaseType == eDataBaseType.Oracle)
+            if (clsDAL.DataBaseType == eDataBaseType.ORACLE)
             {
                 strQueryFrom = strQueryFrom.Replace("N'%", "'%");
             }

@@ -474,7 +474,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                         obj.Save(oTBLProgress);
                         obj.Commit();
-                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                     }
                     else if (txtDR_In_HF.Text.Trim() == string.Empty || txtDR_Out_HF.Text.Trim() == string.Empty || txtCr_In_HF.Text.Trim() == string.Empty || txtCR_Out_HF.Text.Trim() == string.Empty || (txtCr_In_HF.Text.Trim()== "" || txtCR_Out_HF.Text.Trim()== "" || txtDR_In_HF.Text.Trim()== "" || txtDR_Out_HF.Text.Trim()== ""))
                     {
@@ -490,7 +490,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                         obj.Save(oTBLProgress);
                         obj.Commit();
-                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
 
                     }
 
@@ -508,7 +508,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                         obj.Save(oTBLProgress);
                         obj.Commit();
-                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                     }
                     else if (txtDR_In_LF.Text.Trim() == string.Empty || txtDR_Out_LF.Text.Trim() == string.Empty || txtCr_In_LF.Text.Trim() == string.Empty || txtCR_Out_LF.Text.Trim() == string.Empty || (txtCr_In_LF.Text.Trim()== "" || txtCR_Out_LF.Text.Trim()== "" || txtDR_In_LF.Text.Trim()== "" || txtDR_Out_LF.Text.Trim()== ""))
                     {
@@ -524,7 +524,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                         obj.Save(oTBLProgress);
                         obj.Commit();
-                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                        MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
 
                     }
                 }
@@ -570,7 +570,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                             oTBLProgress.CR_OUT = txtCR_Out_HF.Text;
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                         }
                         else if (txtDR_In_HF.Text.Trim() == string.Empty || txtDR_Out_HF.Text.Trim() == string.Empty || txtCr_In_HF.Text.Trim() == string.Empty || txtCR_Out_HF.Text.Trim() == string.Empty || (txtCr_In_HF.Text.Trim()== "" || txtCR_Out_HF.Text.Trim()== "" || txtDR_In_HF.Text.Trim()== "" || txtDR_Out_HF.Text.Trim()== ""))
                         {
@@ -584,7 +584,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                             oTBLProgress.CR_OUT = "0";
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                         }
                         if (txtDR_In_LF.Text.Trim() != string.Empty || txtDR_Out_LF.Text.Trim() != string.Empty || txtCr_In_LF.Text.Trim() != string.Empty || txtCR_Out_LF.Text.Trim() != string.Empty || (txtCr_In_LF.Text.Trim()!= "" || txtCR_Out_LF.Text.Trim()!= "" || txtDR_In_LF.Text.Trim()!= "" || txtDR_Out_LF.Text.Trim()!= ""))
                         {
@@ -600,7 +600,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
 
                         }
                         else if (txtDR_In_LF.Text.Trim() == string.Empty || txtDR_Out_LF.Text.Trim() == string.Empty || txtCr_In_LF.Text.Trim() == string.Empty || txtCR_Out_LF.Text.Trim() == string.Empty || (txtCr_In_LF.Text.Trim()== "" || txtCR_Out_LF.Text.Trim()== "" || txtDR_In_LF.Text.Trim()== "" || txtDR_Out_LF.Text.Trim()== ""))
@@ -618,7 +618,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                             obj.Save(oTBLProgress);
                             obj.Commit();
 
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                         }
                     }
                     else if (rdbDay.Checked == true)
@@ -645,7 +645,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                             oTBLProgress.CR_OUT = txtCR_Out_HF.Text;
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"), CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"), CITAD.Common.MessageBoxType.Info);
                         }
                         else if (txtDR_In_HF.Text.Trim() == string.Empty || txtDR_Out_HF.Text.Trim() == string.Empty || txtCr_In_HF.Text.Trim() == string.Empty || txtCR_Out_HF.Text.Trim() == string.Empty || (txtCr_In_HF.Text.Trim()== "" || txtCR_Out_HF.Text.Trim()== "" || txtDR_In_HF.Text.Trim()== "" || txtDR_Out_HF.Text.Trim()== ""))
                         {
@@ -659,7 +659,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                             oTBLProgress.CR_OUT = "0";
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"), CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"), CITAD.Common.MessageBoxType.Info);
                         }
 
                         if (txtDR_In_LF.Text.Trim() != string.Empty || txtDR_Out_LF.Text.Trim() != string.Empty || txtCr_In_LF.Text.Trim() != string.Empty || txtCR_Out_LF.Text.Trim() != string.Empty || (txtCr_In_LF.Text.Trim()!= "" || txtCR_Out_LF.Text.Trim()!= "" || txtDR_In_LF.Text.Trim()!= "" || txtDR_Out_LF.Text.Trim()!= ""))
@@ -676,7 +676,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
                         }
                         else if (txtDR_In_LF.Text.Trim() == string.Empty || txtDR_Out_LF.Text.Trim() == string.Empty || txtCr_In_LF.Text.Trim() == string.Empty || txtCR_Out_LF.Text.Trim() == string.Empty || (txtCr_In_LF.Text.Trim()== "" || txtCR_Out_LF.Text.Trim()== "" || txtDR_In_LF.Text.Trim()== "" || txtDR_Out_LF.Text.Trim()== ""))
                         {
@@ -692,7 +692,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
                             obj.Save(oTBLProgress);
                             obj.Commit();
-                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                            MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
 
                         }
 
@@ -966,7 +966,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                 // The amount is cast to DECIMAL(22) before summing on non-Oracle databases; on
                 // Oracle AMOUNT is summed as it stands.
                 string strAmount = "SUM(CAST(AMOUNT AS DECIMAL(22)))";
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     strAmount = "SUM(AMOUNT)";
                 }
@@ -1091,7 +1091,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                 }
                 // This message is reached only after both services are written without an
                 // exception, even when the range produced no rows.
-                MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Success);
+                MessageBox1.Show("MORG144: " + clsCommon.fcnGetMessage("MORG144"),CITAD.Common.MessageBoxType.Info);
             }
             catch (Exception ex)
             {

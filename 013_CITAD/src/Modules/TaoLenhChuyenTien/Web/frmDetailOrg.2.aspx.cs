@@ -12,8 +12,6 @@ using System.Collections.Generic;
 using CITAD.Core.Domain;
 using CITAD.Data;
 using CITAD.Controls;
-using CITAD.Security.Common;
-using CITAD.Security;
 using CITAD.MaHoa;
 
 namespace CITAD.Modules.TaoLenhChuyenTien.Web
@@ -21,137 +19,6 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 	public partial class frmDetailOrg : System.Web.UI.Page
 	{
 		#region - Khai báo -
-
-		private const string C_RelationNo = "RELATION_NO_TAOLENHCHUYENTIEN";
-
-		protected CheckBox chkInterbankMarket;
-
-		protected CheckBox chkKBNN;
-        protected CheckBox chkTPCP;
-
-		protected TextBox txtRelation_No;
-
-		protected DropDownList cboServ_Code;
-
-		protected TextBox txtRCI_Code;
-
-		protected TextBox txtAmount;
-
-		protected TextBox txtCurrency;
-
-		protected TextBox txtSD_Name;
-
-		protected TextBox txtSD_ADDR;
-
-		protected TextBox txtSD_ACCNT;
-
-		protected TextBox txtSD_Code;
-
-		protected TextBox txtO_Indirect_Code;
-
-        protected TextBox txtGovBonds_Code;
-
-		protected TextBox txtRV_Name;
-
-		protected TextBox txtRV_ADDR;
-
-		protected TextBox txtRV_ACCNT;
-
-		protected TextBox txtRV_Code;
-
-		protected TextBox txtR_Indirect_Code;
-
-		protected TextBox txtTax_Code;
-
-		protected TextBox txtReference;
-
-		protected TextBox txtContent;
-
-        protected TextBox dtpTRX_Date;
-
-        protected TextBox txtTrxType;
-
-        protected TextBox txtLaiSuat;
-
-        protected TextBox txtKyHan;
-
-        protected TextBox txtCurrency2;
-
-        protected TextBox txtValuablePapers;
-
-        protected DropDownList cboLTH;
-
-		protected TextBox txtOPRT1;
-
-		protected TextBox txtOPRT2;
-
-		protected DropDownList cboFee_Flag;
-
-		protected TextBox txtFeeCICode;
-
-		protected TextBox txtRV_Indentify;
-
-		protected TextBox txtSD_Indentify;
-
-		protected HiddenField hidO_CI_ID;
-
-		protected HiddenField hidR_CI_ID;
-
-		protected HiddenField hidO_Indirect_ID;
-
-		protected HiddenField hidR_Indirect_ID;
-
-		protected HiddenField hidFeeCI_ID;
-
-		protected MessageBox MessageBox1;
-
-		protected HiddenField F_cboServ_Code;
-
-		protected HiddenField F_txtRCI_Code;
-
-		protected HiddenField F_txtAmount;
-
-		protected HiddenField F_txtSD_Name;
-
-		protected HiddenField F_txtSD_ADDR;
-
-		protected HiddenField F_txtSD_ACCNT;
-
-		protected HiddenField F_txtO_Indirect_Code;
-
-		protected HiddenField F_txtSD_Indentify;
-
-		protected HiddenField F_txtSD_Code;
-
-		protected HiddenField F_txtRV_Name;
-
-		protected HiddenField F_txtRV_ADDR;
-
-		protected HiddenField F_txtRV_ACCNT;
-
-		protected HiddenField F_txtR_Indirect_Code;
-
-		protected HiddenField F_txtRV_Indentify;
-
-		protected HiddenField F_txtRV_Code;
-
-		protected HiddenField F_txtTax_Code;
-
-		protected HiddenField F_txtReference;
-
-		protected HiddenField F_txtContent;
-
-		protected HiddenField F_txtOPRT1;
-
-		protected HiddenField F_txtOPRT2;
-
-		protected HiddenField F_cboFee_Flag;
-
-		protected HiddenField F_txtFeeCICode;
-
-		private PersonAs pPersonAs;
-
-		private CITADSession objCITADSession;
 
 		#endregion
 
@@ -167,7 +34,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 				var strNAME = Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E";
 				var strSQL = "";
 				// SQL Server concatenates with "+", other databases with "||".
-				if(objDAL.DataBaseType == eDataBaseType.SQLDataBase)
+				if(objDAL.DataBaseType == eDataBaseType.MSSQL)
 					strSQL = " SELECT TRX_TYPE, SERV_CODE + ' - ' + " + strNAME + " AS SERV_CODE_NAME ";
 				else
 					strSQL = " SELECT TRX_TYPE, SERV_CODE || ' - ' || " + strNAME + " AS SERV_CODE_NAME ";
@@ -288,7 +155,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 var objDAL = new clsDAL();
                 var strNAME = Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E";
                 var strSQL = "";
-                if (objDAL.DataBaseType == eDataBaseType.SQLDataBase)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                     strSQL = " SELECT CODE, CODE + ' - ' + " + strNAME + " AS TAX_CODE_NAME ";
                 else
                     strSQL = " SELECT CODE, CODE || ' - ' || " + strNAME + " AS TAX_CODE_NAME ";
@@ -368,12 +235,12 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
 					switch(pPersonAs)
 					{
-						case PersonAs.MAKER:
+						case PersonAs.Orign:
 							objTBLMSG_IN.TRX_STATUS = "100000000000000";
 							objTBLMSG_IN.ORIG_ID = (String)Session["gstrLoginID"];
 							objTBLMSG_IN.PROCESS = (Int16?)PROCESS.NOT_YET_APPROVE;
 							break;
-						case PersonAs.CHECKER:
+						case PersonAs.Conf:
 							objTBLMSG_IN.TRX_STATUS = "110000000000000";
 							objTBLMSG_IN.CONFIRM_ID = (String)Session["gstrLoginID"];
 							objTBLMSG_IN.PROCESS = (Int16?)PROCESS.NOT_YET_SEND;
@@ -542,12 +409,12 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
 					switch(pPersonAs)
 					{
-						case PersonAs.MAKER:
+						case PersonAs.Orign:
 							objTBLMSG_IN.TRX_STATUS = "100000000000000";
 							objTBLMSG_IN.ORIG_ID = (String)Session["gstrLoginID"];
 							objTBLMSG_IN.PROCESS = (Int16?)PROCESS.NOT_YET_APPROVE;
 							break;
-						case PersonAs.CHECKER:
+						case PersonAs.Conf:
 							objTBLMSG_IN.TRX_STATUS = "110000000000000";
 							objTBLMSG_IN.CONFIRM_ID = (String)Session["gstrLoginID"];
 							objTBLMSG_IN.PROCESS = (Int16?)PROCESS.NOT_YET_SEND;

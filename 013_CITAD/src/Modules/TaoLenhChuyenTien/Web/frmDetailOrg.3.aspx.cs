@@ -58,10 +58,10 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     string myORIG_ID = "";
                     switch (pPersonAs)
                     {
-                        case CITAD.Common.PersonAs.Confirm:
+                        case CITAD.Common.PersonAs.Conf:
                             myORIG_ID = objTransMsgInfo.CONFIRM_ID + "";
                             break;
-                        case CITAD.Common.PersonAs.Original:
+                        case CITAD.Common.PersonAs.Orign:
                             myORIG_ID = objTransMsgInfo.ORIG_ID + "";
                             break;
                     }
@@ -71,7 +71,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     }
                     else
                     {
-                        if (pPersonAs == CITAD.Common.PersonAs.Confirm)
+                        if (pPersonAs == CITAD.Common.PersonAs.Conf)
                         {
                             if (objTransMsgInfo.PROCESS.Value == 1 || objTransMsgInfo.PROCESS.Value == 6)
                             {
@@ -208,12 +208,12 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
                         switch (pPersonAs)
                         {
-                            case CITAD.Common.PersonAs.Original:
+                            case CITAD.Common.PersonAs.Orign:
                                 objTransMsgInfo.TRX_STATUS = "1" + string.Empty.PadRight(14, '0');
                                 objTransMsgInfo.ORIG_ID = (string)Session["gstrLoginID"];
                                 objTransMsgInfo.PROCESS = 2;
                                 break;
-                            case CITAD.Common.PersonAs.Confirm:
+                            case CITAD.Common.PersonAs.Conf:
                                 objTransMsgInfo.TRX_STATUS = "11" + string.Empty.PadRight(13, '0');
                                 objTransMsgInfo.CONFIRM_ID = (string)Session["gstrLoginID"];
                                 objTransMsgInfo.PROCESS = 3;
@@ -279,10 +279,10 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     string myORIG_ID = "";
                     switch (pPersonAs)
                     {
-                        case CITAD.Common.PersonAs.Confirm:
+                        case CITAD.Common.PersonAs.Conf:
                             myORIG_ID = objTransMsgInfo.CONFIRM_ID + "";
                             break;
-                        case CITAD.Common.PersonAs.Original:
+                        case CITAD.Common.PersonAs.Orign:
                             myORIG_ID = objTransMsgInfo.ORIG_ID + "";
                             break;
                     }
@@ -292,7 +292,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     }
                     else
                     {
-                        if (pPersonAs == CITAD.Common.PersonAs.Confirm)
+                        if (pPersonAs == CITAD.Common.PersonAs.Conf)
                         {
                             if (objTransMsgInfo.PROCESS.Value == 1 || objTransMsgInfo.PROCESS.Value == 6)
                             {

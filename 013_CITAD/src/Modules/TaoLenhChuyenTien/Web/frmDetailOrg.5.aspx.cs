@@ -12,7 +12,6 @@ using System.Web.UI.WebControls;
 
 using CITAD.Common;
 using CITAD.Data;
-using CITAD.BAOCAO;
 using CITAD.Core.Domain;
 
 using System.Text.RegularExpressions;

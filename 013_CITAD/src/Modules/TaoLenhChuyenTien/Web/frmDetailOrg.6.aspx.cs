@@ -496,7 +496,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
                 // Kiểm tra bước đối chiếu
                 if (clsCommon.fcnGetSTEP(Application["gstrCI_Date"].ToString()).Equals("2"))
-                    pPersonAs = PersonAs.RECV_RECORD;
+                    pPersonAs = PersonAs.Admin;
                 if (!this.Page.IsPostBack)
                 {
                     hidCIDate.Value = Application["gstrCI_Date"].ToString();

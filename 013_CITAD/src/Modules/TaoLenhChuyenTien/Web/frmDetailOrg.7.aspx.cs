@@ -16,12 +16,11 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
     using AjaxControlToolkit;
     using NHibernate;
     using NHibernate.Cfg;
-    using CITAD.BAOCAO;
     using CITAD.Common;
     using CITAD.Controls;
     using CITAD.Core.Domain;
     using CITAD.Data;
-    using CITAD.PREFIX;
+    using BRIVANEX.PREFIX;
     using System.Collections.Generic;
     using System.Data;
 

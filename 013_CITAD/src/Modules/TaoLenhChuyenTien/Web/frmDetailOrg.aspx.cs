@@ -11,8 +11,7 @@ using System.Collections.Generic;
 using CITAD.Common;
 using CITAD.Core;
 using CITAD.Data;
-using CITAD.PREFIX;
-using CITAD.BAOCAO;
+using BRIVANEX.PREFIX;
 using CITAD.MaHoa;
 
 namespace CITAD.Modules.TaoLenhChuyenTien.Web
@@ -526,7 +525,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 // SQL Server joins strings with +, while the other supported databases use ||.
                 // Both branches must give the column the alias SERV_CODE_NAME, because
                 // DataTextField binds to that name.
-                if (objDAL.DataBaseType == eDataBaseType.Ms_SQLServer)
+                if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                     strSQL = " SELECT TRX_TYPE, SERV_CODE + ' - ' + " + strNameField + " AS SERV_CODE_NAME ";
                 else
                     strSQL = " SELECT TRX_TYPE, SERV_CODE || ' - ' || " + strNameField + " AS SERV_CODE_NAME ";

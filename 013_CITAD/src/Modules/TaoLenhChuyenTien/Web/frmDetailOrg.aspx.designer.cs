@@ -18,7 +18,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                 if (!fcnIsSERVICE_CODE(tbltrx.TRX_TYPE))
                 {
                     objCITADSession.Remove(tbltrx.ID);
-                    MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100") + tbltrx.RELATION_NO, MessageBoxType.ERROR);
+                    MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100") + tbltrx.RELATION_NO, MessageBoxType.Error);
                     return;
                 }
                 objCITADSession.Add(tbltrx.ID);
@@ -31,10 +31,10 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                         string _pPerson = "";
                         switch (pPersonAs)
                         {
-                            case PersonAs.MOD:
+                            case PersonAs.Conf:
                                 _pPerson = tbltrx.CONFIRM_ID + "";
                                 break;
-                            case PersonAs.INP:
+                            case PersonAs.Orign:
                                 _pPerson = tbltrx.ORIG_ID + "";
                                 break;
                         }
@@ -57,17 +57,17 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                 }
                 else if (clsCommon.fcnCheckMAC(tbltrx) == false)
                 {
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.ERROR);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                 }
                 else if (clsCommon.fcnIsEdit((int)pPersonAs, tbltrx.TRX_STATUS))
                 {
                     string _pPerson = "";
                     switch (pPersonAs)
                     {
-                        case PersonAs.MOD:
+                        case PersonAs.Conf:
                             _pPerson = tbltrx.CONFIRM_ID + "";
                             break;
-                        case PersonAs.INP:
+                        case PersonAs.Orign:
                             _pPerson = tbltrx.ORIG_ID + "";
                             break;
                     }
@@ -338,7 +338,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                 if (!CitadRegex.IsInteger(tbltrx.AMOUNT))
                 {
                     string strMesage = tbltrx.SERIAL_NO + " (" + clsCommon.fcnGetMessage("MSG100") + ") " + tbltrx.AMOUNT;
-                    MessageBox1.Show(strMesage, MessageBoxType.ERROR);
+                    MessageBox1.Show(strMesage, MessageBoxType.Error);
                     enumNextAction = CitadDBAction.READONLY;
                 }
 
@@ -359,7 +359,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                     if (string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                     {
                         string strMessage = "Giao dịch không đúng cấu trúc.";
-                        MessageBox1.Show(strMessage, MessageBoxType.ERROR);
+                        MessageBox1.Show(strMessage, MessageBoxType.Error);
                         enumNextAction = CitadDBAction.READONLY;
                     }
                     else
@@ -466,7 +466,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                         if (!string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                         {
                             string strMessage = "Giao dịch không đúng cấu trúc.";
-                            MessageBox1.Show(strMessage, MessageBoxType.ERROR);
+                            MessageBox1.Show(strMessage, MessageBoxType.Error);
                             enumNextAction = CitadDBAction.READONLY;
                         }
                         lblReference.Visible = true;
@@ -484,7 +484,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                     if (!string.IsNullOrEmpty(tbltrx.CONTENT_EX))
                     {
                         string strMessage = "Giao dịch không đúng cấu trúc.";
-                        MessageBox1.Show(strMessage, MessageBoxType.ERROR);
+                        MessageBox1.Show(strMessage, MessageBoxType.Error);
                         enumNextAction = CitadDBAction.READONLY;
                     }
                     lblReference.Visible = true;

@@ -420,7 +420,7 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                         btnDelete.Enabled = false;
                         btnSave.Enabled = false;
                         if (strErrMsg != "")
-                            MessageBox1.Show(strErrMsg, MessageBoxType.Information);
+                            MessageBox1.Show(strErrMsg, MessageBoxType.Info);
                         return;
                     }
 
@@ -503,7 +503,7 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
             CITAD.Data.clsDAL dal = new CITAD.Data.clsDAL();
             DataSet dtResult = new DataSet();
             string strSql = "";
-            if (dal.DataBaseType == CITAD.Data.eDataBaseType.DataBase_Oracle)
+            if (dal.DataBaseType == CITAD.Data.eDataBaseType.ORACLE)
             {
                 // In Oracle, rownum is applied before ORDER BY, so this returns one arbitrary
                 // matching row rather than the latest by SD_TIME.
@@ -585,7 +585,7 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                         CITAD.Common.clsCommon.fcnAudit(sMSG_Key, Int64.Parse(pstrCI_ID), pstrLogin_ID, iFuncID, sTime, sTRX_STATUS, sMAC, sMessage, sMSG_REASON, sResponse_Code, lProcess, sSerial_no, sTRX_DATE, sTrx_type);
                         mdlWarning.Commit();
                         // Neu save ok thi hien thi muc moi nhat, nhu vay nguoi dung khong the chuyen sang muc cu hon
-                        MessageBox1.Show("MORG126: " + CITAD.Common.clsCommon.fcnGetMessage("MORG126"), MessageBoxType.Success);
+                        MessageBox1.Show("MORG126: " + CITAD.Common.clsCommon.fcnGetMessage("MORG126"), MessageBoxType.Info);
                         List<TBLREG_WARNING_BALANCE> lstWarning = GetListOfRegWarning();
 
                         // The newest registration is taken as the last list entry, assuming the
@@ -632,7 +632,7 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                         btnDelete.Enabled = false;
                         btnSave.Enabled = false;
                         if (strErrMsg != "")
-                            MessageBox1.Show(strErrMsg, MessageBoxType.Information);
+                            MessageBox1.Show(strErrMsg, MessageBoxType.Info);
                         return;
                     }
                     theRegWarningForUpdate.WARN_AMT_1 = txtWarn_AMT_1.Text.Replace(".", "").Replace(",", "");

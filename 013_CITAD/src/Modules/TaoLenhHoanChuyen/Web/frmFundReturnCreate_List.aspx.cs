@@ -115,11 +115,11 @@ namespace CITAD.Modules.TaoLenhHoanChuyen.Web
                 clsDAL objclsDAL = new clsDAL();
                 DataSet dtsTable = new DataSet();
                 string l_strSubString = "SUBSTR";
-                if (objclsDAL.DataBaseType == eDataBaseType.SQLServer)
+                if (objclsDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     l_strSubString = "SUBSTRING";
                 }
-                else if (objclsDAL.DataBaseType == eDataBaseType.Oracle)
+                else if (objclsDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     l_strSubString = "SUBSTR";
                 }

@@ -11,7 +11,6 @@ using CITAD.Data;
 using CITAD.Core.Domain;
 using CITAD.Web;
 using NHibernate;
-using CITAD.BAOCAO;
 
 namespace CITAD.Modules.TaoLenhTraSoat.Web
 {

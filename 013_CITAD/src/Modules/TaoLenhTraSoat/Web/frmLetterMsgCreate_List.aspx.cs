@@ -9,7 +9,6 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using CITAD.Data;
-using NHibernate.Expression;
 using System.Globalization;
 using CITAD.Common;
 
@@ -131,7 +130,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                 DateTime tmpDate;
                 if (dtpTRX_Date.Text.Trim() != "" && DateTime.TryParseExact(dtpTRX_Date.Text.Trim(), "dd/MM/yyyy", null, DateTimeStyles.None, out tmpDate) == false)
                 {
-                    MessageBox1.Show("VMSG20: " + Common.clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Information);
+                    MessageBox1.Show("VMSG20: " + Common.clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Info);
                     return;
                 }
 
@@ -258,7 +257,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
             }
             if (intSelectedCount == 0)
             {
-                MessageBox1.Show("IGB00R4: " + Common.clsCommon.fcnGetMessage("IGB00R4"), MessageBoxType.Information);
+                MessageBox1.Show("IGB00R4: " + Common.clsCommon.fcnGetMessage("IGB00R4"), MessageBoxType.Info);
                 return;
             }
             Response.Redirect("~/Modules/TaoLenhTraSoat/frmLetterMsgCreate.aspx", false);
@@ -391,7 +390,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
             catch (Exception ex)
             {
                 Common.clsCommon.fcnWriteLogFile("TaoLenhTraSoat.frmLetterMsgCreate_List.grvListTrx_SelectedIndexChanged", ex.Message);
-                MessageBox1.Show("MSG001: " + Common.clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Information);
+                MessageBox1.Show("MSG001: " + Common.clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
             }
         }
         protected void Menu1_MenuItemClick(object sender, MenuEventArgs e)

@@ -71,7 +71,7 @@ namespace CITAD.Modules.TaoTraLoiLenhChuyenNoDenKhongXacNhan.Web
             try
             {
                 clsDAL objCls = new clsDAL();
-                string l_srtSubStr = objCls.DataBaseType == eDataBaseType.Oracle ? "SUBSTR" : "SUBSTRING";
+                string l_srtSubStr = objCls.DataBaseType == eDataBaseType.ORACLE ? "SUBSTR" : "SUBSTRING";
 
                 l_strSQL += " SELECT X.MSG_KEY AS AUTH_KEY, O.MSG_KEY, O.RELATION_NO, O.SERIAL_NO, O.AMOUNT, O.PROCESS, ";
                 l_strSQL += "   tblserv.NAME_E, tblserv.NAME_V, tblci.CI_CODE ";

@@ -752,7 +752,7 @@ namespace CITAD.Modules.TaoTraLoiLenhChuyenNoDenKhongXacNhan.Web
                 {
                     if (txtREJECT_REASON.Text.Trim().Length == 0)
                     {
-                        MessageBox1.Show("MSG503: " + clsCommon.fcnGetMessage("MSG503"), MessageBoxType.ErrorOkOnly);
+                        MessageBox1.Show("MSG503: " + clsCommon.fcnGetMessage("MSG503"), MessageBoxType.Error);
                         ScriptManager1.SetFocus(txtREJECT_REASON);
                         return;
                     }

@@ -285,7 +285,7 @@ namespace CITAD.Modules.TaoTraLoiTraSoatDen.Web
                 // WHERE clause and into the status filters below.
                 switch (m_objDAL.DataBaseType)
                 {
-                    case eDataBaseType.SQL:
+                    case eDataBaseType.MSSQL:
                         m_strFCN_SUB = "SUBSTRING";
                         break;
                     case eDataBaseType.ORACLE:

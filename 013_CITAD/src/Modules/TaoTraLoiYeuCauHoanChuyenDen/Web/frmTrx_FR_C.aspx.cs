@@ -93,7 +93,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                 DateTime dtTest;
                 if (!string.IsNullOrEmpty(txtTRX_Date.Text.Trim()) && !DateTime.TryParseExact(txtTRX_Date.Text.Trim(), "dd/MM/yyyy", null, DateTimeStyles.None, out dtTest))
                 {
-                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Alert);
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Warning);
                     return;
                 }
                 string strSql = "";
@@ -105,7 +105,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                 CITAD.Data.clsDAL _Dal = new CITAD.Data.clsDAL();
                 DataSet ds = new DataSet();
                 string strSubException = "SUBSTR";
-                if (_Dal.DataBaseType == eDataBaseType.SQLSERVER)
+                if (_Dal.DataBaseType == eDataBaseType.MSSQL)
                 {
                     strSubException = "SUBSTRING";
                 }
@@ -274,7 +274,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
             }
             else
             {
-                this.MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                this.MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
             }
         }
         #region "Event"

@@ -3,7 +3,6 @@
 using System;
 using System.Data;
 using System.Web.UI.WebControls;
-using CITAD.BAOCAO;
 using CITAD.Common;
 using CITAD.Controls;
 using CITAD.Data;
@@ -28,7 +27,7 @@ namespace CITAD.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
 
         private readonly TBLRECOVERYModule mdlTBLRECOVERY = new TBLRECOVERYModule();
         private int m_intGridIndex;
-        private readonly PersonAs pPersonAs = PersonAs.ORIG;
+        private readonly PersonAs pPersonAs = PersonAs.Orign;
 
         #endregion
 

@@ -9,7 +9,6 @@ using System.Web.UI.HtmlControls;
 using CITAD.Data;
  
 using CITAD.Common;
-using CITAD.BAOCAO;
 using CrystalDecisions.Shared;
  
 
@@ -95,13 +94,13 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                     if (txtDateFrom.Text.Trim() != "" && !DateTime.TryParseExact(txtDateFrom.Text.Trim(), "dd/MM/yyyy",
                            null, System.Globalization.DateTimeStyles.None, out dtFr))
                     {
-                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                         return;
                     }
                     if (txtDateTo.Text.Trim() != "" && !DateTime.TryParseExact(txtDateTo.Text.Trim(), "dd/MM/yyyy",
                             null, System.Globalization.DateTimeStyles.None, out dtFr))
                     {
-                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                         return;
                     }
                     if (fcnCheckDate(this.txtDateFrom.Text, this.txtDateTo.Text))
@@ -116,13 +115,13 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                     if (txtDateFrom.Text.Trim() != "" && !DateTime.TryParseExact(txtDateFrom.Text.Trim(), "dd/MM/yyyy",
                            null, System.Globalization.DateTimeStyles.None, out dtFrom))
                     {
-                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                         return;
                     }
                     if (txtDateTo.Text.Trim() != "" && !DateTime.TryParseExact(txtDateTo.Text.Trim(), "dd/MM/yyyy",
                             null, System.Globalization.DateTimeStyles.None, out dtFrom))
                     {
-                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                        MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                         return;
                     }
                     if (fcnCheckDate(this.txtDateFrom.Text, this.txtDateTo.Text))
@@ -181,7 +180,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                 }
                 catch (System.Exception)
                 {
-                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                     fcnValidDateRet = false ;
                 }
             }
@@ -208,7 +207,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                 }
                 catch (System.Exception)
                 {
-                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                     fcnValidDateRet = false;
                 }
             }
@@ -244,7 +243,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
             if (Convert.ToInt64(v_strDateFrom) > Convert.ToInt64(v_strDateTo))
             {
                 retDate = false;
-                MessageBox1.Show("BCIMSG06: " + clsCommon.fcnGetMessage("BCIMSG06"), MessageBoxType.ERROR);
+                MessageBox1.Show("BCIMSG06: " + clsCommon.fcnGetMessage("BCIMSG06"), MessageBoxType.Error);
             }
             else
             {
@@ -277,7 +276,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                 else
                 {
                     fcnValidTimeRet = false;
-                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
                 }
             }
             else
@@ -494,7 +493,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
             ds = GetQueryData();
             if (ds == null || ds.Tables.Count <= 0 || ds.Tables[0].Rows.Count <= 0)
             {
-                this.MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), CITAD.Common.MessageBoxType.ERROR);
+                this.MessageBox1.Show("IGB00R3: " + clsCommon.fcnGetMessage("IGB00R3"), CITAD.Common.MessageBoxType.Error);
                 return;
             }
 
@@ -512,7 +511,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                 }
                 catch (Exception ex)
                 {
-                    this.MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.ERROR);
+                    this.MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.Error);
                 }
             }
 
@@ -525,7 +524,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
                 }
                 catch (Exception ex)
                 {
-                    this.MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.ERROR);
+                    this.MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.Error);
                 }
             }
             

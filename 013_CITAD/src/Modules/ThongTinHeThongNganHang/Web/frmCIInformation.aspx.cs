@@ -410,7 +410,7 @@ namespace CITAD.Modules.ThongTinHeThongNganHang.Web
                 //Refresh global variant
                 fcnRefreshGlobalVariant();
 
-                MessageBox1.Show("IGB00R19: " + clsCommon.fcnGetMessage("IGB00R19"), MessageBoxType.Information);
+                MessageBox1.Show("IGB00R19: " + clsCommon.fcnGetMessage("IGB00R19"), MessageBoxType.Info);
             }
             catch (Exception ex)
             {

@@ -1,6 +1,5 @@
 using System;
 using CITAD.Common;
-using CITAD.BAOCAO;
 
 namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
 {

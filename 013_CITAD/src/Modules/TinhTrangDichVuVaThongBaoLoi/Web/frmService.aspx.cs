@@ -21,7 +21,7 @@ namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
         {
             string strSQL = "";
             clsDAL cl = new clsDAL();
-            if (cl.DataBaseType == eDataBaseType.SQL)
+            if (cl.DataBaseType == eDataBaseType.MSSQL)
             {
                 strSQL = "SELECT  tblSer.SERV_CODE, tblSer.NAME_E, tblSer.NAME_V, tblSer.TRX_TYPE, " +
                         "tblSer.TUX_SERV, tblCat.NAME_E as TypeSer_E, tblCat.NAME_V as TypeSer_V " +

@@ -11,13 +11,11 @@ using System.Web.Services;
 using CITAD.Controls;
 
 using CITAD.Common;
-using CITAD.BAOCAO;
 using NumberToChar;
 using CITAD.Data;
 using System.Threading;
 using System.Data.SqlClient;
 using CITAD.Core.Domain;
-using CITAD.Controls.WebControls;
 
 namespace CITAD.Modules.TraCuuDuLieu.Web
 {
@@ -61,7 +59,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                 }
                 catch (Exception)
                 {
-                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("vmsg20"), MessageBoxType.Alert);
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("vmsg20"), MessageBoxType.Warning);
                     blnResult = false;
                 }
             }
@@ -342,7 +340,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             }
             else
             {
-                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
 
             }
 
@@ -372,7 +370,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             }
             else
             {
-                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
 
             }
         }
@@ -410,7 +408,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             }
             else
             {
-                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
 
             }
 
@@ -446,7 +444,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             }
             else
             {
-                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
 
             }
         }
@@ -768,7 +766,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
         {
             string v_strsql_columnName = "SUBSTRING";
             clsDAL objData = new clsDAL();
-            if (objData.DataBaseType == eDataBaseType.Oracle)
+            if (objData.DataBaseType == eDataBaseType.ORACLE)
             {
                 v_strsql_columnName = "SUBSTR";
             }
@@ -901,7 +899,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             strSQLColumnNameRPC = strSQLColumnNameRPC + "TBLLV_COMPARE.TRX_DATE AS TRX_DATE, ";
             strSQLColumnNameRPC = strSQLColumnNameRPC + "TBLCI_LIST.CI_NAME AS CI_NAME, ";
             strSQLColumnNameRPC = strSQLColumnNameRPC + "TBLCI_LIST.CI_CODE AS CI_CODE, ";
-            if (objData.DataBaseType == eDataBaseType.Oracle)
+            if (objData.DataBaseType == eDataBaseType.ORACLE)
             {
                 strSQLColumnNameRPC = strSQLColumnNameRPC + " TO_NUMBER(TBLLV_COMPARE.AMOUNT) AS AMOUNT, ";
             }
@@ -929,7 +927,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             strSQLColumnNameRPC_HF = strSQLColumnNameRPC_HF + "TBLHV_COMPARE.TRX_DATE AS TRX_DATE, ";
             strSQLColumnNameRPC_HF = strSQLColumnNameRPC_HF + "TBLCI_LIST.CI_NAME AS CI_NAME, ";
             strSQLColumnNameRPC_HF = strSQLColumnNameRPC_HF + "TBLCI_LIST.CI_CODE AS CI_CODE, ";
-            if (objData.DataBaseType == eDataBaseType.Oracle)
+            if (objData.DataBaseType == eDataBaseType.ORACLE)
             {
                 strSQLColumnNameRPC_HF = strSQLColumnNameRPC_HF + " TO_NUMBER(TBLHV_COMPARE.AMOUNT) AS AMOUNT, ";
             }
@@ -957,7 +955,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             strSQLColumnNameRPC_HP = strSQLColumnNameRPC_HP + "TBLHHV_COMPARE.TRX_DATE AS TRX_DATE, ";
             strSQLColumnNameRPC_HP = strSQLColumnNameRPC_HP + "TBLCI_LIST.CI_NAME AS CI_NAME, ";
             strSQLColumnNameRPC_HP = strSQLColumnNameRPC_HP + "TBLCI_LIST.CI_CODE AS CI_CODE, ";
-            if (objData.DataBaseType == eDataBaseType.Oracle)
+            if (objData.DataBaseType == eDataBaseType.ORACLE)
             {
                 strSQLColumnNameRPC_HP = strSQLColumnNameRPC_HP + " TO_NUMBER(TBLHHV_COMPARE.AMOUNT) AS AMOUNT, ";
             }
@@ -985,7 +983,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             strSQLColumnNameRPC_LF_PA_HF_HP = strSQLColumnNameRPC_LF_PA_HF_HP + "TBLHLV_COMPARE.TRX_DATE AS TRX_DATE, ";
             strSQLColumnNameRPC_LF_PA_HF_HP = strSQLColumnNameRPC_LF_PA_HF_HP + "TBLCI_LIST.CI_NAME AS CI_NAME, ";
             strSQLColumnNameRPC_LF_PA_HF_HP = strSQLColumnNameRPC_LF_PA_HF_HP + "TBLCI_LIST.CI_CODE AS CI_CODE, ";
-            if (objData.DataBaseType == eDataBaseType.Oracle)
+            if (objData.DataBaseType == eDataBaseType.ORACLE)
             {
                 strSQLColumnNameRPC_LF_PA_HF_HP = strSQLColumnNameRPC_LF_PA_HF_HP + " TO_NUMBER(TBLHLV_COMPARE.AMOUNT) AS AMOUNT, ";
             }
@@ -2063,7 +2061,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             if (strLst_Serial_No != "" || chkPrintAll.Checked == true)
             {
                 String v_strsql_columnName = "SUBSTRING";
-                if (objData.DataBaseType == eDataBaseType.Oracle)
+                if (objData.DataBaseType == eDataBaseType.ORACLE)
                 {
                     v_strsql_columnName = "SUBSTR";
                 }
@@ -2254,7 +2252,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             }
             else
             {
-                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Alert);
+                MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), MessageBoxType.Warning);
 
             }
         }
@@ -2564,7 +2562,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                         {
                             if (!DateTime.TryParseExact(txtTrx_Date.Text.Trim(), "dd/MM/yyyy", null, System.Globalization.DateTimeStyles.None, out dFromDate))
                             { 
-                                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Alert);
+                                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Warning);
                                 break; 
                             }
                         }
@@ -2580,7 +2578,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                         {
                             if (!DateTime.TryParseExact(txtTrx_Date.Text.Trim(), "dd/MM/yyyy", null, System.Globalization.DateTimeStyles.None, out dFromDate))
                             {
-                                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Alert);
+                                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Warning);
                                 break;
                             }
                         }

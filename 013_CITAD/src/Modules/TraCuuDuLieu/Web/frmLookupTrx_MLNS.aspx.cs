@@ -204,11 +204,11 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             // SQL Server names the substring function SUBSTRING, Oracle SUBSTR; the status filters
             // below use whichever applies.
             string strSUBSTR_FUNCTION = "SUBSTR";
-            if (objDal.DataBaseType == eDataBaseType.SQLoledb)
+            if (objDal.DataBaseType == eDataBaseType.MSSQL)
             {
                 strSUBSTR_FUNCTION = "SUBSTRING";
             }
-            else if (objDal.DataBaseType == eDataBaseType.MSDAORA)
+            else if (objDal.DataBaseType == eDataBaseType.ORACLE)
             {
                 strSUBSTR_FUNCTION = "SUBSTR";
             }

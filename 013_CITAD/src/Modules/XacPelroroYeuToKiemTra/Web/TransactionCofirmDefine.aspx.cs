@@ -204,7 +204,7 @@ namespace CITAD.Modules.XacPelroroYeuToKiemTra.Web
             // Reloading after save resets the radio buttons and enabled states from the stored
             // values rather than from the current UI.
             subViewData();
-            MessageBox1.Show("IGB00R20: " + clsCommon.fcnGetMessage("IGB00R20"), CITAD.Common.MessageBoxType.Information);
+            MessageBox1.Show("IGB00R20: " + clsCommon.fcnGetMessage("IGB00R20"), CITAD.Common.MessageBoxType.Info);
 
         }
         private void subViewData()

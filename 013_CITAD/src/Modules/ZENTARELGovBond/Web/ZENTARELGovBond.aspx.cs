@@ -49,7 +49,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                 // Rows with equal serial_no get the same number.
                 sql = "select rank() OVER(ORDER BY t.serial_no) STT,";
                 sql += " t.serial_no, ";
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     sql += "  c.ci_code || '-' || c.ci_name as rci, ";
                     sql += " to_number(t.amount) as amount, ";
@@ -58,7 +58,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                     // shows the status name from TBLSTATUS_LIST.
                     sql += " (CASE WHEN t.PROCESS <> 9 THEN (SELECT NAME_V FROM TBLSTATUS_LIST WHERE ID = t.PROCESS) ELSE (SELECT RESPONSE_CODE || ':' || DESCRIPTION_V FROM tbllistresponsecode WHERE RESPONSE_CODE = t.RESPONSE_CODE) END) STATUS ";
                 }
-                else if (objDAL.DataBaseType == eDataBaseType.Sql)
+                else if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     sql += "  c.ci_code + '-' + c.ci_name as rci, ";
                     sql += " convert(decimal, t.amount) as amount, ";
@@ -114,7 +114,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                 // numbering runs continuously across sender groups.
                 sql = "select rank() OVER(ORDER BY t.o_ci_id, t.serial_no) STT,";
                 sql += " t.serial_no, t.relation_no, t.rv_accnt, ";
-                if (objDAL.DataBaseType == eDataBaseType.Oracle)
+                if (objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     sql += "  c.ci_code || '-' || c.ci_name as rci, ";
                     sql += "  c1.ci_code || '-' || c1.ci_name as oci, ";
@@ -122,7 +122,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                     sql += " substr(t.reference, 11, 10) as reference, ";
                     sql += " (CASE WHEN t.PROCESS <> 9 THEN (SELECT NAME_V FROM TBLSTATUS_LIST WHERE ID = t.PROCESS) ELSE (SELECT RESPONSE_CODE || ':' || DESCRIPTION_V FROM tbllistresponsecode WHERE RESPONSE_CODE = t.RESPONSE_CODE) END) STATUS ";
                 }
-                else if (objDAL.DataBaseType == eDataBaseType.Sql)
+                else if (objDAL.DataBaseType == eDataBaseType.MSSQL)
                 {
                     sql += "  c.ci_code + '-' + c.ci_name as rci, ";
                     sql += "  c1.ci_code + '-' + c1.ci_name as oci, ";

@@ -100,7 +100,7 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
 
                 if (DataBinder.Eval(e.Row.DataItem, "ProcessingTime").ToString() != "")
                 {
-                    DateTime dttProcessingTime = CITAD.Common.clsCommon.fcnDateExact(DataBinder.Eval(e.Row.DataItem, "ProcessingTime").ToString());
+                    DateTime dttProcessingTime = global::CITAD.Common.clsCommon.fcnDateExact(DataBinder.Eval(e.Row.DataItem, "ProcessingTime").ToString());
                     e.Row.Cells[3].Text = dttProcessingTime.ToString("dd/MM/yyyy HH:mm:ss");
                 }
                 long lngCount;

@@ -129,7 +129,7 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
 
             clsDAL _objDAL = new clsDAL();
             // For SQL Server
-            if (_objDAL.DataBaseType == eDataBaseType.SQLSERVER)
+            if (_objDAL.DataBaseType == eDataBaseType.MSSQL)
             {
                 if (i_strWhereForm != "")
                 {
@@ -205,7 +205,7 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
             }
             catch (Exception ex)
             {
-                MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), global::CITAD.Common.MessageBoxType.Error);
                 clsCommon.fcnWriteLogFile("CIGATEWAY_Monitoring.web.frmCIGATEWAYProc.subLoadIncomingFile", ex.Message);
                 
                 return;
@@ -390,11 +390,11 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
             {
                 if (Session["gstrLanguage"].ToString() == "vi-VN")
                 {
-                    MessageBox1.Show(CITAD.Common.clsCommon.fcnGetMessage("FLmsg5"));
+                    MessageBox1.Show(global::CITAD.Common.clsCommon.fcnGetMessage("FLmsg5"));
                 }
                 else if (Session["gstrLanguage"].ToString() == "en-US")
                 {
-                    MessageBox1.Show(CITAD.Common.clsCommon.fcnGetMessage("FLmsg5"));
+                    MessageBox1.Show(global::CITAD.Common.clsCommon.fcnGetMessage("FLmsg5"));
                 }
 
                 clsCommon.fcnWriteLogFile("CIGATEWAY_Monitoring.web.frmCIGATEWAYProc.subGetParams", ex.Message);
@@ -415,7 +415,7 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
             }
             catch (Exception ex)
             {
-                MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), CITAD.Common.MessageBoxType.ERROR);
+                MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), global::CITAD.Common.MessageBoxType.Error);
                 clsCommon.fcnWriteLogFile("CIGATEWAY_Monitoring.web.frmCIGATEWAYProc.subGetParams", ex.Message);
                 return null;
             }
@@ -424,7 +424,7 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
         {
             if (!clsCommon.fcnValidDate(txtDate.Text.Trim()))
             {
-                MessageBox1.Show("Vmsg20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.ERROR);
+                MessageBox1.Show("Vmsg20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
             }
         }
         protected void Menu1_MenuItemClick(object sender, MenuEventArgs e)
@@ -499,18 +499,18 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
                                   
                             if (Session["gstrLanguage"].ToString() == "vi-VN")
                             {
-                                MessageBox1.Show("GTW_EXP01: Export thành công", MessageBoxType.SUCCESS); 
+                                MessageBox1.Show("GTW_EXP01: Export thành công", MessageBoxType.Info); 
                             }
                             else
                             {
-                                MessageBox1.Show("GTW_EXP01: Export successfully", MessageBoxType.SUCCESS); 
+                                MessageBox1.Show("GTW_EXP01: Export successfully", MessageBoxType.Info); 
                             }
 
                         }
                         catch (Exception ex)
                         {
                             clsCommon.fcnWriteLogFile("CIGATEWAY_Monitoring.frmExport.fcnExport: ", ex.Message);
-                            MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), MessageBoxType.ERROR);
+                            MessageBox1.Show("MORG162: " + clsCommon.fcnGetMessage("MORG162"), MessageBoxType.Error);
                         }
                         
                     }

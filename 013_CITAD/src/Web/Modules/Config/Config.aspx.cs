@@ -88,7 +88,7 @@ namespace CITAD.Web.Modules.Config
                     bool bln_isConnect = clsCommon.fcnCheckConnection(_connect, p_dialect);
                     if (!bln_isConnect)
                     {
-                        MessageBox1.Show("MORG130: " + clsCommon.fcnGetMessage("MORG130"), CITAD.Common.MessageBoxType.Error);
+                        MessageBox1.Show("MORG130: " + clsCommon.fcnGetMessage("MORG130"), global::CITAD.Common.MessageBoxType.Error);
                         return;
                     }
 
@@ -99,7 +99,7 @@ namespace CITAD.Web.Modules.Config
                         oAppSettings.Settings["server"].Value = p_server;
                         oAppSettings.Settings["initial_catalog"].Value = p_initial_catalog;
                         oAppSettings.Settings["user_id"].Value = p_user_id;
-                        oAppSettings.Settings["password"].Value = CITAD.MaHoa.clsMaHoa.Encrypt(p_password, true);
+                        oAppSettings.Settings["password"].Value = global::CITAD.MaHoa.clsMaHoa.Encrypt(p_password, true);
                     }
                     else
                     {
@@ -107,7 +107,7 @@ namespace CITAD.Web.Modules.Config
                         oAppSettings.Settings["server_gtw"].Value = p_server;
                         oAppSettings.Settings["initial_catalog_gtw"].Value = p_initial_catalog;
                         oAppSettings.Settings["user_id_gtw"].Value = p_user_id;
-                        oAppSettings.Settings["password_gtw"].Value = CITAD.MaHoa.clsMaHoa.Encrypt(p_password, true);
+                        oAppSettings.Settings["password_gtw"].Value = global::CITAD.MaHoa.clsMaHoa.Encrypt(p_password, true);
                     }
                     //' Save the changes in all external configuration files
                     try
@@ -117,12 +117,12 @@ namespace CITAD.Web.Modules.Config
                     }
                     catch (Exception _ex)
                     {
-                        MessageBox1.Show("MORG129: " + clsCommon.fcnGetMessage("MORG129"), CITAD.Common.MessageBoxType.Error);
+                        MessageBox1.Show("MORG129: " + clsCommon.fcnGetMessage("MORG129"), global::CITAD.Common.MessageBoxType.Error);
                         clsCommon.fcnWriteLogFile("Config.Config.prcUpdateAppSetting", _ex.Message);
                         return;
                     }
 
-                    MessageBox1.Show("MORG96: " + clsCommon.fcnGetMessage("MORG96"), CITAD.Common.MessageBoxType.Info);
+                    MessageBox1.Show("MORG96: " + clsCommon.fcnGetMessage("MORG96"), global::CITAD.Common.MessageBoxType.Info);
                 }
             }
             catch (Exception _innerEx)
@@ -160,7 +160,7 @@ namespace CITAD.Web.Modules.Config
                 }
                 if (System.Configuration.ConfigurationManager.AppSettings["password"] != null)
                 {
-                    txtPassword.Text = CITAD.MaHoa.clsMaHoa.Decrypt(System.Configuration.ConfigurationManager.AppSettings["password"],true);
+                    txtPassword.Text = global::CITAD.MaHoa.clsMaHoa.Decrypt(System.Configuration.ConfigurationManager.AppSettings["password"],true);
                 }
 
                 //' Show Update CSDL GTW
@@ -178,7 +178,7 @@ namespace CITAD.Web.Modules.Config
                 }
                 if (System.Configuration.ConfigurationManager.AppSettings["password_gtw"] != null)
                 {
-                    txtPasswordGTW.Text = CITAD.MaHoa.clsMaHoa.Decrypt(System.Configuration.ConfigurationManager.AppSettings["password_gtw"], true);
+                    txtPasswordGTW.Text = global::CITAD.MaHoa.clsMaHoa.Decrypt(System.Configuration.ConfigurationManager.AppSettings["password_gtw"], true);
                 }
 
                 //' Mac pelroro

@@ -64,7 +64,7 @@ namespace CITAD.Web.Modules.DanhSachLoaiNghiepVu
                 {
                     ListItem item = new ListItem();
                     item.Value = tblOrt1[i].ID;
-                    item.Text = CITAD.Common.clsCommon.fcnPadLeft(tblOrt1[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + tblOrt1[i].NAME;
+                    item.Text = global::CITAD.Common.clsCommon.fcnPadLeft(tblOrt1[i].ID, 2, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + tblOrt1[i].NAME;
                     if (i % 2 == 1)
                         item.Attributes.Add("class", "grid-row");
                     else
@@ -83,7 +83,7 @@ namespace CITAD.Web.Modules.DanhSachLoaiNghiepVu
                 {
                     ListItem item = new ListItem();
                     item.Value = tblOrt2[i].ID;
-                    item.Text = CITAD.Common.clsCommon.fcnPadLeft(tblOrt2[i].ID, 3, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + tblOrt2[i].NAME;
+                    item.Text = global::CITAD.Common.clsCommon.fcnPadLeft(tblOrt2[i].ID, 3, Server.HtmlDecode("&nbsp;&nbsp;")) + " - " + tblOrt2[i].NAME;
                     if (i % 2 == 1)
                         item.Attributes.Add("class", "grid-row");
                     else

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using CITAD.Common;
 using CITAD.Data;
-using CITAD.IXMENIA.ENTITY;
 
 namespace CITAD.Web.Modules.DanhSachMaChuong {
 

@@ -7,7 +7,6 @@ using System.Web.UI.WebControls.WebParts;
 using System.Web.UI.HtmlControls;
 using System.Security.Cryptography;
 using CITAD.Common;
-using CITAD.Web.App_Code;
 
 namespace CITAD.Web.Modules.DanhSachNoiDungKinhTe
 {

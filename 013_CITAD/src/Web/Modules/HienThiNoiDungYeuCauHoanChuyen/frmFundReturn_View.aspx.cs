@@ -23,17 +23,17 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
 	    #endregion
 		
 		#region Private members
-        private CITAD.Data.TBLFUND_RETURNModule m_mdlTBLFUND_RETURN = new CITAD.Data.TBLFUND_RETURNModule();
+        private global::CITAD.Data.TBLFUND_RETURNModule m_mdlTBLFUND_RETURN = new global::CITAD.Data.TBLFUND_RETURNModule();
         private TBLFUND_RETURN m_objTBLFUND_RETURN;
-        private CITAD.Data.TBLFUND_RETURNXModule m_mdlTBLFUND_RETURNX = new CITAD.Data.TBLFUND_RETURNXModule();
-        private CITAD.Data.TBLTRANSACTIONMSG_ORGModule m_mdlTBLTRANSACTIONMSG_ORG = new CITAD.Data.TBLTRANSACTIONMSG_ORGModule();
-        private CITAD.Data.TBLSERVICE_LISTModule m_mdlTBLSERVICE_LIST = new CITAD.Data.TBLSERVICE_LISTModule();
+        private global::CITAD.Data.TBLFUND_RETURNXModule m_mdlTBLFUND_RETURNX = new global::CITAD.Data.TBLFUND_RETURNXModule();
+        private global::CITAD.Data.TBLTRANSACTIONMSG_ORGModule m_mdlTBLTRANSACTIONMSG_ORG = new global::CITAD.Data.TBLTRANSACTIONMSG_ORGModule();
+        private global::CITAD.Data.TBLSERVICE_LISTModule m_mdlTBLSERVICE_LIST = new global::CITAD.Data.TBLSERVICE_LISTModule();
         private enum eFormStatus { Insert, Update, Delete };
         private ITransaction stran;
 		#endregion
 
         #region Property
-        ISession NHibernateSession { get { return CITAD.Data.NHibernateSessionManager.Instance.GetSession(); } }
+        ISession NHibernateSession { get { return global::CITAD.Data.NHibernateSessionManager.Instance.GetSession(); } }
         #endregion
 
         #region Events
@@ -47,7 +47,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
             try
             {
                 MessageBox1.ScriptManager1 = ScriptManager1;
-                objCITADSession = new CITAD.Common.CITADSession("pstrTrxList");
+                objCITADSession = new global::CITAD.Common.CITADSession("pstrTrxList");
                 if (this.Page.IsPostBack == false)
                 {
                     hidUser_ID.Value = Session["gstrLoginID"].ToString();
@@ -55,7 +55,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                     // gstrCI_Date is read as yyyyMMdd and shown as dd/MM/yyyy until a request is
                     // loaded.
                     txtTrx_Date_Org_Day.Text = hidDate.Value.Substring(6, 2) + "/" + hidDate.Value.Substring(4, 2) + "/" + hidDate.Value.Substring(0, 4);
-                    txtTrx_Status.Text = CITAD.Common.clsCommon.fcnGetMessage("bMsg07");
+                    txtTrx_Status.Text = global::CITAD.Common.clsCommon.fcnGetMessage("bMsg07");
                     if (objCITADSession.Count > 0)
                     {
                         // Always opens at the first request in the list, whatever was selected
@@ -75,8 +75,8 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
             }
             catch (Exception Err)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.Page_Load", Err.Message);
-                this.MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.Page_Load", Err.Message);
+                this.MessageBox1.Show("MSG001: " + global::CITAD.Common.clsCommon.fcnGetMessage("MSG001"), global::CITAD.Common.MessageBoxType.Error);
             }
         }       
         #endregion
@@ -101,8 +101,8 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
             }
             catch (Exception Err)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("HienThiNoiDungYeuCauHoanChuyen.Previos", Err.Message);
-                this.MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("HienThiNoiDungYeuCauHoanChuyen.Previos", Err.Message);
+                this.MessageBox1.Show("MSG001: " + global::CITAD.Common.clsCommon.fcnGetMessage("MSG001"), global::CITAD.Common.MessageBoxType.Error);
             }
             
         }
@@ -123,8 +123,8 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
             }
             catch (Exception Err)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("HienThiNoiDungYeuCauHoanChuyen.Next", Err.Message);
-                this.MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("HienThiNoiDungYeuCauHoanChuyen.Next", Err.Message);
+                this.MessageBox1.Show("MSG001: " + global::CITAD.Common.clsCommon.fcnGetMessage("MSG001"), global::CITAD.Common.MessageBoxType.Error);
             }
         }
         #endregion Button
@@ -226,7 +226,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 // Set before the query so the Previous and Next handlers step from this position
                 // even if loading fails further down.
                 hidIndex.Value = index.ToString();
-                CITAD.Data.clsDAL clsDal = new CITAD.Data.clsDAL();
+                global::CITAD.Data.clsDAL clsDal = new global::CITAD.Data.clsDAL();
                 dstTransaction = clsDal.fcnExecQuery(strQuery);
                 // With only one request there is nowhere to step, so both buttons are disabled;
                 // with more, stepping wraps at either end.
@@ -251,7 +251,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 // Focus moves to the return reason only when the MAC check passes, the current
                 // user created the request (compared case-insensitively) and PROCESS is 3 or 6.
                 // Otherwise the page still loads and only the focus is skipped.
-                if (CITAD.Common.clsCommon.fcnCheckMAC(dtbrow["MSG_KEY"].ToString(), dtbrow["TRX_STATUS"].ToString(), int.Parse(dtbrow["PROCESS"].ToString()), strMAC) && dtbrow["ORIG_ID"].ToString().ToUpper() == hidUser_ID.Value.ToUpper())
+                if (global::CITAD.Common.clsCommon.fcnCheckMAC(dtbrow["MSG_KEY"].ToString(), dtbrow["TRX_STATUS"].ToString(), int.Parse(dtbrow["PROCESS"].ToString()), strMAC) && dtbrow["ORIG_ID"].ToString().ToUpper() == hidUser_ID.Value.ToUpper())
                 {               
                     if (dtbrow["PROCESS"].ToString() == "3" || dtbrow["PROCESS"].ToString() == "6")
                     {
@@ -261,7 +261,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 }
 
                 // The result is not used further in this method.
-                string strPerTrx = CITAD.Common.clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 33);
+                string strPerTrx = global::CITAD.Common.clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 33);
                 TBLSERVICE_LIST objSV_LIST = new TBLSERVICE_LIST();
                 TBLSERVICE_LISTModule m_mdlSV_LIST = new TBLSERVICE_LISTModule();
 
@@ -325,9 +325,9 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
 
                 txtSD_Time_Org.Text = strConvertDateTime(dtbrow["SD_TIME_ORG"].ToString());
                 txtSerial_No.Text = dtbrow["SERIAL_NO"].ToString();
-                txtTrx_Status.Text = CITAD.Common.clsCommon.fcnGetStatus_S_Trx(dtbrow["MSG_KEY"].ToString(), "TBLFUND_RETURN");
+                txtTrx_Status.Text = global::CITAD.Common.clsCommon.fcnGetStatus_S_Trx(dtbrow["MSG_KEY"].ToString(), "TBLFUND_RETURN");
                 txtSerial_No_Org.Text = dtbrow["SERIAL_NO_ORG"].ToString();
-                txtAmount_Org.Text = CITAD.Common.clsCommon.fcnFomatAmount(dtbrow["AMOUNT_ORG"]);
+                txtAmount_Org.Text = global::CITAD.Common.clsCommon.fcnFomatAmount(dtbrow["AMOUNT_ORG"]);
                 txtSD_Name.Text = dtbrow["SD_NAME_ORG"].ToString();
                 txtSD_Code_Org.Text = dtbrow["SD_CODE_ORG"].ToString();
                 if (dtbrow["SD_TIME"] != DBNull.Value)
@@ -346,7 +346,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 // with an empty name.
                 if (dtbrow["RV_CODE_ORG"].ToString() + "" != "")
                 {
-                    TBLCI_LISTModule mdlCI_List = new CITAD.Data.TBLCI_LISTModule();
+                    TBLCI_LISTModule mdlCI_List = new global::CITAD.Data.TBLCI_LISTModule();
                     List<TBLCI_LIST> lstCI_List = mdlCI_List.GetByQueryString("FROM TBLCI_LIST WHERE CI_CODE = '" + dtbrow["RV_CODE_ORG"].ToString().Replace("'", "''") + "'");
                     if (lstCI_List.Count > 0)
                     {
@@ -522,8 +522,8 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
             }
             catch (Exception Err)
             {
-                CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.prcLoadFund_Return", Err.Message);
-                this.MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
+                global::CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.prcLoadFund_Return", Err.Message);
+                this.MessageBox1.Show("MSG001: " + global::CITAD.Common.clsCommon.fcnGetMessage("MSG001"), global::CITAD.Common.MessageBoxType.Error);
             }
         }
         #endregion

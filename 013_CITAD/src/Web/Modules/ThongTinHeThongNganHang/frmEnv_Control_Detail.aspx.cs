@@ -101,7 +101,7 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
                 mdlTBLENV_CONTROL.SaveOrUpdate(temp);
                 mdlTBLENV_CONTROL.Commit();
 
-                MessageBox1.Show("MORG148: " + clsCommon.fcnGetMessage("MORG148"), MessageBoxType.Okie);
+                MessageBox1.Show("MORG148: " + clsCommon.fcnGetMessage("MORG148"), MessageBoxType.Info);
             }
             catch (Exception ex)
             {

@@ -62,7 +62,7 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
                 }
 
                 l_strSQL = l_strSQL + l_strCondition;
-                if (l_objDAL.DataBaseType == eDataBaseType.POSTGRES)
+                if (l_objDAL.DataBaseType == eDataBaseType.ORACLE)
                 {
                     l_strSQL = l_strSQL.Replace("N'%", "'%");
                 }

@@ -10,11 +10,8 @@ using System.Web.UI.HtmlControls;
 using NHibernate.Context;
 using NHibernate.Criterion;
 using CITAD.Data;
-using CITAD.BAOCAO;
 using CITAD.Common;
 using CITAD.Core.Domain;
-using CITAD.Data.Area;
-using CITAD.Core.Domain.BAOCAO;
 
 using AjaxControlToolkit ;
 

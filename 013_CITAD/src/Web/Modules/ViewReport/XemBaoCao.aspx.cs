@@ -3,14 +3,12 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Web.UI.WebControls;
 using CITAD.Data;
-using CITAD.Data.Catalog;
 using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.Web;
 using CITAD.Common;
 using System.Data;
 using System.Globalization;
 using System.Threading;
-using CITAD.BAOCAO;
 namespace CITAD.Web.Modules.ViewReport
 {
     public partial class XemBaoCao : System.Web.UI.Page

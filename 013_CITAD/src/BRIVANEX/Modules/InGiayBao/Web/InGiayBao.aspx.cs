@@ -12,9 +12,9 @@ using System.Globalization;
 using System.Resources;
 using System.Threading;
 using BAOCAO_20;
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Data;
-using BRIVANEX.Common;
+using CITAD.Core.Domain;
+using CITAD.Data;
+using CITAD.Common;
 
 namespace BRIVANEX.Modules.InGiayBao.Web
 {
@@ -31,9 +31,9 @@ namespace BRIVANEX.Modules.InGiayBao.Web
             if (!blCheck)
             {
                 if (clsCommon.fcnGetMessage("IGB0011") != null)
-                    MessageBox1.Show("IGB0011: " + clsCommon.fcnGetMessage("IGB0011"), BRIVANEX.Common.MessageBoxType.Error);
+                    MessageBox1.Show("IGB0011: " + clsCommon.fcnGetMessage("IGB0011"), CITAD.Common.MessageBoxType.Error);
                 else
-                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), BRIVANEX.Common.MessageBoxType.Error);
+                    MessageBox1.Show("MORG114: " + clsCommon.fcnGetMessage("MORG114"), CITAD.Common.MessageBoxType.Error);
                 return;
             }
             Session["BACKURL"] = "InGiayBao/InGiayBao.aspx";
@@ -60,20 +60,20 @@ namespace BRIVANEX.Modules.InGiayBao.Web
             this.lblTong.Text = clsCommon.fcnGetMessage("IGB000T") + ": 0 " + clsCommon.fcnGetMessage("IGB00T1");
             if (dtpNgayGD.Text.Trim() == "")
             {
-                MessageBox1.Show("MORG122: " + clsCommon.fcnGetMessage("MORG122"), BRIVANEX.Common.MessageBoxType.Error);
+                MessageBox1.Show("MORG122: " + clsCommon.fcnGetMessage("MORG122"), CITAD.Common.MessageBoxType.Error);
                 return;
             }
             DateTime tempDate;
             if (dtpNgayGD.Text.Trim() != "" && !DateTime.TryParseExact(dtpNgayGD.Text.Trim(), "dd/MM/yyyy", null, System.Globalization.DateTimeStyles.None, out tempDate))
             {
-                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), BRIVANEX.Common.MessageBoxType.Error);
+                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.Error);
                 return;
             }
             clsDAL objConn = new clsDAL();
             string DB_SUBSTR = "SUBSTR";
-            if (objConn.DataBaseType == eDataBaseType.SqlServer)
+            if (objConn.DataBaseType == eDataBaseType.MSSQL)
                 DB_SUBSTR = "SUBSTRING";
-            else if (objConn.DataBaseType == eDataBaseType.Oracle)
+            else if (objConn.DataBaseType == eDataBaseType.ORACLE)
                 DB_SUBSTR = "SUBSTR";
             //Giao dịch đi ở NH Phát lệnh và giao dịch đến ở NH NHAN
             string strSelect = "SELECT  '0' AS No,'' as LOAIGIAODICH,tblTrans.SERIAL_NO ,tblTrans.MSG_KEY ,tblTrans.RELATION_NO , tblCI.CI_CODE , tblCI.CI_NAME ,tblTrans.AMOUNT ,tblTrans.SD_TIME ,tblTrans.MSG_KEY  FROM TBLTRANSACTIONMSG_ORG tblTrans  ";
@@ -130,7 +130,7 @@ namespace BRIVANEX.Modules.InGiayBao.Web
                 strSelect = strSelect + strJoin;
                 strSelect = strSelect + " WHERE " + strWhere;
             }
-            string strOrderTruvanTin = BrivanexSortGrid.OrderString(objConn.DataBaseType, ViewState);
+            string strOrderTruvanTin = CitadSortGrid.OrderString(objConn.DataBaseType, ViewState);
             if (strOrderTruvanTin != "")
             {
                 strSelect = strSelect + " ORDER BY " + strOrderTruvanTin;
@@ -485,12 +485,12 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
                         if (rdbDen.Checked)
                         {
                             str_SerialSaiMAC= str_SerialSaiMAC.Substring(2);
-                            MessageBox1.Show("MORG128: " + clsCommon.fcnGetMessage("MORG128") + " Hãy cập nhật lại file chứa các giao dịch này sau đó kiểm soát lại: " + str_SerialSaiMAC, BRIVANEX.Common.MessageBoxType.Error);
+                            MessageBox1.Show("MORG128: " + clsCommon.fcnGetMessage("MORG128") + " Hãy cập nhật lại file chứa các giao dịch này sau đó kiểm soát lại: " + str_SerialSaiMAC, CITAD.Common.MessageBoxType.Error);
                         }
                         else
                         {
                             str_SerialSaiMAC = str_SerialSaiMAC.Substring(2);
-                            MessageBox1.Show("MORG128: " + clsCommon.fcnGetMessage("MORG128") + " Hãy kiểm tra lại các giao dịch này: " + str_SerialSaiMAC, BRIVANEX.Common.MessageBoxType.Error);
+                            MessageBox1.Show("MORG128: " + clsCommon.fcnGetMessage("MORG128") + " Hãy kiểm tra lại các giao dịch này: " + str_SerialSaiMAC, CITAD.Common.MessageBoxType.Error);
                         }
                         
                     }
@@ -498,7 +498,7 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
                 }
                 strMSG_KEY = strMSG_KEY.Substring(1);
                 str_Select = str_Select + " WHERE O.MSG_KEY IN (" + strMSG_KEY + ")";
-                string strOrder = BrivanexSortGrid.OrderString(objConn.DataBaseType, ViewState);
+                string strOrder = CitadSortGrid.OrderString(objConn.DataBaseType, ViewState);
                 if (strOrder != "")
                 {
                     if (strOrder.Contains("CI_CODE"))//Sort theo NH nhận
@@ -575,30 +575,30 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
                 {
                     if (i_blIsOUT)
                     {
-                        string IN_1TRANG_DI = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_1TRANG_DI");
+                        string IN_1TRANG_DI = CITAD.Common.clsCommon.fcnGetENVControl("IN_1TRANG_DI");
                         arrValue[23] = String.IsNullOrEmpty(IN_1TRANG_DI) ? "0" : IN_1TRANG_DI;//--Mặc định không in tách
                         if (i_blIsCopy)
                         {
-                            string IN_SOLIENBANSAO_DI = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANSAO_DI");
+                            string IN_SOLIENBANSAO_DI = CITAD.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANSAO_DI");
                             arrValue[24] = String.IsNullOrEmpty(IN_SOLIENBANSAO_DI) ? "1" : IN_SOLIENBANSAO_DI;//--Mặc định in 1 liên bản sao
                         }
                         else
                         {
-                            string IN_SOLIENBANCHINH_DI = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANCHINH_DI");
+                            string IN_SOLIENBANCHINH_DI = CITAD.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANCHINH_DI");
                             arrValue[24] = String.IsNullOrEmpty(IN_SOLIENBANCHINH_DI) ? "1" : IN_SOLIENBANCHINH_DI;//--Mặc định in 1 liên bản chính
                         }
                     }
                     else
                     {
-                        arrValue[23] = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_1TRANG_DEN", "0");//--Mặc định in tất cả trên 1 trang
+                        arrValue[23] = CITAD.Common.clsCommon.fcnGetENVControl("IN_1TRANG_DEN", "0");//--Mặc định in tất cả trên 1 trang
                         if (i_blIsCopy)
                         {
-                            string IN_SOLIENBANSAO_DEN = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANSAO_DEN");
+                            string IN_SOLIENBANSAO_DEN = CITAD.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANSAO_DEN");
                             arrValue[24] = String.IsNullOrEmpty(IN_SOLIENBANSAO_DEN) ? "1" : IN_SOLIENBANSAO_DEN;//--Mặc định in 1 liên bản sao
                         }
                         else
                         {
-                            string IN_SOLIENBANCHINH_DEN = BRIVANEX.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANCHINH_DEN");
+                            string IN_SOLIENBANCHINH_DEN = CITAD.Common.clsCommon.fcnGetENVControl("IN_SOLIENBANCHINH_DEN");
                             arrValue[24] = String.IsNullOrEmpty(IN_SOLIENBANCHINH_DEN) ? "1" : IN_SOLIENBANCHINH_DEN;//--Mặc định in 1 liên bản chính
                         }
                     }
@@ -820,7 +820,7 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
             MessageBox1.ScriptManager1 = ScriptManager1;
             if (!Page.IsPostBack)
             {
-                grvInGiayBao.PageSize = BRIVANEX.Common.clsCommon.fcnGetGRID_SIZE();
+                grvInGiayBao.PageSize = CITAD.Common.clsCommon.fcnGetGRID_SIZE();
                 Menu1.Items[1].Enabled = false;
                 Menu1.Items[2].Enabled = false;
                 dtpNgayGD.Text = Application["gstrCI_Date"].ToString().Substring(6, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(4, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(0, 4);
@@ -833,7 +833,7 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
             try
             {
                 int maChucNang = 54;
-                string sChucNang = "," + BRIVANEX.Common.clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
+                string sChucNang = "," + CITAD.Common.clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!sChucNang.Contains("," + maChucNang + ","))
                 {
                     Response.Redirect("~/Default.aspx");

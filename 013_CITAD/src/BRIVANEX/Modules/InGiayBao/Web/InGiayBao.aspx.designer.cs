@@ -30,6 +30,6 @@ namespace BRIVANEX.Modules.InGiayBao.Web
         protected global::AjaxControlToolkit.CalendarExtender CalendarExtender1;
         protected global::AjaxControlToolkit.MaskedEditExtender MaskedEditExtender1;
         protected global::System.Web.UI.WebControls.HiddenField hidID;
-        protected global::BRIVANEX.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
     }
 }

@@ -6,10 +6,10 @@ using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Data;
-using BRIVANEX.Common;
-using BRIVANEX.Web;
+using CITAD.Core.Domain;
+using CITAD.Data;
+using CITAD.Common;
+using CITAD.Web;
 
 using NHibernate;
 
@@ -43,14 +43,14 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
             View
 
         }
-        BRIVANEX.Common.BRIVANEXSession m_objBRIVANEXSession;
+        CITAD.Common.CITADSession m_objBRIVANEXSession;
         eFormStatus m_eFormMode;
         private TBLLETTER_MSG m_objLetterMsg;
 
         #region Truy xuat cac session
         private NHibernate.ISession NHibernateSession
         {
-            get { return BRIVANEX.Data.NHibernateSessionManager.Instance.GetSession(); }
+            get { return CITAD.Data.NHibernateSessionManager.Instance.GetSession(); }
         }
         #endregion
 
@@ -188,10 +188,10 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
         private bool fcnCheckMAC(TBLLETTER_MSG i_objLetterMsg)
         {
             bool blnResult = true;
-            blnResult = BRIVANEX.Common.clsCommon.fcnCheckMAC(i_objLetterMsg.ID, i_objLetterMsg.TRX_STATUS, (int)i_objLetterMsg.PROCESS.Value, i_objLetterMsg.MAC);
+            blnResult = CITAD.Common.clsCommon.fcnCheckMAC(i_objLetterMsg.ID, i_objLetterMsg.TRX_STATUS, (int)i_objLetterMsg.PROCESS.Value, i_objLetterMsg.MAC);
             if (!blnResult)
             {
-                MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Critical);
+                MessageBox1.Show("Trxmsg4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
             }
             return blnResult;
         }
@@ -257,12 +257,12 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
             if (txtRelation_No_Org.Text.Trim().Length == 0)
             {
                 blnResult = false;
-                MessageBox1.Show("VMSG35: " + clsCommon.fcnGetMessage("Vmsg35"), MessageBoxType.Critical);
+                MessageBox1.Show("VMSG35: " + clsCommon.fcnGetMessage("Vmsg35"), MessageBoxType.Error);
             }
             if (txtTrx_Date_Org.Text.Trim().Length == 0)
             {
                 blnResult = false;
-                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Critical);
+                MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
             }
 
             return blnResult;
@@ -368,7 +368,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
 
                 String strMsgKey = i_objLetterMsg.ID;
                 String strStatus;
-                strStatus = BRIVANEX.Common.clsCommon.fcnGetStatus_S_Trx(strMsgKey, "TBLLETTER_MSG");
+                strStatus = CITAD.Common.clsCommon.fcnGetStatus_S_Trx(strMsgKey, "TBLLETTER_MSG");
                 this.txtTrx_Status.Text = strStatus;
 
                 if (i_objLetterMsg.APPR_ID == null)
@@ -465,7 +465,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 string strServAcc = clsCommon.fcnGetServiceAccess(Session["gstrLoginID"].ToString());
                 if (strServAcc.Contains(i_objLetterMsg.TRX_TYPE) == false)
                 {
-                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Critical);
+                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
                     btnApprove.Enabled = false;
                     btnReject.Enabled = false;
                     btnReturn.Enabled = false;
@@ -670,7 +670,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                     {
                         if (esign_content.Length == 0)
                         {
-                            MessageBox1.Show("MSG262: " + clsCommon.fcnGetMessage("MSG262"), MessageBoxType.Information);
+                            MessageBox1.Show("MSG262: " + clsCommon.fcnGetMessage("MSG262"), MessageBoxType.Info);
                             return;
                         }
                         else
@@ -701,7 +701,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 }
                 else
                 {
-                    MessageBox1.Show("BMSG09: " + clsCommon.fcnGetMessage("bMsg09"), MessageBoxType.Critical);
+                    MessageBox1.Show("BMSG09: " + clsCommon.fcnGetMessage("bMsg09"), MessageBoxType.Error);
                 }
             }
             catch (Exception ex)
@@ -750,7 +750,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                                 }
                                 if (blnResult == false)
                                 {
-                                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Critical);
+                                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
                                     return;
                                 }
                                 objLetterMsg.E_SIGN = hidESIGN_CONTENT.Value + (string)Application["gstrCI_Date"]
@@ -787,7 +787,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                             }
                             else
                             {
-                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Critical);
+                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                                 subObjectToForm(objLetterMsg);
                             }
                         }
@@ -800,7 +800,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 }
                 else
                 {
-                    MessageBox1.Show("BMSG09: " + clsCommon.fcnGetMessage("bMsg09"), MessageBoxType.Critical);
+                    MessageBox1.Show("BMSG09: " + clsCommon.fcnGetMessage("bMsg09"), MessageBoxType.Error);
                 }
             }
             catch (Exception ex)
@@ -826,7 +826,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 //Review:luu vet lý do từ chối
                 if (hidMsg_Reason.Value.Trim().Length == 0)
                 {
-                    MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), MessageBoxType.Critical);
+                    MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), MessageBoxType.Error);
                     return;
                 }
 
@@ -889,7 +889,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                             }
                             else
                             {
-                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Critical);
+                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                                 subObjectToForm(objLetterMsg);
                             }
                         }
@@ -921,7 +921,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 }
                 if (hidMsg_Reason.Value.Trim().Length == 0)
                 {
-                    MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), MessageBoxType.Critical);
+                    MessageBox1.Show("BMSG04: " + clsCommon.fcnGetMessage("bMsg04"), MessageBoxType.Error);
                     return;
                 }
                 string strMsg_Key = hidMsg_Key.Value.ToString();
@@ -971,7 +971,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                             }
                             else
                             {
-                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Critical);
+                                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), MessageBoxType.Error);
                                 subObjectToForm(objLetterMsg);
                             }
                         }
@@ -1008,7 +1008,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                 if (this.txtRelation_No_Org.Text.Trim().Length == 0 && this.txtTrx_Date_Org.Text.Trim().Length == 0)
                 {
                     subClearForm();
-                    MessageBox1.Show("VMSG35: " + clsCommon.fcnGetMessage("Vmsg35"), MessageBoxType.Critical);
+                    MessageBox1.Show("VMSG35: " + clsCommon.fcnGetMessage("Vmsg35"), MessageBoxType.Error);
                     return;
                 }
                 string strQuery = "FROM TBLTRANSACTIONMSG_ORG WHERE RELATION_NO = '" + strRELATION_NO.Replace("'", "''") + "' AND TRX_DATE = '" + strtxtTrx_Date_Org.ToString("yyyyMMdd") + "'";
@@ -1061,7 +1061,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
         {
             try
             {
-                BrivanexPrint rpt = new BrivanexPrint();
+                CitadPrint rpt = new CitadPrint();
                 rpt.PrintLETTER_MSG(hidMsg_Key.Value);
                 if (!rpt.Success)
                 {
@@ -1088,7 +1088,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
 
             USE_ESIGN = clsCommon.fcnGetENVControl("USE_ESIGN") == "1";
 
-            m_objBRIVANEXSession = new BRIVANEX.Common.BRIVANEXSession("KiemSoatLenhTraSoat");
+            m_objBRIVANEXSession = new CITAD.Common.CITADSession("KiemSoatLenhTraSoat");
             MessageBox1.ScriptManager1 = ScriptManager1;
             if (!this.Page.IsPostBack)
             {
@@ -1203,19 +1203,19 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
             switch ((int)Session["ESIGN_IS_APPROVE"])
             {
                 case -1:
-                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Information);
+                    MessageBox1.Show("MSG275: " + clsCommon.fcnGetMessage("MSG275"), MessageBoxType.Info);
                     break;
                 case -2:
-                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Information);
+                    MessageBox1.Show("MSG276: " + clsCommon.fcnGetMessage("MSG276"), MessageBoxType.Info);
                     break;
                 case -3:
-                    MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), MessageBoxType.Information);
+                    MessageBox1.Show("MSG271: " + clsCommon.fcnGetMessage("MSG271"), MessageBoxType.Info);
                     break;
                 case -4:
-                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Information);
+                    MessageBox1.Show("MSG272: " + clsCommon.fcnGetMessage("MSG272"), MessageBoxType.Info);
                     break;
                 case -5:
-                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Information);
+                    MessageBox1.Show("MSG273: " + clsCommon.fcnGetMessage("MSG273"), MessageBoxType.Info);
                     break;
                 default:
                     break;

@@ -78,7 +78,7 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
         protected global::System.Web.UI.WebControls.HiddenField hidMsg_Key;
         protected global::System.Web.UI.WebControls.HiddenField hidMAC;
         protected global::System.Web.UI.WebControls.HiddenField hidMsg_Reason;
-        protected global::BRIVANEX.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
         protected global::System.Web.UI.WebControls.HiddenField hidESIGN_MESSAGE;
         protected global::System.Web.UI.WebControls.HiddenField hidESIGN_CONTENT;
     }

@@ -110,7 +110,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
         protected global::System.Web.UI.HtmlControls.HtmlInputHidden hidDate;
         protected global::System.Web.UI.WebControls.HiddenField hidID;
         protected global::AjaxControlToolkit.FilteredTextBoxExtender ftbRelation_no;
-        protected global::BRIVANEX.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
         protected global::AjaxControlToolkit.ConfirmButtonExtender ConfirmButtonExtender1;
         protected global::System.Web.UI.WebControls.HiddenField hidSD_TIME_ORG;
         protected global::System.Web.UI.WebControls.HiddenField hidSD_CODE_ORG;

@@ -10,20 +10,20 @@ using System.Web.UI.HtmlControls;
 using System.Collections;
 using System.Globalization;
 using System.Threading;
-using BRIVANEX.Common;
-using BRIVANEX.Data;
-using BRIVANEX.Core.Domain;
+using CITAD.Common;
+using CITAD.Data;
+using CITAD.Core.Domain;
 
 namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
 {
     public partial class frmRestoreFromRPCCreate : System.Web.UI.Page
     {
         #region Declaring
-        private BRIVANEX.Data.TBLRECOVERYModule mdlTBLRECOVERY = new BRIVANEX.Data.TBLRECOVERYModule();
-        private BRIVANEX.Common.PersonAs pPersonAs = BRIVANEX.Common.PersonAs.Maker;
+        private CITAD.Data.TBLRECOVERYModule mdlTBLRECOVERY = new CITAD.Data.TBLRECOVERYModule();
+        private CITAD.Common.PersonAs pPersonAs = CITAD.Common.PersonAs.Orign;
         private string _strUserID;
         private string _strCIDate;
-        private BRIVANEX.Common.BRIVANEXSession objBRIVANEXSession;
+        private CITAD.Common.CITADSession objBRIVANEXSession;
         private int m_intGridIndex;
         #endregion
 
@@ -45,7 +45,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
         {
             try
             {
-                BRIVANEX.Data.clsDAL clsDAL = new BRIVANEX.Data.clsDAL();
+                CITAD.Data.clsDAL clsDAL = new CITAD.Data.clsDAL();
                 string strField = "";
                 // The description column is chosen by the session language: Vietnamese for
                 // "vi-VN", and English for every other value.
@@ -82,7 +82,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
 
         private void fcnInitClientEvent()
         {
-            btnDelete.Attributes.Add("onclick", "javascript:return confirm('" + BRIVANEX.Common.clsCommon.fcnGetMessage("MSRPC1") + "');");
+            btnDelete.Attributes.Add("onclick", "javascript:return confirm('" + CITAD.Common.clsCommon.fcnGetMessage("MSRPC1") + "');");
         }
 
         private void subShowRecord(string i_strMSG_KEY)
@@ -234,7 +234,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 // modified only on the current CI date; on any other date it can only be deleted.
                 if (!clsCommon.fcnCheckMAC(objTBLRECOVERY.ID, objTBLRECOVERY.TRX_STATUS, (int)objTBLRECOVERY.PROCESS.Value, objTBLRECOVERY.MAC))
                 {
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                 }
                 else
                 {
@@ -280,7 +280,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                         txtSerial_No.Text = "";
                         txtTellerID.Text = (string)Session["gstrLoginID"];
                         txtTrx_Status.Text = clsCommon.fcnGetStatus(1);
-                        txtTrx_Date.Text = BRIVANEX.Common.clsCommon.fcnShortDateExact((string)Application["gstrCI_Date"]).ToString("dd/MM/yyyy");
+                        txtTrx_Date.Text = CITAD.Common.clsCommon.fcnShortDateExact((string)Application["gstrCI_Date"]).ToString("dd/MM/yyyy");
                         btnSave.Enabled = true;
                         btnDelete.Enabled = false;
                         lblTongSo.Text = "0" + "/" + objBRIVANEXSession.Count;
@@ -353,7 +353,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 objTBLRECOVERY.SERIAL_NO = clsCommon.fcnCreateSerialNo(_strCIDate, (string)Application["gstrTAD_Code"]);
                 // The key is made from the "RC" prefix and the two-digit year. For example, the
                 // year 2025 gives "25".
-                objTBLRECOVERY.ID = BRIVANEX.Common.clsCommon.fcnCreateKey("RC", DateTime.Now.Year.ToString().Substring(2, 2));
+                objTBLRECOVERY.ID = CITAD.Common.clsCommon.fcnCreateKey("RC", DateTime.Now.Year.ToString().Substring(2, 2));
 
                 objTBLRECOVERY.RESPOND_FILE = "0000000000";
                 foreach (GridViewRow tmpGridViewRow in grvDataRequire.Rows)
@@ -458,7 +458,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 if (objTBLRECOVERY == null)
                 {
                     mdlTBLRECOVERY.Rollback();
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                     objBRIVANEXSession.Remove(i_strMSG_KEY);
 
                     subUpdateUI(DBAction.INPUT);
@@ -471,7 +471,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                   || !clsCommon.fcnIsEdit(1, objTBLRECOVERY.TRX_STATUS) || objTBLRECOVERY.ORIG_ID != (string)Session["gstrLoginID"])
                 {
                     mdlTBLRECOVERY.Rollback();
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                     subShowRecord(objTBLRECOVERY.ID);
                     return;
                 }
@@ -569,7 +569,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 if (objTBLRECOVERY == null)
                 {
                     mdlTBLRECOVERY.Rollback();
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                     objBRIVANEXSession.Remove(i_strMSG_KEY);
 
                     subUpdateUI(DBAction.INPUT);
@@ -582,7 +582,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                   || !clsCommon.fcnIsEdit(1, objTBLRECOVERY.TRX_STATUS) || objTBLRECOVERY.ORIG_ID != (string)Session["gstrLoginID"])
                 {
                     mdlTBLRECOVERY.Rollback();
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error);
                     subShowRecord(objTBLRECOVERY.ID);
                     return;
                 }
@@ -671,7 +671,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
 
                 // The browse list is kept under C_arrID, so it persists across postbacks and
                 // between this page and the list page.
-                objBRIVANEXSession = new BRIVANEX.Common.BRIVANEXSession(C_arrID);
+                objBRIVANEXSession = new CITAD.Common.CITADSession(C_arrID);
                 _strUserID = (string)Session["gstrLoginID"];
                 _strCIDate = (string)Application["gstrCI_Date"];
                 if (!this.Page.IsPostBack)
@@ -690,7 +690,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("TaoYeuCauKhoiPhucDuLieuTuRPC.frmRestoreFromRPCCreate.Page_Load", ex.Message);
-                MessageBox1.Show("MSG001: " + BRIVANEX.Common.clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -702,7 +702,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + BRIVANEX.Common.clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -737,12 +737,12 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 }
                 else
                 {
-                    MessageBox1.Show("MORG116: " + clsCommon.fcnGetMessage("MORG116"), BRIVANEX.Common.MessageBoxType.SQLError);
+                    MessageBox1.Show("MORG116: " + clsCommon.fcnGetMessage("MORG116"), CITAD.Common.MessageBoxType.Error);
                 }
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -757,7 +757,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + BRIVANEX.Common.clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -769,7 +769,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + BRIVANEX.Common.clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 
@@ -781,7 +781,7 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
             }
             catch (Exception)
             {
-                MessageBox1.Show("MSG001: " + BRIVANEX.Common.clsCommon.fcnGetMessage("MSG001"), BRIVANEX.Common.MessageBoxType.SQLError);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
         }
 

@@ -26,6 +26,6 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
         protected System.Web.UI.WebControls.Label lblCount;
         protected System.Web.UI.WebControls.Label lblTongSo;
         protected System.Web.UI.WebControls.HiddenField hidMSG_KEY;
-        protected BRIVANEX.Controls.MessageBox MessageBox1;
+        protected CITAD.Controls.MessageBox MessageBox1;
     }
 }

@@ -3,10 +3,10 @@ using System.Data;
 using System.Linq;
 using System.Web.UI;
 using NHibernate;
-using BRIVANEX.Data;
-using BRIVANEX.Core;
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Common;
+using CITAD.Data;
+using CITAD.Core;
+using CITAD.Core.Domain;
+using CITAD.Common;
 using System.Globalization;
 using System.Collections;
 using System.Collections.Generic;
@@ -23,7 +23,7 @@ namespace BRIVANEX.Web.Modules.CIGATEWAY_Monitoring
         TBLTRANSACTIONMSG_ORGModule m_mdlTBLTRANSACTIONMSG_ORG = new TBLTRANSACTIONMSG_ORGModule();
         TBLSERVICE_LISTModule m_mdlTBLSERVICE_LIST = new TBLSERVICE_LISTModule();
         #endregion
-        private BRIVANEXSession objBRIVANEXSession;
+        private CITADSession objBRIVANEXSession;
         private ITransaction stran;
 
         private enum eFormStatus

@@ -81,7 +81,7 @@ namespace BRIVANEX.Web.Modules.CIGATEWAY_Monitoring
         protected global::System.Web.UI.WebControls.HiddenField hidID;
         protected global::System.Web.UI.WebControls.HiddenField hidMAC;
         protected global::System.Web.UI.WebControls.HiddenField hidMasterForm;
-        protected global::BRIVANEX.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
         protected global::System.Web.UI.WebControls.HiddenField hidModalPopup;
     }
 }

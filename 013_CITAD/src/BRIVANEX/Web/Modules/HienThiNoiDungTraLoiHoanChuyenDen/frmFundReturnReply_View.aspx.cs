@@ -6,9 +6,9 @@ using System.Web.UI.WebControls;
 using NHibernate;
 using AjaxControlToolkit;
 
-using BRIVANEX.Common;
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Data;
+using CITAD.Common;
+using CITAD.Core.Domain;
+using CITAD.Data;
 
 namespace BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen
 {
@@ -104,7 +104,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen
         protected Button btnReturnList;
         protected Label lblIndexOf;
         protected Label lblCount;
-        protected global::BRIVANEX.Controls.MessageBox MessageBox1;
+        protected global::CITAD.Controls.MessageBox MessageBox1;
         protected HiddenField hidMAC;
         protected HiddenField hidTrx_Type;
         protected HiddenField hidFocusControlName;
@@ -119,7 +119,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen
         protected HiddenField hidR_Indirect_ID;
         protected HiddenField hidMasterForm;
 
-        private BRIVANEXSession objBRIVANEXSession;
+        private CITADSession objBRIVANEXSession;
 
         private ISession NHibernateSession
         {
@@ -134,7 +134,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen
             {
                 // Reads the list of return IDs stored under "pstrTrxList". Its order decides the
                 // browse order.
-                objBRIVANEXSession = new BRIVANEXSession("pstrTrxList");
+                objBRIVANEXSession = new CITADSession("pstrTrxList");
                 MessageBox1.ScriptManager1 = ScriptManager1;
 
                 if (this.Page.IsPostBack == false)

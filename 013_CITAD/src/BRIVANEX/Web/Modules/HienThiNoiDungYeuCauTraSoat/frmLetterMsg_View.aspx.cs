@@ -10,11 +10,10 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Globalization;
-using BRIVANEX.Core.Domain;
-using BRIVANEX.Common;
-using BRIVANEX.Security;
-using BRIVANEX.Data;
-using BRIVANEX.MaHoa;
+using CITAD.Core.Domain;
+using CITAD.Common;
+using CITAD.Data;
+using CITAD.MaHoa;
 using System.Data;
 
 #endregion
@@ -34,7 +33,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat
 		#endregion
 
 		#region "Define Object"
-		private BRIVANEX.Common.BRIVANEXSession objBRIVANEXSession;
+		private CITAD.Common.CITADSession objBRIVANEXSession;
 		private TBLLETTER_MSG m_objLetterMsg = null;
 		NHibernate.ITransaction stran;
 		#endregion
@@ -53,7 +52,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat
 		#region "Private Properties"
 		private NHibernate.ISession NHibernateSession
 		{
-			get { return BRIVANEX.Data.NHibernateSessionManager.Instance.GetSession(); }
+			get { return CITAD.Data.NHibernateSessionManager.Instance.GetSession(); }
 		}
 		#endregion
 
@@ -94,7 +93,7 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat
 		{
 			try
 			{
-				objBRIVANEXSession = new BRIVANEX.Common.BRIVANEXSession("pstrTrxList");
+				objBRIVANEXSession = new CITAD.Common.CITADSession("pstrTrxList");
 
 				if (objBRIVANEXSession.Count > 1)
 				{

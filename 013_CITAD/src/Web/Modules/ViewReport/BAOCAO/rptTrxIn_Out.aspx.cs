@@ -7,7 +7,6 @@ using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.ReportSource;
 using CrystalDecisions.Shared;
 using System.Data.SqlClient;
-using CITAD.BAOCAO;
 using CITAD.Common;
 using CITAD.Data;
 using CITAD.Core.Domain;
