@@ -2,7 +2,6 @@ Imports System.IO
 Imports Microsoft.VisualBasic.FileIO
 Imports Common
 Imports Common.CommonUsing
-Imports DBTools.DAL
 Imports System.Globalization
 Imports System.Threading
 Imports System.Windows.Forms

@@ -95,7 +95,7 @@ Partial Public Class clsGWCITAD
         If obj2String(dr.Item("OPERT1")) <> "" Then
             ' Quotes are doubled to keep the value inside the SQL literal. An empty OPERT1 skips
             ' this check.
-            If subCountdata("TBLOPERATION1", , , objDALValidate, "OPERT1 = '" & obj2String(dr.Item("OPERT1")).Replace("'", "''") & "'") <= 0 Then
+            If subCountdata("TBLOPERATION1", Nothing, Nothing, objDALValidate, "OPERT1 = '" & obj2String(dr.Item("OPERT1")).Replace("'", "''") & "'") <= 0 Then
                 rescode = "1XXX"
                 dr("RESPONSE_CODE") = rescode
                 sErrorCode = "OPERT1"
@@ -114,14 +114,14 @@ Partial Public Class clsGWCITAD
             strTRX_TYPE = obj2String(dr.Item("TRX_TYPE"))
             ' OPERT2 is first looked up as an ID in tbltrx_type. Only when it is not found there
             ' must it exist in TBLOPERATION2.
-            If (subCountdata(sTbl, , , objDALValidate, "ID='" & obj2String(dr.Item("OPERT2")).Replace("'", "''") & "'") > 0) Then
+            If (subCountdata(sTbl, Nothing, Nothing, objDALValidate, "ID='" & obj2String(dr.Item("OPERT2")).Replace("'", "''") & "'") > 0) Then
                 If fncValidateImpTrxInterbankMarket(objDALValidate, strREFERENCE, strTRX_TYPE, strOPERT2, strRV_CODE, errField, strErrMessege) = False Then
                     dr.Item("RESPONSE_CODE") = rescode
                     sErrorCode = errField
                     sErrorMsg = sErrorMsgHead & sErrorCode & ":" & strErrMessege
                     Return False
                 End If
-            ElseIf subCountdata("TBLOPERATION2", , , objDALValidate, "OPERT2 = '" & obj2String(dr.Item("OPERT2")).Replace("'", "''") & "'") <= 0 Then
+            ElseIf subCountdata("TBLOPERATION2", Nothing, Nothing, objDALValidate, "OPERT2 = '" & obj2String(dr.Item("OPERT2")).Replace("'", "''") & "'") <= 0 Then
                 rescode = "1XXX"
                 dr("RESPONSE_CODE") = rescode
                 sErrorCode = "OPERT2"

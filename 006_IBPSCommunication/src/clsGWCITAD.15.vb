@@ -195,7 +195,7 @@ Partial Public Class clsGWCITAD
                             For iCounter = 0 To dsFile.Rows.Count - 1
                                 dsFile.Rows(iCounter)("ProcessingTime") = sCurDateTime
                             Next
-                            Table2DB(dsFile, PrimaryKeysResult, Nothing, objDALTable, objDALFileDefine)
+                            Table2DB(dsFile, PrimaryKeysResult, Nothing, objDALTable, objDALFileDefine, Nothing)
                             '7.Write log error
                         Case Else
                             ' On a parse failure, one response file carries the reader's error
@@ -262,7 +262,7 @@ Partial Public Class clsGWCITAD
         Dim sGWValueColumns() As String
         Dim sGWValueColumns1() As String
 
-        If DBType.ToUpper() = "SQL" Then
+        If Common.CommonUsing.DBType.ToUpper() = "SQL" Then
             ' This method takes OPTIONCODE '0' or null, and the _Auto variant takes '1'. Keep the
             ' two filters disjoint, or one row would be picked by both.
             sWhere = " TRX_DATE = '" & _TRX_DATE & "' AND CHECK_CODE = '00' AND (OPTIONCODE ='0' OR OPTIONCODE is Null)"
@@ -295,7 +295,7 @@ Partial Public Class clsGWCITAD
         Dim sGWValueColumns() As String
         Dim sGWValueColumns1() As String
 
-        If DBType.ToUpper() = "SQL" Then
+        If Common.CommonUsing.DBType.ToUpper() = "SQL" Then
             ' This is the same row filter as subGateWay2CITAD. Only the transfer routine, the CI
             ' validator and the map differ.
             sWhere = " TRX_DATE = '" & _TRX_DATE & "' AND CHECK_CODE = '00' AND (OPTIONCODE ='0' OR OPTIONCODE is Null)"
@@ -327,7 +327,7 @@ Partial Public Class clsGWCITAD
 
         ' This takes only OPTIONCODE '1' rows, which subGateWay2CITAD leaves alone, and checks
         ' them with ValidateCIfromGW_Auto.
-        If DBType.ToUpper() = "SQL" Then
+        If Common.CommonUsing.DBType.ToUpper() = "SQL" Then
             sWhere = " TRX_DATE = '" & _TRX_DATE & "' AND CHECK_CODE = '00' AND OPTIONCODE ='1'"
         Else
             sWhere = " TRX_DATE = '" & _TRX_DATE & "' AND CHECK_CODE = '00' AND OPTIONCODE ='1' AND rownum  <= 1000 "
@@ -389,7 +389,7 @@ Partial Public Class clsGWCITAD
         Dim sGWValueColumns() As String
         Dim sGWValueColumns1() As String
         sWhere = ""
-        If DBType.ToUpper() = "SQL" Then
+        If Common.CommonUsing.DBType.ToUpper() = "SQL" Then
             ' The lookback starts at BackDate of the transaction date, so earlier days' incoming
             ' rows are still picked. '_000' matches any 4-character code ending in 000. '_____1%'
             ' needs '1' in the sixth position of TRX_STATUS.
@@ -425,7 +425,7 @@ Partial Public Class clsGWCITAD
         Dim sGWValueColumns() As String
         Dim sGWValueColumns1() As String
         sWhere = ""
-        If DBType.ToUpper() = "SQL" Then
+        If Common.CommonUsing.DBType.ToUpper() = "SQL" Then
             sWhere = " TRX_DATE >= '" & BackDate(_TRX_DATE, iBackDate) & _
             "' AND R_CI_ID = '" & _BANK_ID & _
             "' AND (GTW_FLAG = '0' or GTW_FLAG is null) AND Response_code like '_000' AND TRX_STATUS like '_____1%' AND Process in ('7','11') "

@@ -140,7 +140,7 @@ Partial Public Class clsGWCITAD
 
         Call subReadConfigDB(sConfigFile, sDBType, sServerName, sDatabaseName, sUserName, sPassword)
         If (objDal Is Nothing) Then
-            objDal = New DAL(DBTools.DBType.Oracle)
+            objDal = New DAL("ORA")
         End If
         objDal.DBType = sDBType
         objDal.ServerName = sServerName

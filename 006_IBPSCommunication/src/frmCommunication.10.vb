@@ -312,7 +312,7 @@ Partial Public Class frmCommunication
             If Not DUN Is Nothing Then
                 ' The link can drop outside this code. Running the hang-up path then keeps the
                 ' form's connection state in step with the dial-up entry.
-                If DUN.Active(sDialName) = False Then
+                If DUN.isConnect(sDialName) = False Then
                     subDisConnectRPC2()
                 End If
             End If
@@ -370,7 +370,7 @@ Partial Public Class frmCommunication
 
             ' Truong hop bi tat '
             If Not DUN Is Nothing Then
-                If DUN.Active(sDialName) = False Then
+                If DUN.isConnect(sDialName) = False Then
                     subDisConnectRPC2()
                     ' Unlike the first variant, this clears isConnectRPC directly, so the next
                     ' pass takes the redial branch.
@@ -433,7 +433,7 @@ Partial Public Class frmCommunication
             Exit Sub
         End If
         ' Check co Connect voi Sever hay ko '
-        If DUN.Active(sDialName) Then
+        If DUN.isConnect(sDialName) Then
             DUN.Hangup(sDialName)
         End If
     End Sub

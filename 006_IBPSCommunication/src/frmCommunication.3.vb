@@ -228,7 +228,7 @@ Partial Public Class frmCommunication
             If gCONNECT_TYPE = "3" Then
                 If (Not DUN Is Nothing) Then
                     ' Reuses a connection that is already up instead of dialing again.
-                    If (DUN.isConnected(sDialName) = True) Then
+                    If (DUN.isConnect(sDialName) = True) Then
                         Return 0
                     End If
                 Else

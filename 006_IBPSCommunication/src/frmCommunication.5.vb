@@ -153,7 +153,7 @@ Partial Public Class frmCommunication
             For Each FileinArray As FileInfo In DirInfo.GetFiles
                 sFileName = FileinArray.Name
                 sFileFullPath = FileinArray.FullName
-                sMsgID = fcnGetDescriptionFile_Type(sFileName)
+                sMsgID = fcnGetDescriptionFile_Type(sFileName, "", "")
                 ' File type "05" turns the gateway off only for a bank whose ID characters 3-5
                 ' equal 204 and whose name carries today's gTRX_DATE in characters 7-14. The saved
                 ' value is put back after each file and after the loop.

@@ -283,10 +283,10 @@ Partial Public Class frmCommunication
         ' Keeps a single log window. A new one is made only if none exists or the last one was
         ' closed and disposed.
         If flog Is Nothing Then
-            flog = New fViewLog()
+            flog = New frmViewLog()
             flog.Show()
         ElseIf flog.IsDisposed Then
-            flog = New fViewLog()
+            flog = New frmViewLog()
             flog.Show()
         End If
         flog.Focus()

@@ -149,7 +149,7 @@ Partial Public Class frmCommunication
     Dim isExistFileQueueError As Boolean = False
 
     Dim sDialName As String = "IBPS_Dialup"
-    Dim flog As fViewLog
+    Dim flog As frmViewLog
     Dim fSeach As FrmSearch
     Dim fUpdate As FrmUpdateFile
     Dim dtAuto As DataTable

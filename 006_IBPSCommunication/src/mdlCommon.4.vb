@@ -2,7 +2,6 @@ Imports System.IO
 Imports DBTools
 Imports Common.CommonUsing
 Imports FormCommon.frmCommon
-Imports Interop.Dialup
 Imports System.Threading.Thread
 Imports System.Security.Cryptography
 Partial Module mdlCommon

@@ -141,7 +141,7 @@ Partial Module mdlCommon
             Dim STAThreadAttribute As New System.STAThreadAttribute
             'Buoc 1: Connect to CITAD database
             objDAL_CITAD = New DBTools.DAL("SQL")
-            objDAL_CITAD.DBType = DBType
+            objDAL_CITAD.DBType = Common.CommonUsing.DBType
             objDAL_CITAD.ServerName = DBServerName
             objDAL_CITAD.DatabaseName = DBDatabaseName
             objDAL_CITAD.UserName = DBUserName

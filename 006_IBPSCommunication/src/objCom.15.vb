@@ -37,7 +37,7 @@ Partial Public Class objCom
         Dim i As Integer
         Dim strSerial As String = "10000001"
         Try
-            If DBType = "SQL" Then
+            If Common.CommonUsing.DBType = "SQL" Then
                 ' ISNULL (and DECODE on Oracle) turn a date with no rows into 0, so the first
                 ' serial of a day is 1.
                 strSql = "SELECT " & "ISNULL(MAX(TRX_SERIAL),0)" & " as TRX_SERIAL FROM TBLGEN WHERE TRX_DATE = '" & Replace(sTRX_DATE, "'", "''") & "'"
@@ -96,7 +96,7 @@ Partial Public Class objCom
         Dim i As Integer
         Dim strSerial As String = "100000001"
         Try
-            If DBType = "SQL" Then
+            If Common.CommonUsing.DBType = "SQL" Then
                 strSql = "SELECT " & "ISNULL(MAX(TRX_SERIAL),0)" & " as TRX_SERIAL FROM TBLGEN_LETTER WHERE TRX_DATE = '" & Replace(sTRX_DATE, "'", "''") & "'"
             Else
                 strSql = "SELECT " & "DECODE(MAX(TRX_SERIAL),null,0 ,MAX(TRX_SERIAL))" & " as TRX_SERIAL FROM TBLGEN_LETTER WHERE TRX_DATE = '" & Replace(sTRX_DATE, "'", "''") & "'"
@@ -174,7 +174,7 @@ Partial Public Class objCom
                 End If
             End If
 
-            If DBType = "SQL" Then
+            If Common.CommonUsing.DBType = "SQL" Then
                 strSql = "SELECT " & "ISNULL(MAX(CURRENTKEY),0)" & " as CURRENTKEY FROM " & tb_Name & " WHERE SERV_CODE='" & Replace(sSERV_CODE, "'", "''") & "' AND CURRENYEAR='" & Replace(sYear, "'", "''") & "'"
             Else
                 strSql = "SELECT " & "DECODE( MAX(CURRENTKEY),null,0 ,MAX(CURRENTKEY)) " & " as CURRENTKEY FROM " & tb_Name & " WHERE SERV_CODE='" & Replace(sSERV_CODE, "'", "''") & "' AND CURRENYEAR='" & Replace(sYear, "'", "''") & "'"
@@ -234,7 +234,7 @@ Partial Public Class objCom
         Dim strSql As String
         Dim i, j As Integer
         Try
-            If DBType = "SQL" Then
+            If Common.CommonUsing.DBType = "SQL" Then
                 strSql = "SELECT " & "ISNULL(MAX(CURRENTKEY),0)" & " as CURRENTKEY FROM TBLGENKEY_LETTER WHERE SERV_CODE='" & Replace(sSERV_CODE, "'", "''") & "' AND CURRENYEAR='" & Replace(sYear, "'", "''") & "'"
             Else
                 strSql = "SELECT " & "DECODE( MAX(CURRENTKEY),null,0 ,MAX(CURRENTKEY)) " & " as CURRENTKEY FROM TBLGENKEY_LETTER WHERE SERV_CODE='" & Replace(sSERV_CODE, "'", "''") & "' AND CURRENYEAR='" & Replace(sYear, "'", "''") & "'"
@@ -293,7 +293,7 @@ Partial Public Class objCom
         Dim strRelationB As String = "00000001"
         Dim intCurrRelationB As Integer = 0
         Try
-            If DBType = "SQL" Then
+            If Common.CommonUsing.DBType = "SQL" Then
                 strSql = "SELECT " & "ISNULL(MAX(RELATION_B),0)" & " as RELATION_B FROM TBLGEN WHERE TRX_DATE = '" & Replace(i_strDate, "'", "''") & "'"
             Else
                 strSql = "SELECT " & "DECODE( MAX(RELATION_B),null,0 ,MAX(RELATION_B)) " & " as RELATION_B FROM TBLGEN WHERE TRX_DATE = '" & Replace(i_strDate, "'", "''") & "'"

@@ -263,7 +263,7 @@ Partial Public Class objCom
                                     sValue = sValue.Trim.Replace("'", "''")
                                     columnName = columnName & "," & field.FieldName
                                     'Neu SQL
-                                    If DBType.ToUpper = "SQL" Then
+                                    If Common.CommonUsing.DBType.ToUpper = "SQL" Then
                                         ' The N prefix makes SQL Server treat the value as a
                                         ' Unicode literal, keeping non-ASCII text in the content.
                                         columnValue = columnValue & ",N'" & sValue & "'"
