@@ -52,7 +52,7 @@ Public Class FormCommonTests
             Assert.Equal(DialogResult.OK, frm.DialogResult)
         End Using
         Dim sType As String = "", sServer As String = "", sDb As String = "", sUser As String = "", sPass As String = ""
-        Common.CommonUsing.subReadConfigDB(sFile, sType, sServer, sDb, sUser, sPass)
+        Global.Common.CommonUsing.subReadConfigDB(sFile, sType, sServer, sDb, sUser, sPass)
         Assert.Equal(New String() {"ORA", "db-host", "127.0.0.1:3307/CITAD", "citad", "citad"}, New String() {sType, sServer, sDb, sUser, sPass})
         File.Delete(sFile)
     End Sub
@@ -60,7 +60,7 @@ Public Class FormCommonTests
     <Fact>
     Public Sub MessageClosesItselfAfterItsInterval()
         Using frm As New FormCommon.FrmMessage
-            Common.CommonUsing.subSetText(frm.lblMessage, "Cập nhật phiên bản thành công")
+            Global.Common.CommonUsing.subSetText(frm.lblMessage, "Cập nhật phiên bản thành công")
             frm.setInterval(1000)
             Dim sw As Stopwatch = Stopwatch.StartNew()
             frm.ShowDialog()

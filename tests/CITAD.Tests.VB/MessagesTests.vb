@@ -30,8 +30,8 @@ Public Class MessagesTests
 
     Private Shared Sub LookupInDomain()
         Dim domain As AppDomain = AppDomain.CurrentDomain
-        Common.CommonUsing.gLang = CStr(domain.GetData("lang"))
-        domain.SetData("text", Common.CommonUsing.fcnGetMessage(CStr(domain.GetData("key"))))
+        Global.Common.CommonUsing.gLang = CStr(domain.GetData("lang"))
+        domain.SetData("text", Global.Common.CommonUsing.fcnGetMessage(CStr(domain.GetData("key"))))
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Public Class AppCancel
 
     '''<summary>
@@ -179,6 +179,6 @@ Partial Public Class AppCancel
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MessageBox1 As Global.BRIVANEX.Controls.MessageBox
+    Protected WithEvents MessageBox1 As Global.CITAD.Controls.MessageBox
 End Class
 End Namespace

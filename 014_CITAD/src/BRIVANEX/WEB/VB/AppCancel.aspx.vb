@@ -3,15 +3,13 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
 Imports System.Web.UI.WebControls
-Imports BRIVANEX.Common
-Imports BRIVANEX.Core
-Imports BRIVANEX.Core.BusinessObject
-Imports BRIVANEX.Core.Domain
-Imports BRIVANEX.Core.Interface
-Imports BRIVANEX.Data
-Imports BRIVANEX.Web
+Imports CITAD.Common
+Imports CITAD.Core
+Imports CITAD.Core.Domain
+Imports CITAD.Data
+Imports CITAD.Web
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Public Class AppCancel
     Inherits System.Web.UI.Page
 
@@ -26,7 +24,7 @@ Public Class AppCancel
     'Create Array name
     Private Const C_arrID As String = "arrID_KIEMSOATLENHHUYGIAODICH"
 
-    Private objBRIVANEXSession As BRIVANEXSession
+    Private objBRIVANEXSession As CITADSession
 
     Private Sub subInitCboStatus()
 
@@ -48,7 +46,7 @@ Public Class AppCancel
         Dim sGridSize As String
         Dim objDAL As New clsDAL
         Dim strSubStr As String = "SUBSTR"
-        If objDAL.DataBaseType = eDataBaseType.SQLSERVER Then
+        If objDAL.DataBaseType = eDataBaseType.MSSQL Then
             strSubStr = "SUBSTRING"
         End If
         Dim strListTrxType As String
@@ -143,7 +141,7 @@ Public Class AppCancel
         Dim strLog As String = ""
         Dim strESIGN As String
         Dim sSign As String = ""
-        Dim objUSER_CERT As USER_CERT
+        Dim objUSER_CERT As TBLCERT_INFO
 
         If USE_ESIGN Then
             'Get USER_CERT_ID
@@ -174,7 +172,7 @@ Public Class AppCancel
         MessageBox1.ScriptManager1 = ScriptManager1
 
         'Create a session
-        objBRIVANEXSession = New BRIVANEXSession(C_arrID)
+        objBRIVANEXSession = New CITADSession(C_arrID)
         txtMessage.Visible = False
         If Not Page.IsPostBack Then
             If Me.USE_ESIGN Then
@@ -267,7 +265,7 @@ Public Class AppCancel
         End Try
     End Sub
 
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
 
         Try
             If Not Session("gstrLanguage") Is Nothing Then

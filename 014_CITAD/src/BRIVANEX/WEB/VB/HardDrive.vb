@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 ''' <summary>
 ''' Plain holder for a drive's model, type and serial number; each value stays Nothing until it is
 ''' set.

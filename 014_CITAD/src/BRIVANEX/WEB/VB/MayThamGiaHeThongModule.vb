@@ -1,12 +1,12 @@
 Imports Microsoft.VisualBasic
 Imports System.Data.OleDb
-Imports BRIVANEX.Common
-Imports BRIVANEX.Data
-Imports BRIVANEX.Core.Domain
+Imports CITAD.Common
+Imports CITAD.Data
+Imports CITAD.Core.Domain
 Imports System.Web
 Imports System.Web.UI.WebControls
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Public Class MayThamGiaHeThongModule
 
 #Region "-----------Lst Module-------------"

@@ -1,4 +1,4 @@
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Public Class NotUsing
 
     '''<summary>
@@ -188,7 +188,7 @@ Partial Public Class NotUsing
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MessageBox1 As Global.BRIVANEX.Controls.MessageBox
+    Protected WithEvents MessageBox1 As Global.CITAD.Controls.MessageBox
 
     '''<summary>
     '''ModalPopupExtender1 control.

@@ -1,10 +1,10 @@
 Imports System.Web.UI.WebControls
 Imports NumberToChar
-Imports BRIVANEX.Common.clsCommon
-Imports BRIVANEX.Data
+Imports CITAD.Common.clsCommon
+Imports CITAD.Data
 
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Public Class NotUsing
     Inherits System.Web.UI.Page
     Dim v_index As Integer = 0
@@ -110,7 +110,7 @@ Public Class NotUsing
 
             Catch ex As Exception
                 fcnWriteLogFile("NotUsing.fcnCheckDate", ex.Message)
-                MessageBox1.Show("Vmsg20: " & fcnGetMessage("Vmsg20"), Common.MessageBoxType.Information)
+                MessageBox1.Show("Vmsg20: " & fcnGetMessage("Vmsg20"), Global.CITAD.Common.MessageBoxType.Info)
                 Return False
             End Try
             ' Kiem tra dieu kien
@@ -123,7 +123,7 @@ Public Class NotUsing
             ' yyyyMMdd puts the most significant field first, so a numeric comparison matches the
             ' date order.
             If (Convert.ToInt64(v_strDateFrom) > Convert.ToInt64(v_strDateTo)) Then
-                MessageBox1.Show("BCIMSG06: " & fcnGetMessage("BCIMSG06"), Common.MessageBoxType.Information)
+                MessageBox1.Show("BCIMSG06: " & fcnGetMessage("BCIMSG06"), Global.CITAD.Common.MessageBoxType.Info)
                 Return False
             End If
 
@@ -150,7 +150,7 @@ Public Class NotUsing
             Else
                 v_blnFlag = False
                 'Cấu hình hiển thị thông báo
-                MessageBox1.Show("VMSG20: " & fcnGetMessage("Vmsg20"), Common.MessageBoxType.Information)
+                MessageBox1.Show("VMSG20: " & fcnGetMessage("Vmsg20"), Global.CITAD.Common.MessageBoxType.Info)
 
             End If
         Else
@@ -408,7 +408,7 @@ Public Class NotUsing
         Try
             Dim v_blnResult As Boolean = False
             If (v_ds.Tables(0).Rows.Count < 1) Then
-                MessageBox1.Show("IGB00R29: " & fcnGetMessage("IGB00R29"), Common.MessageBoxType.Information)
+                MessageBox1.Show("IGB00R29: " & fcnGetMessage("IGB00R29"), Global.CITAD.Common.MessageBoxType.Info)
                 v_blnResult = False
             Else
                 v_blnResult = True

@@ -3,13 +3,12 @@ Imports System.Data.OleDb
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BRIVANEX.Common
-Imports BRIVANEX.Data
-Imports BRIVANEX.Core.Domain
+Imports CITAD.Common
+Imports CITAD.Data
+Imports CITAD.Core.Domain
 Imports System.Collections.Generic
-Imports BRIVANEX.PALMVEIN.Utilities
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Class PCDetail
     Inherits System.Web.UI.Page
 
@@ -129,12 +128,12 @@ Partial Class PCDetail
             ' A blank or whitespace-only name stops here with warning IGB00R17, and nothing is
             ' written.
             If txtCOMPUTER_NAME.Text.Trim = "" Then
-                MessageBox1.Show("IGB00R17: " + clsCommon.fcnGetMessage("IGB00R17"), BRIVANEX.Common.MessageBoxType.Warning)
+                MessageBox1.Show("IGB00R17: " + clsCommon.fcnGetMessage("IGB00R17"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return
             End If
             fcnUpdateHDDserial(CInt(Session("HDD_ID_MayThamGiaHeThong").ToString))
 
-            MessageBox1.Show("IGB00R16: " + clsCommon.fcnGetMessage("IGB00R16"), BRIVANEX.Common.MessageBoxType.Info)
+            MessageBox1.Show("IGB00R16: " + clsCommon.fcnGetMessage("IGB00R16"), Global.CITAD.Common.MessageBoxType.Info)
         Catch ex As Exception
             Throw (ex)
         End Try
@@ -157,7 +156,7 @@ Partial Class PCDetail
                     fcnLoadHddSerial(CInt(CLng(Session("HDD_ID_MayThamGiaHeThong").ToString)))
                 Else
                     subShowMessage("Phải chọn Mã cần sửa")
-                    MessageBox1.Show("IGB00R15: " + clsCommon.fcnGetMessage("IGB00R15"), BRIVANEX.Common.MessageBoxType.Warning)
+                    MessageBox1.Show("IGB00R15: " + clsCommon.fcnGetMessage("IGB00R15"), Global.CITAD.Common.MessageBoxType.Warning)
                 End If
                 txtCOMPUTER_NAME.Focus()
             End If

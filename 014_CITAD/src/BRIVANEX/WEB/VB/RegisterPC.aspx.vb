@@ -1,17 +1,17 @@
 #Region "Imports"
 
-Imports BRIVANEX.Controls
+Imports CITAD.Controls
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Math
-Imports BRIVANEX.Data
-Imports BRIVANEX.Core.Domain
-Imports BRIVANEX.Common
+Imports CITAD.Data
+Imports CITAD.Core.Domain
+Imports CITAD.Common
 
 #End Region
 
 #Region "Translate Zone"
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Class RegisterPC
     Inherits System.Web.UI.Page
 
@@ -89,18 +89,18 @@ Partial Class RegisterPC
         Dim lstHDD_SERIAL As List(Of TBLHDD_SERIAL) = oHDD_SERIALModule.GetAll
         For Each oItem As TBLHDD_SERIAL In lstHDD_SERIAL
             If oItem.HDD_SERIAL = txtManualHDD_SERIAL.Text.Trim Then
-                MessageBox1.Show("PhysicalAddressAlreadyExisted: " & clsCommon.fcnGetMessage("PhysicalAddressAlreadyExisted"), MessageBoxType.ErrorMsg)
+                MessageBox1.Show("PhysicalAddressAlreadyExisted: " & clsCommon.fcnGetMessage("PhysicalAddressAlreadyExisted"), MessageBoxType.Error)
                 Return False
             End If
         Next
 
         If txtManualCOMPUTER_NAME.Text.Trim = "" Then
-            MessageBox1.Show("MORG133: " & clsCommon.fcnGetMessage("MORG133"), MessageBoxType.ErrorMsg)
+            MessageBox1.Show("MORG133: " & clsCommon.fcnGetMessage("MORG133"), MessageBoxType.Error)
             Return False
         End If
 
         If txtManualHDD_SERIAL.Text.Trim = "" Then
-            MessageBox1.Show("MORG134: " & clsCommon.fcnGetMessage("MORG134"), MessageBoxType.ErrorMsg)
+            MessageBox1.Show("MORG134: " & clsCommon.fcnGetMessage("MORG134"), MessageBoxType.Error)
             Return False
         End If
 
@@ -146,7 +146,7 @@ Partial Class RegisterPC
 
             HDD_SERIALModule.Save(objHDD_SERIAL)
             HDD_SERIALModule.Commit()
-            MessageBox1.Show("MORG132: " & clsCommon.fcnGetMessage("MORG132"), MessageBoxType.InfoMsg)
+            MessageBox1.Show("MORG132: " & clsCommon.fcnGetMessage("MORG132"), MessageBoxType.Info)
 
             ' The form is cleared only after a successful commit, so a failed entry stays on
             ' screen for correction.
@@ -154,7 +154,7 @@ Partial Class RegisterPC
 
         Catch ex As Exception
             ' Unlike subRegisterPC, the error is shown and not rethrown.
-            MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), MessageBoxType.ErrorMsg)
+            MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error)
             HDD_SERIALModule.Rollback()
         End Try
 

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Public Class UserList
 
     '''<summary>
@@ -155,7 +155,7 @@ Partial Public Class UserList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MessageBox1 As Global.BRIVANEX.Controls.MessageBox
+    Protected WithEvents MessageBox1 As Global.CITAD.Controls.MessageBox
 
     '''<summary>
     '''ModalPopupExtenderUList control.

@@ -3,16 +3,16 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 
-Imports BRIVANEX.Common
-Imports BRIVANEX.Data
-Imports BRIVANEX.Core
-Imports BRIVANEX.Core.Domain
-Namespace BRIVANEX.WEB.VB
+Imports CITAD.Common
+Imports CITAD.Data
+Imports CITAD.Core
+Imports CITAD.Core.Domain
+Namespace CITAD.WEB.VB
 Partial Class UserList
     Inherits System.Web.UI.Page
 
     Dim v_index As Integer = 0
-    Dim m_objBRIVANEXSession As BRIVANEXSession
+    Dim m_objBRIVANEXSession As CITADSession
 
 #Region " Enum "
 
@@ -35,7 +35,7 @@ Partial Class UserList
     ''' With no language in Session the page uses en-US. Any other value must be a valid culture
     ''' name, or the CultureInfo constructor throws.
     ''' </summary>
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Dim mstrLanguage As String
         mstrLanguage = "en-US"
         If (Not Session("gstrLanguage") Is Nothing) Then
@@ -89,7 +89,7 @@ Partial Class UserList
                     If v_NoOfCheck > 0 Then
                         subDeleteUsers()
                     Else
-                        MessageBox1.Show("IGB00R21: " & clsCommon.fcnGetMessage("IGB00R21"), MessageBoxType.eDisplay)
+                        MessageBox1.Show("IGB00R21: " & clsCommon.fcnGetMessage("IGB00R21"), MessageBoxType.Info)
                     End If
                 ' The Case strings must match the Value of each menu item exactly, including
                 ' "mnuIquiry".
@@ -371,7 +371,7 @@ Partial Class UserList
         If v_NoOfCheck = 1 Then
             Response.Redirect("~/Modules/TaoNguoiSuDung/UserDetail.aspx", False)
         Else
-            MessageBox1.Show("IGB00R22: " & clsCommon.fcnGetMessage("IGB00R22"), MessageBoxType.eDisplay)
+            MessageBox1.Show("IGB00R22: " & clsCommon.fcnGetMessage("IGB00R22"), MessageBoxType.Info)
         End If
     End Sub
 #End Region
@@ -437,7 +437,7 @@ Partial Class UserList
                 End With
             Next
             If v_NoOfCheck = 0 Or m_objBRIVANEXSession.Count = 0 Then
-                MessageBox1.Show("IGB00R21: " & clsCommon.fcnGetMessage("IGB00R21"), MessageBoxType.eDisplay)
+                MessageBox1.Show("IGB00R21: " & clsCommon.fcnGetMessage("IGB00R21"), MessageBoxType.Info)
             Else
                 ' Each checked user is handled on its own. The logged-in user and "admin"
                 ' (compared exactly, case-sensitive, after Trim) are skipped with a message. Users
@@ -446,9 +446,9 @@ Partial Class UserList
                     v_strUserID = m_objBRIVANEXSession.Item(i)
                     v_strLoginID = Session("gstrLoginID").ToString()
                     If v_strUserID.Trim() = v_strLoginID.Trim() Then
-                        MessageBox1.Show("ULMSG3: " & clsCommon.fcnGetMessage("ULMSG3"), MessageBoxType.eDisplay)
+                        MessageBox1.Show("ULMSG3: " & clsCommon.fcnGetMessage("ULMSG3"), MessageBoxType.Info)
                     ElseIf v_strUserID.Trim() = "admin" Then
-                        MessageBox1.Show("ULMSG4: " & clsCommon.fcnGetMessage("ULMSG4"), MessageBoxType.eDisplay)
+                        MessageBox1.Show("ULMSG4: " & clsCommon.fcnGetMessage("ULMSG4"), MessageBoxType.Info)
                     Else
                         v_objTBLLOGIN = New TBLLOGINModule()
                         v_collTBLLogin = v_objTBLLOGIN.GetByQueryString("FROM TBLLOGIN WHERE USERID = '" & v_strUserID.Replace("'", "''") & "'")
@@ -537,7 +537,7 @@ Partial Class UserList
         Try
             ' The session object is created on every request. The menu and grid event handlers run
             ' after Load and depend on it.
-            m_objBRIVANEXSession = New BRIVANEXSession("TaoNguoiSuDung")
+            m_objBRIVANEXSession = New CITADSession("TaoNguoiSuDung")
             If Not Page.IsPostBack Then
                 ' The delete item runs a client-side confirm. The two message texts are placed
                 ' inside single-quoted script strings, so they must not contain a single quote.

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace BRIVANEX.WEB.VB
+Namespace CITAD.WEB.VB
 Partial Public Class RegisterPC
 
     '''<summary>
@@ -246,6 +246,6 @@ Partial Public Class RegisterPC
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MessageBox1 As Global.BRIVANEX.Controls.MessageBox
+    Protected WithEvents MessageBox1 As Global.CITAD.Controls.MessageBox
 End Class
 End Namespace

@@ -2,7 +2,6 @@ Imports CITAD.Common
 Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports CITAD.Data
-Imports CITAD.Common.extCtrls
 Imports System.Globalization
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -490,10 +489,10 @@ Public Class Audit
                 mstrDayReceive = mstrDayReceive.Replace("'", "''")
                 ' Only SQL and ORA get a date condition; any other database type drops the date
                 ' filter.
-                If TypeOfDB = eDataBaseType.SQL Then
+                If TypeOfDB = eDataBaseType.MSSQL Then
                     strActionTime = "(substring(TBLTRANSACTIONMSG_AUDIT.ACTION_TIME,1,8)='" + mstrDayReceive & "') "
                 End If
-                If TypeOfDB = eDataBaseType.ORA Then
+                If TypeOfDB = eDataBaseType.ORACLE Then
                     strActionTime = "(substr(TBLTRANSACTIONMSG_AUDIT.ACTION_TIME,1,8)='" + mstrDayReceive & "') "
                 End If
             End If

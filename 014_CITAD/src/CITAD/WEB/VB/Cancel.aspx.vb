@@ -79,7 +79,7 @@ Partial Class Cancel
             DS = New DataSet
             ' The query is written with SQL Server's SUBSTRING, so the rename has to run after
             ' every clause is appended.
-            If objDAL.DataBaseType = eDataBaseType.eOracle Then
+            If objDAL.DataBaseType = eDataBaseType.ORACLE Then
                 strCommand = strCommand.Replace("SUBSTRING", "SUBSTR")
             End If
             DS = objDAL.fcnExecQuery(strCommand)
@@ -135,23 +135,23 @@ Partial Class Cancel
             Dim DS As DataSet
             strCommand = "Select TRX_STATUS FROM TBLTRANSACTIONMSG_ORG " _
                 + " WHERE (SUBSTR(TRX_STATUS, 8, 1) = '1') AND MSG_KEY = '" & StrMsg_Key.Replace("'", "''") & "'"
-            If objDAL.DataBaseType = eDataBaseType.eSQLServer Then
+            If objDAL.DataBaseType = eDataBaseType.MSSQL Then
                 strCommand = strCommand.Replace("SUBSTR", "SUBSTRING")
             End If
             DS = objDAL.fcnExecQuery(strCommand)
             If DS.Tables(0).Rows.Count = 0 Then
-                MessageBox1.Show("TrxMsg66" + fcnGetMessage("TrxMsg66"), MessageBoxType.MsgWarning)
+                MessageBox1.Show("TrxMsg66" + fcnGetMessage("TrxMsg66"), MessageBoxType.Warning)
                 Return False
             End If
 
             strCommand = "Select RESPONSE_CODE FROM TBLTRANSACTIONMSG_ORG " _
                 + " WHERE (SUBSTR(RESPONSE_CODE, 2, 3) NOT IN ('000', '001', '340', '201', '203', '204', '205', '206', '207', '220', '222', '223', '230', '304', '402')) AND MSG_KEY = '" & StrMsg_Key.Replace("'", "''") & "'"
-            If objDAL.DataBaseType = eDataBaseType.eSQLServer Then
+            If objDAL.DataBaseType = eDataBaseType.MSSQL Then
                 strCommand = strCommand.Replace("SUBSTR", "SUBSTRING")
             End If
             DS = objDAL.fcnExecQuery(strCommand)
             If DS.Tables(0).Rows.Count = 0 Then
-                MessageBox1.Show("TrxMsg65" + fcnGetMessage("TrxMsg65"), MessageBoxType.MsgWarning)
+                MessageBox1.Show("TrxMsg65" + fcnGetMessage("TrxMsg65"), MessageBoxType.Warning)
                 Return False
             End If
 
@@ -233,7 +233,7 @@ Partial Class Cancel
 
         Catch ex As Exception
             clsCommon.fcnWriteLogFile("LenhChuyenTienDiChoXuLy.NoResponse.dgvList_SelectedIndexChanged", ex.Message)
-            MessageBox1.Show("MSG001: " + fcnGetMessage("MSG001"), MessageBoxType.MsgWarning)
+            MessageBox1.Show("MSG001: " + fcnGetMessage("MSG001"), MessageBoxType.Warning)
         End Try
 
     End Sub
@@ -264,7 +264,7 @@ Partial Class Cancel
                     Session("TaoLenhHuyGiaoDich_MsgKey") = gstrMSG_KEY_List
                     Response.Redirect("DetailCancel.aspx")
                 Else
-                    MessageBox1.Show("Dbmsg21" + fcnGetMessage("Dbmsg21"), MessageBoxType.MsgWarning)
+                    MessageBox1.Show("Dbmsg21" + fcnGetMessage("Dbmsg21"), MessageBoxType.Warning)
                 End If
 
             Case "tsbNew" ' Add moi

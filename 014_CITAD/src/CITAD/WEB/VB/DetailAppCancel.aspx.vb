@@ -60,7 +60,7 @@ Partial Public Class DetailAppCancel
                 ' registered in fcnInitESIGN_FUNCTION. If it is empty, the approval stops with
                 ' MSG262.
                 If strSERVER_SIGN.Length = 0 Then
-                    Me.MessageBox1.Show("MSG262: " & clsCommon.fcnGetMessage("MSG262"), Common.MessageBoxType.Warning)
+                    Me.MessageBox1.Show("MSG262: " & clsCommon.fcnGetMessage("MSG262"), Global.CITAD.Common.MessageBoxType.Warning)
                     Exit Sub
                 Else
                     struserSign = clsCommon.fcnGetUSER_CERT(Session("gstrLoginID").ToString(), Application("gstrCI_ID").ToString()).ID
@@ -75,7 +75,7 @@ Partial Public Class DetailAppCancel
             If Not objAppTransactions.fcnApproveCANCEL_TRX(i_strMSG_KEY, Me.hidMAC.Value, Session("gstrLoginID").ToString(), strSERVER_SIGN, Application("gstrCI_ID").ToString(), strMsg) Then
                 Me.MessageBox1.Show(strMsg)
             Else
-                Me.MessageBox1.Show("BMSG01: " & clsCommon.fcnGetMessage("bMsg01"), Common.MessageBoxType.Infomation)
+                Me.MessageBox1.Show("BMSG01: " & clsCommon.fcnGetMessage("bMsg01"), Global.CITAD.Common.MessageBoxType.Info)
             End If
 
             ' The record is reloaded whether or not the approval succeeded, so the status, MAC and
@@ -100,7 +100,7 @@ Partial Public Class DetailAppCancel
             Dim objTRX As TBLCANCEL_TRX = New TBLCANCEL_TRX()
             objTRX = objfcnRetn.GetById(i_strMSG_KEY, True)
             If objTRX Is Nothing Then
-                MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error)
+                MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Error)
                 Call subUpdateUI(CitadDBAction.INPUT)
                 objfcnRetn.Rollback()
                 Exit Sub
@@ -114,7 +114,7 @@ Partial Public Class DetailAppCancel
             End If
 
             If objDBAction <> CitadDBAction.APPROVE Then
-                Me.MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Error)
                 Call subShowRecord(objTRX.ID)
                 objfcnRetn.Rollback()
                 Exit Sub
@@ -170,7 +170,7 @@ Partial Public Class DetailAppCancel
             Dim objTRX As TBLCANCEL_TRX = New TBLCANCEL_TRX()
             objTRX = objfcnRetn.GetById(i_strMSG_KEY, True)
             If objTRX Is Nothing Then
-                MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Error)
+                MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Error)
                 Call subUpdateUI(CitadDBAction.INPUT)
                 objfcnRetn.Rollback()
                 Exit Sub
@@ -184,7 +184,7 @@ Partial Public Class DetailAppCancel
             End If
 
             If objDBAction <> CitadDBAction.REJECT Then
-                Me.MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Error)
                 Call subShowRecord(objTRX.ID)
                 objfcnRetn.Rollback()
                 Exit Sub
@@ -430,7 +430,7 @@ Partial Public Class DetailAppCancel
         ' This is a substring test on the access string returned for the user. A TRX_TYPE not
         ' found in it blocks display.
         If Not serviceAccess.Contains(objTBLCANCEL_TRX.TRX_TYPE) Then
-            MessageBox1.Show("MORG100: " & clsCommon.fcnGetMessage("MORG100"), Common.MessageBoxType.Error)
+            MessageBox1.Show("MORG100: " & clsCommon.fcnGetMessage("MORG100"), Global.CITAD.Common.MessageBoxType.Error)
             Exit Sub
         End If
 
@@ -438,7 +438,7 @@ Partial Public Class DetailAppCancel
 
         'MAC:
         If Not clsCommon.fcnCheckMAC(i_strMSG_KEY, objTBLCANCEL_TRX.TRX_STATUS.ToString(), objTBLCANCEL_TRX.PROCESS, objTBLCANCEL_TRX.MAC, Application("gstrCI_ID").ToString()) Then
-            MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Common.MessageBoxType.Error)
+            MessageBox1.Show("TRXMSG4: " & clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Error)
             btnPrint.Enabled = False
         End If
 
@@ -801,17 +801,17 @@ Partial Public Class DetailAppCancel
 
         Dim objDataSet As DataSet = GetDataset(Me.hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value.ToString())
         If objDataSet Is Nothing Then
-            Me.MessageBox1.Show("VMSG38: " & clsCommon.fcnGetMessage("Vmsg38"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("VMSG38: " & clsCommon.fcnGetMessage("Vmsg38"), Global.CITAD.Common.MessageBoxType.Error)
             Exit Sub
         End If
 
         If objDataSet.Tables.Count = 0 Then
-            Me.MessageBox1.Show("IGB00R31: " & clsCommon.fcnGetMessage("IGB00R31"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("IGB00R31: " & clsCommon.fcnGetMessage("IGB00R31"), Global.CITAD.Common.MessageBoxType.Error)
             Exit Sub
         End If
 
         If objDataSet.Tables(0).Rows.Count = 0 Then
-            Me.MessageBox1.Show("IGB00R31: " & clsCommon.fcnGetMessage("IGB00R31"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("IGB00R31: " & clsCommon.fcnGetMessage("IGB00R31"), Global.CITAD.Common.MessageBoxType.Error)
             Exit Sub
         End If
 
@@ -911,7 +911,7 @@ Partial Public Class DetailAppCancel
                     Call subUpdateUI(CitadDBAction.INPUT)
                 End If
             Catch ex As Exception
-                Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
             End Try
         End If
     End Sub
@@ -924,7 +924,7 @@ Partial Public Class DetailAppCancel
                 Call fcnApprove(Me.hidMsg_Key_TBLCANCEL_TRX.Value.ToString.Trim())
             End If
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -934,7 +934,7 @@ Partial Public Class DetailAppCancel
                 Call fcnReject(Me.hidMsg_Key_TBLCANCEL_TRX.Value.ToString.Trim())
             End If
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -944,7 +944,7 @@ Partial Public Class DetailAppCancel
                 Call fcnReturn(Me.hidMsg_Key_TBLCANCEL_TRX.Value.ToString.Trim())
             End If
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -952,7 +952,7 @@ Partial Public Class DetailAppCancel
         Try
             Call subPrint()
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -960,7 +960,7 @@ Partial Public Class DetailAppCancel
         Try
             Call subNext()
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -968,7 +968,7 @@ Partial Public Class DetailAppCancel
         Try
             Call subPrev()
         Catch ex As Exception
-            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Common.MessageBoxType.Error)
+            Me.MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -982,7 +982,7 @@ Partial Public Class DetailAppCancel
         Call subShowRecordByRELATION_NO(txtRelation_No.Text)
     End Sub
 
-    Protected Shadows Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Try
             ' The thread culture follows the session language. Any failure is swallowed, and the
             ' default culture stays in place.
@@ -1016,15 +1016,15 @@ Partial Public Class DetailAppCancel
         ' below.
         Select Case Session("ESIGN_IS_APPROVE")
             Case -1
-                Me.MessageBox1.Show("MSG275: " & clsCommon.fcnGetMessage("MSG275"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG275: " & clsCommon.fcnGetMessage("MSG275"), Global.CITAD.Common.MessageBoxType.Error)
             Case -2
-                Me.MessageBox1.Show("MSG276: " & clsCommon.fcnGetMessage("MSG276"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG276: " & clsCommon.fcnGetMessage("MSG276"), Global.CITAD.Common.MessageBoxType.Error)
             Case -3
-                Me.MessageBox1.Show("MSG271: " & clsCommon.fcnGetMessage("MSG271"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG271: " & clsCommon.fcnGetMessage("MSG271"), Global.CITAD.Common.MessageBoxType.Error)
             Case -4
-                Me.MessageBox1.Show("MSG272: " & clsCommon.fcnGetMessage("MSG272"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG272: " & clsCommon.fcnGetMessage("MSG272"), Global.CITAD.Common.MessageBoxType.Error)
             Case -5
-                Me.MessageBox1.Show("MSG273: " & clsCommon.fcnGetMessage("MSG273"), Common.MessageBoxType.Error)
+                Me.MessageBox1.Show("MSG273: " & clsCommon.fcnGetMessage("MSG273"), Global.CITAD.Common.MessageBoxType.Error)
         End Select
 
         If Session("ESIGN_IS_APPROVE") <> 1 Then

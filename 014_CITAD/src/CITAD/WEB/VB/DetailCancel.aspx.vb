@@ -53,7 +53,7 @@ Partial Class DetailCancel
                        "AND MSG_KEY = '" & Replace(StrMsg_Key, "'", "''") & "'"
             ds = objDAL.fcnExecQuery(StrQuery)
             If ds.Tables(0).Rows.Count = 0 Then
-                MessageBox1.Show("TRXMSG66: " + clsCommon.fcnGetMessage("Trxmsg66"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG66: " + clsCommon.fcnGetMessage("Trxmsg66"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return False
             End If
             ' RESPONSE_CODE is wrapped in the null-replacement function first. On the non-Oracle
@@ -67,7 +67,7 @@ Partial Class DetailCancel
                         " AND " + StrSubstr + "(TRX_DATE,1,8) = '" & Application("gstrCI_Date").ToString & "'"
             ds = objDAL.fcnExecQuery(StrQuery)
             If ds.Tables(0).Rows.Count = 0 Then
-                MessageBox1.Show("TRXMSG65: " + clsCommon.fcnGetMessage("Trxmsg65"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG65: " + clsCommon.fcnGetMessage("Trxmsg65"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return False
             End If
             Return True
@@ -90,7 +90,7 @@ Partial Class DetailCancel
         strQuery &= "   AND TRX_DATE = '" & Application("gstrCI_Date").ToString & "'"
         dts = objDAL.fcnExecQuery(strQuery)
         If dts.Tables(0).Rows.Count = 0 Then
-            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), Global.CITAD.Common.MessageBoxType.Warning)
             Return False
         End If
         Dim strAccessTRX_TYPE As String
@@ -98,7 +98,7 @@ Partial Class DetailCancel
         ' Access is a substring test of the two-character MSG_KEY prefix against the string
         ' returned for "HC,LC". The same prefix decides HC or LC in fcnSave_Trx.
         If strAccessTRX_TYPE.Contains(dts.Tables(0).Rows(0)("MSG_KEY").ToString.Substring(0, 2)) = False Then
-            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), Global.CITAD.Common.MessageBoxType.Warning)
             Return False
         End If
         Return fcnIsCCondition(dts.Tables(0).Rows(0)("MSG_KEY").ToString)
@@ -131,7 +131,7 @@ Partial Class DetailCancel
             ' btnSave_Click has already run fcnValidForm, so with the default ShowMess this is a
             ' second guard on the same rule.
             If ShowMess And txtCancel_Reasion.Text.Trim = "" Then
-                MessageBox1.Show("MNUMSG14: " + clsCommon.fcnGetMessage("MNUmsg14"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("MNUMSG14: " + clsCommon.fcnGetMessage("MNUmsg14"), Global.CITAD.Common.MessageBoxType.Warning)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return False
             End If
@@ -214,7 +214,7 @@ Partial Class DetailCancel
             Return True
         Catch ex As Exception
             mdlTBLCANCEL_TRX.Rollback()
-            MessageBox1.Show("SVMSG15: " + clsCommon.fcnGetMessage("SVMSG15"), CITAD.Common.MessageBoxType.Error)
+            MessageBox1.Show("SVMSG15: " + clsCommon.fcnGetMessage("SVMSG15"), Global.CITAD.Common.MessageBoxType.Error)
             Return False
         End Try
     End Function
@@ -238,28 +238,28 @@ Partial Class DetailCancel
             ' creator. Each failure shows TRXMSG4 and rolls back.
             oTBLCANCEL_TRX = mdlTBLCANCEL_TRX.GetById(i_strMSG_KEY, True)
             If oTBLCANCEL_TRX Is Nothing Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 subNew()
                 mdlTBLCANCEL_TRX.Rollback()
                 Return False
             End If
             ' - Kiem tra MAC voi mat giao dich
             If Not clsCommon.fcnCheckMAC(oTBLCANCEL_TRX.ID, oTBLCANCEL_TRX.TRX_STATUS, oTBLCANCEL_TRX.PROCESS, oTBLCANCEL_TRX.MAC, Application("gstrCI_ID").ToString) Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return False
             End If
             ' - Kiem tra mat giao dich co the sua duoc
             If Not clsCommon.fcnIsEdit(1, oTBLCANCEL_TRX.TRX_STATUS) Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return False
             End If
             ' - Nguoi sua phai la nguoi tao
             If oTBLCANCEL_TRX.ORIG_ID <> Session("gstrLoginID").ToString Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return False
@@ -309,28 +309,28 @@ Partial Class DetailCancel
             Dim strMessage As String
             oTBLCANCEL_TRX = mdlTBLCANCEL_TRX.GetById(i_strMSG_KEY, True)
             If oTBLCANCEL_TRX Is Nothing Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 subNew()
                 mdlTBLCANCEL_TRX.Rollback()
                 Return
             End If
             ' - Kiem tra MAC voi mat giao dich
             If Not clsCommon.fcnCheckMAC(oTBLCANCEL_TRX.ID, oTBLCANCEL_TRX.TRX_STATUS, oTBLCANCEL_TRX.PROCESS, oTBLCANCEL_TRX.MAC, Application("gstrCI_ID").ToString) Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return
             End If
             ' - Kiem tra mat giao dich co the sua duoc
             If Not clsCommon.fcnIsEdit(1, oTBLCANCEL_TRX.TRX_STATUS) Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return
             End If
             ' - Nguoi sua phai la nguoi tao
             If oTBLCANCEL_TRX.ORIG_ID <> Session("gstrLoginID").ToString Then
-                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                 ShowCancel_Trx(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value)
                 mdlTBLCANCEL_TRX.Rollback()
                 Return
@@ -386,13 +386,13 @@ Partial Class DetailCancel
             'Kiem tra co nhap ly do huy khong?
 
             If txtCancel_Reasion.Text.Trim = "" Then
-                MessageBox1.Show("MNUMSG14: " + clsCommon.fcnGetMessage("MNUmsg14"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("MNUMSG14: " + clsCommon.fcnGetMessage("MNUmsg14"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return False
             End If
 
             'Kiem tra trong do dai
             If Not clsCommon.fcnCheckLength(txtCancel_Reasion.Text.Trim, txtCancel_Reasion.MaxLength) Then
-                MessageBox1.Show("OVER_LEN: " + clsCommon.fcnGetMessage("OVER_LEN"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("OVER_LEN: " + clsCommon.fcnGetMessage("OVER_LEN"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return False
             End If
 
@@ -421,7 +421,7 @@ Partial Class DetailCancel
             mTBLCANCEL_TRX = mdlTBLCANCEL_TRX.GetById(hidMsg_Key_TBLCANCEL_TRX.Value.ToString)
             If Not clsCommon.fcnCheckMAC(hidMsg_Key_TBLCANCEL_TRX.Value.ToString, mTBLCANCEL_TRX.TRX_STATUS, Integer.Parse(mTBLCANCEL_TRX.PROCESS.ToString), mTBLCANCEL_TRX.MAC, strCI_ID) Then
                 If ShowMessIfHave Then
-                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning)
+                    MessageBox1.Show("TRXMSG4: " + clsCommon.fcnGetMessage("Trxmsg4"), Global.CITAD.Common.MessageBoxType.Warning)
                     btnPrint.Enabled = False
                 End If
                 ' With ShowMessIfHave False, the warning and the print disable are skipped, but
@@ -688,7 +688,7 @@ Partial Class DetailCancel
         al = Session("TaoLenhHuyGiaoDich_MsgKey")
         If al Is Nothing Then
             lblTongSo.Text = ""
-            MessageBox1.Show("SVMSG19: " + clsCommon.fcnGetMessage("SVMSG19"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("SVMSG19: " + clsCommon.fcnGetMessage("SVMSG19"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         blnIsFound = False
@@ -731,7 +731,7 @@ Partial Class DetailCancel
         al = Session("TaoLenhHuyGiaoDich_MsgKey")
         If al Is Nothing Then
             lblTongSo.Text = ""
-            MessageBox1.Show("SVMSG19: " + clsCommon.fcnGetMessage("SVMSG19"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("SVMSG19: " + clsCommon.fcnGetMessage("SVMSG19"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         blnIsFound = False
@@ -823,14 +823,14 @@ Partial Class DetailCancel
         StrQuery &= " WHERE MSG_KEY = '" + Replace(StrMsg_Key_Of_TBLTRANSACTIONMSG_ORG, "'", "''") + "' "
         dts = objDAL.fcnExecQuery(StrQuery)
         If dts.Tables(0).Rows.Count = 0 Then
-            MessageBox1.Show("VMSG37: " + clsCommon.fcnGetMessage("Vmsg37"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("VMSG37: " + clsCommon.fcnGetMessage("Vmsg37"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         '-- Kiem tra MSG_KEY_ORG co thuoc phan quyen cua User hay khong
         Dim strAccessTRX_TYPE As String
         strAccessTRX_TYPE = clsCommon.fcnGetAccessTRX_TYPE("HC,LC", Session("gstrLoginID").ToString)
         If strAccessTRX_TYPE.Contains(dts.Tables(0).Rows(0)("MSG_KEY").ToString.Substring(0, 2)) = False Then
-            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), Global.CITAD.Common.MessageBoxType.Warning)
             ' Failing the access check also resets the form to new state, so no data from the
             ' denied order stays on screen.
             Session("iStatus") = "2"
@@ -869,7 +869,7 @@ Partial Class DetailCancel
                     & "     AND O.TRX_DATE = '" + Application("gstrCI_Date").ToString + "'"
         dts = objDAL.fcnExecQuery(StrQuery)
         If dts.Tables(0).Rows.Count = 0 Then
-            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         strMSG_ID_ORG = dts.Tables(0).Rows(0)("MSG_KEY").ToString
@@ -1267,15 +1267,15 @@ Partial Class DetailCancel
 
         objDS = GetDataset(hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value.ToString)
         If objDS Is Nothing Then
-            MessageBox1.Show("VMSG38: " + clsCommon.fcnGetMessage("Vmsg38"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("VMSG38: " + clsCommon.fcnGetMessage("Vmsg38"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         Else
             If objDS.Tables.Count = 0 Then
-                MessageBox1.Show("IGB00R31: " + clsCommon.fcnGetMessage("IGB00R31"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("IGB00R31: " + clsCommon.fcnGetMessage("IGB00R31"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return
             End If
             If objDS.Tables(0).Rows.Count = 0 Then
-                MessageBox1.Show("IGB00R31: " + clsCommon.fcnGetMessage("IGB00R31"), CITAD.Common.MessageBoxType.Warning)
+                MessageBox1.Show("IGB00R31: " + clsCommon.fcnGetMessage("IGB00R31"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return
             End If
             ' Parameters 20 to 23 depend on the loaded row, so they are only added once data has
@@ -1350,14 +1350,14 @@ Partial Class DetailCancel
         ' If several orders share the relation number, the first row returned is used.
         dts = objDAL.fcnExecQuery(strQuery)
         If dts.Tables(0).Rows.Count = 0 Then
-            MessageBox1.Show("VMSG37: " + clsCommon.fcnGetMessage("Vmsg37"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("VMSG37: " + clsCommon.fcnGetMessage("Vmsg37"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         '-- Kiem tra MSG_KEY_ORG co thuoc phan quyen cua User hay khong
         Dim strAccessTRX_TYPE As String
         strAccessTRX_TYPE = clsCommon.fcnGetAccessTRX_TYPE("HC,LC", Session("gstrLoginID").ToString)
         If strAccessTRX_TYPE.Contains(dts.Tables(0).Rows(0)("MSG_KEY").ToString.Substring(0, 2)) = False Then
-            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MORG100: " + clsCommon.fcnGetMessage("MORG100"), Global.CITAD.Common.MessageBoxType.Warning)
             Session("iStatus") = "2"
             subUpdateUI(CitadDBAction.NOTSET)
             Return
@@ -1397,7 +1397,7 @@ Partial Class DetailCancel
                     & "     AND O.TRX_DATE = '" + Application("gstrCI_Date").ToString + "'"
         dts = objDAL.fcnExecQuery(strQuery)
         If dts.Tables(0).Rows.Count = 0 Then
-            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("TRXMSG72: " + clsCommon.fcnGetMessage("Trxmsg72"), Global.CITAD.Common.MessageBoxType.Warning)
             Return
         End If
         strMSG_ID_ORG = dts.Tables(0).Rows(0)("MSG_KEY").ToString
@@ -1803,7 +1803,7 @@ Partial Class DetailCancel
                 End Select
             End If
         Catch ex As Exception
-            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Warning)
         End Try
 
     End Sub
@@ -1830,7 +1830,7 @@ Partial Class DetailCancel
                 ' Read-only records cannot be saved. Save is disabled again in case the page state
                 ' allowed the click.
                 Case "0"
-                    MessageBox1.Show("TRXMSG73: " + clsCommon.fcnGetMessage("Trxmsg73"), CITAD.Common.MessageBoxType.Warning)
+                    MessageBox1.Show("TRXMSG73: " + clsCommon.fcnGetMessage("Trxmsg73"), Global.CITAD.Common.MessageBoxType.Warning)
                     btnSave.Enabled = False
                     Return
                 Case "1"
@@ -1867,7 +1867,7 @@ Partial Class DetailCancel
                     End If
             End Select
         Catch ex As Exception
-            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Warning)
         End Try
 
     End Sub
@@ -1878,7 +1878,7 @@ Partial Class DetailCancel
                 fcnDelete(hidMsg_Key_TBLCANCEL_TRX.Value.ToString)
             End If
         Catch ex As Exception
-            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Warning)
         End Try
     End Sub
 
@@ -1890,7 +1890,7 @@ Partial Class DetailCancel
         Try
             subPrint()
         Catch ex As Exception
-            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Warning)
         End Try
 
     End Sub
@@ -1967,7 +1967,7 @@ Partial Class DetailCancel
         If txtRelation_No.Text.Trim <> "" Then
             Call subShowRecordByRELATION_NO(txtRelation_No.Text.Trim)
         Else
-            MessageBox1.Show("VMSG36: " + clsCommon.fcnGetMessage("Vmsg36"), CITAD.Common.MessageBoxType.Warning)
+            MessageBox1.Show("VMSG36: " + clsCommon.fcnGetMessage("Vmsg36"), Global.CITAD.Common.MessageBoxType.Warning)
             ' A blank relation number resets the form to new state.
             Session("iStatus") = "2"
             lblTongSo.Text = ""

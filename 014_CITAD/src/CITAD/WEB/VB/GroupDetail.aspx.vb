@@ -11,9 +11,7 @@ Imports System.Data.SqlClient
 Imports System.Web.HttpContext
 
 
-Imports CITAD.Common.PAGE
 Imports CITAD.Web
-Imports CITAD.Security
 Imports CITAD.Common
 Imports CITAD.Data
 Imports CITAD.Core.Domain
@@ -52,7 +50,7 @@ Public Class GroupDetail
     '                                                                                              '
     '----------------------------------------------------------------------------------------------'
 
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         ' Defaults to en-US when no language is in session. An unknown culture name makes the
         ' CultureInfo constructor throw.
         Dim selectedLanguage As String = "en-US"
@@ -122,7 +120,7 @@ Public Class GroupDetail
     ''' </summary>
     Protected Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         If clsCommon.fcnValidDate(dtpDateCreated.Text) = False Then
-            MessageBox1.Show("BCIMSG02: " & clsCommon.fcnGetMessage("chkDate"), MessageBoxType.information)
+            MessageBox1.Show("BCIMSG02: " & clsCommon.fcnGetMessage("chkDate"), MessageBoxType.Info)
             Exit Sub
         End If
         subSaveData()
@@ -413,7 +411,7 @@ Public Class GroupDetail
                 Me.hidGroupID.Value = strGroupID
 
                 m_objCITADSession.Add(strGroupID)
-                MessageBox1.Show("IGB00R28: " & clsCommon.fcnGetMessage("IGB00R28"), MessageBoxType.information)
+                MessageBox1.Show("IGB00R28: " & clsCommon.fcnGetMessage("IGB00R28"), MessageBoxType.Info)
 
 
             ElseIf strGroupID.Length = 0 Then 'INSERT GROUP
@@ -554,7 +552,7 @@ Public Class GroupDetail
                 subLoadUser()
                 subLoadSelectedUser_Temp(0)
                 subLoadDeselectedUser_Temp(0)
-                MessageBox1.Show("IGB00R27: " & clsCommon.fcnGetMessage("IGB00R27"), MessageBoxType.information)
+                MessageBox1.Show("IGB00R27: " & clsCommon.fcnGetMessage("IGB00R27"), MessageBoxType.Info)
 
             End If
 

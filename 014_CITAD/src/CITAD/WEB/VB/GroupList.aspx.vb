@@ -94,7 +94,7 @@ Partial Class GroupList
         Call subDeleteNew()
     End Sub
 
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Dim strLanguage As String = "en-US"
 
         If Not Session("gstrLanguage") Is Nothing Then
@@ -307,10 +307,10 @@ Partial Class GroupList
         Dim v_intcount As Integer
         Dim v_lngGROUPID As Long
         Dim v_strQuery As String
-        Dim v_lstTBLLOGIN_USERGROUP As Generic.List(Of CITAD.Core.Domain.TBLLOGIN)
-        Dim v_lstTBLMENU_GROUP As Generic.List(Of CITAD.Core.Domain.TBLMENU_GROUP)
-        Dim v_lstTBLUSER As Generic.List(Of CITAD.Core.Domain.TBLUSER)
-        Dim v_lstTBLUSER_GROUP As Generic.List(Of CITAD.Core.Domain.TBLUSER_GROUP)
+        Dim v_lstTBLLOGIN_USERGROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLLOGIN)
+        Dim v_lstTBLMENU_GROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLMENU_GROUP)
+        Dim v_lstTBLUSER As Generic.List(Of Global.CITAD.Core.Domain.TBLUSER)
+        Dim v_lstTBLUSER_GROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLUSER_GROUP)
         Dim v_blnCanDelete As Boolean
         Try
             m_objCITADSession.Clear()
@@ -324,7 +324,7 @@ Partial Class GroupList
             For v_intcount = 0 To m_objCITADSession.Count - 1
                 v_lngGROUPID = CInt(m_objCITADSession.Item(v_intcount))
                 'Kiem tra xem nhom nguoi dung cua user nay co dang duoc su dung khong
-                Dim v_objTBLGROUP As CITAD.Core.Domain.TBLGROUP
+                Dim v_objTBLGROUP As Global.CITAD.Core.Domain.TBLGROUP
                 Dim v_objTBLUSER As TBLUSERModule
 
                 If v_lngGROUPID <> 1 Then
@@ -335,7 +335,7 @@ Partial Class GroupList
                     v_strQuery = "FROM TBLUSER_GROUP WHERE USED = 1 AND GROUP_ID = " & v_lngGROUPID.ToString
                     v_lstTBLUSER_GROUP = v_objTBLUSER_GROUP.GetByQueryString(v_strQuery)
                     v_blnCanDelete = True
-                    For Each v_objUserGroup As CITAD.Core.Domain.TBLUSER_GROUP In v_lstTBLUSER_GROUP
+                    For Each v_objUserGroup As Global.CITAD.Core.Domain.TBLUSER_GROUP In v_lstTBLUSER_GROUP
                         'Xác định User_ID của user đang thuộc về nhóm này
                         Dim v_strUSERID As String = v_objUserGroup.USER_ID.ToString
                         'Kiem tra xem User_ID nay co dang su dung khong
@@ -355,26 +355,26 @@ Partial Class GroupList
                     Dim v_strUSER_ID As String = ""
 
                     Dim v_index As Integer = 0
-                    Dim v_objTBLUSER_GROUP1 As CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID
-                    Dim v_objTBLUSER_GROUP2 As CITAD.Core.Domain.TBLUSER_GROUP
+                    Dim v_objTBLUSER_GROUP1 As Global.CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID
+                    Dim v_objTBLUSER_GROUP2 As Global.CITAD.Core.Domain.TBLUSER_GROUP
                     If v_lstTBLUSER.Count > 0 Then
                         For v_index = 0 To v_lstTBLUSER.Count - 1
                             v_strUSER_ID = v_lstTBLUSER(v_index).ID.ToString
-                            v_objTBLUSER_GROUP1 = New CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID(v_strUSER_ID, v_lngGROUPID)
+                            v_objTBLUSER_GROUP1 = New Global.CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID(v_strUSER_ID, v_lngGROUPID)
                             v_objTBLUSER_GROUP2 = v_objTBLUSER_GROUP.GetById(v_objTBLUSER_GROUP1)
                             v_objTBLUSER_GROUP.Delete(v_objTBLUSER_GROUP2)
                         Next
                     End If
 
                     Dim v_objTBLGROUP_RIGHTModule As New TBLGROUP_RIGHTModule
-                    Dim v_lstTBLGROUP_RIGHT As Generic.List(Of CITAD.Core.Domain.TBLGROUP_RIGHT)
+                    Dim v_lstTBLGROUP_RIGHT As Generic.List(Of Global.CITAD.Core.Domain.TBLGROUP_RIGHT)
                     v_lstTBLGROUP_RIGHT = v_objTBLGROUP_RIGHTModule.GetByQueryString("FROM TBLGROUP_RIGHT WHERE GROUP_ID=  " & v_lngGROUPID.ToString)
 
                     If v_lstTBLGROUP_RIGHT.Count > 0 Then
                         Dim v_intcount1 As Integer
 
                         For v_intcount1 = 0 To v_lstTBLGROUP_RIGHT.Count - 1
-                            Dim v_objTBLGROUP_RIGHT As CITAD.Core.Domain.TBLGROUP_RIGHT = v_lstTBLGROUP_RIGHT.Item(v_intcount1)
+                            Dim v_objTBLGROUP_RIGHT As Global.CITAD.Core.Domain.TBLGROUP_RIGHT = v_lstTBLGROUP_RIGHT.Item(v_intcount1)
                             v_objTBLGROUP_RIGHTModule.Delete(v_objTBLGROUP_RIGHT)
 
                         Next
@@ -387,7 +387,7 @@ Partial Class GroupList
                     If v_lstTBLMENU_GROUP.Count > 0 Then
                         Dim v_intcount1 As Integer
                         For v_intcount1 = 0 To v_lstTBLMENU_GROUP.Count - 1
-                            Dim v_objTBLMENU_GROUP As CITAD.Core.Domain.TBLMENU_GROUP = v_lstTBLMENU_GROUP.Item(v_intcount1)
+                            Dim v_objTBLMENU_GROUP As Global.CITAD.Core.Domain.TBLMENU_GROUP = v_lstTBLMENU_GROUP.Item(v_intcount1)
                             v_objTBLMENU_GROUPModule.Delete(v_objTBLMENU_GROUP)
 
                         Next
@@ -415,10 +415,10 @@ Partial Class GroupList
         Dim v_objTBLGROUPModule As New TBLGROUPModule
         Dim v_objTBLLOGINModule As New TBLLOGINModule
         Dim v_intcount As Integer
-        Dim v_lstTBLGROUP_RIGHT As Generic.List(Of CITAD.Core.Domain.TBLGROUP_RIGHT)
-        Dim v_lstTBLMENU_GROUP As Generic.List(Of CITAD.Core.Domain.TBLMENU_GROUP)
-        Dim v_lstTBLUSER As Generic.List(Of CITAD.Core.Domain.TBLUSER)
-        Dim v_objTBLGROUP As CITAD.Core.Domain.TBLGROUP
+        Dim v_lstTBLGROUP_RIGHT As Generic.List(Of Global.CITAD.Core.Domain.TBLGROUP_RIGHT)
+        Dim v_lstTBLMENU_GROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLMENU_GROUP)
+        Dim v_lstTBLUSER As Generic.List(Of Global.CITAD.Core.Domain.TBLUSER)
+        Dim v_objTBLGROUP As Global.CITAD.Core.Domain.TBLGROUP
         Dim v_objTBLUSER As TBLUSERModule
         Try
             v_intcount = 0
@@ -430,12 +430,12 @@ Partial Class GroupList
             Dim v_strUSER_ID As String = ""
 
             Dim v_index As Integer = 0
-            Dim v_objTBLUSER_GROUP1 As CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID
-            Dim v_objTBLUSER_GROUP2 As CITAD.Core.Domain.TBLUSER_GROUP
+            Dim v_objTBLUSER_GROUP1 As Global.CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID
+            Dim v_objTBLUSER_GROUP2 As Global.CITAD.Core.Domain.TBLUSER_GROUP
             If v_lstTBLUSER.Count > 0 Then
                 For v_index = 0 To v_lstTBLUSER.Count - 1
                     v_strUSER_ID = v_lstTBLUSER(v_index).ID.ToString
-                    v_objTBLUSER_GROUP1 = New CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID(v_strUSER_ID, v_intGroupID)
+                    v_objTBLUSER_GROUP1 = New Global.CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID(v_strUSER_ID, v_intGroupID)
                     v_objTBLUSER_GROUP2 = v_objTBLUSER_GROUP.GetById(v_objTBLUSER_GROUP1)
                     v_objTBLUSER_GROUP.Delete(v_objTBLUSER_GROUP2)
                 Next
@@ -449,7 +449,7 @@ Partial Class GroupList
                 Dim v_intcount1 As Integer
 
                 For v_intcount1 = 0 To v_lstTBLGROUP_RIGHT.Count - 1
-                    Dim v_objTBLGROUP_RIGHT As CITAD.Core.Domain.TBLGROUP_RIGHT = v_lstTBLGROUP_RIGHT.Item(v_intcount1)
+                    Dim v_objTBLGROUP_RIGHT As Global.CITAD.Core.Domain.TBLGROUP_RIGHT = v_lstTBLGROUP_RIGHT.Item(v_intcount1)
                     v_objTBLGROUP_RIGHTModule.Delete(v_objTBLGROUP_RIGHT)
 
                 Next
@@ -463,7 +463,7 @@ Partial Class GroupList
             If v_lstTBLMENU_GROUP.Count > 0 Then
                 Dim v_intcount1 As Integer
                 For v_intcount1 = 0 To v_lstTBLMENU_GROUP.Count - 1
-                    Dim v_objTBLMENU_GROUP As CITAD.Core.Domain.TBLMENU_GROUP = v_lstTBLMENU_GROUP.Item(v_intcount1)
+                    Dim v_objTBLMENU_GROUP As Global.CITAD.Core.Domain.TBLMENU_GROUP = v_lstTBLMENU_GROUP.Item(v_intcount1)
                     v_objTBLMENU_GROUPModule.Delete(v_objTBLMENU_GROUP)
 
                 Next
@@ -491,15 +491,15 @@ Partial Class GroupList
         Dim v_intcount As Integer
         Dim v_lngGROUPID As Long
         Dim v_strQuery As String
-        Dim v_lstTBLLOGIN_USERGROUP As Generic.List(Of CITAD.Core.Domain.TBLLOGIN)
+        Dim v_lstTBLLOGIN_USERGROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLLOGIN)
         Dim v_blnCanDelete As Boolean
-        Dim v_objTBLGROUP As CITAD.Core.Domain.TBLGROUP
-        Dim v_objTBLGROUP1 As CITAD.Core.Domain.TBLGROUP
+        Dim v_objTBLGROUP As Global.CITAD.Core.Domain.TBLGROUP
+        Dim v_objTBLGROUP1 As Global.CITAD.Core.Domain.TBLGROUP
         Dim v_objTBLGROUPModule As TBLGROUPModule
         Dim v_objTBLGROUPModule1 As TBLGROUPModule
         Dim v_strGroupName As String
         Dim v_arrGroupNameError As System.Collections.ArrayList
-        Dim v_lstTBLUSER_GROUP As Generic.List(Of CITAD.Core.Domain.TBLUSER_GROUP)
+        Dim v_lstTBLUSER_GROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLUSER_GROUP)
         Dim v_objTBLUSER_GROUPModule As TBLUSER_GROUPModule
 
         Try
@@ -529,7 +529,7 @@ Partial Class GroupList
                 v_lstTBLUSER_GROUP = v_objTBLUSER_GROUPModule.GetByQueryString(v_strQuery)
                 v_blnCanDelete = True
                 If v_lstTBLUSER_GROUP.Count > 0 Then
-                    For Each v_objUserGroup As CITAD.Core.Domain.TBLUSER_GROUP In v_lstTBLUSER_GROUP
+                    For Each v_objUserGroup As Global.CITAD.Core.Domain.TBLUSER_GROUP In v_lstTBLUSER_GROUP
                         'Xác định User_ID của user đang thuộc về nhóm này
                         Dim v_strUSERID As String = v_objUserGroup.USER_ID.ToString
                         'Kiem tra xem User_ID nay co dang su dung khong

@@ -30,7 +30,7 @@ Partial Class Group_RIGHT
     ' Modification history:
     ' Date/time      By      Reason
     '------------------------------------------------------------
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Dim lang As String = "en-US"
 
         If Not (Session("gstrLanguage") Is Nothing) Then
@@ -319,11 +319,11 @@ Partial Class Group_RIGHT
                 ' For a service menu, every save for ADMINISTRATORS is refused, whatever boxes are
                 ' ticked.
                 If Not oGroup Is Nothing AndAlso oGroup.GROUP_NAME = "ADMINISTRATORS" Then
-                    MessageBox1.Show("MORG154: " + clsCommon.fcnGetMessage("MORG154"), CITAD.Common.MessageBoxType.Error)
+                    MessageBox1.Show("MORG154: " + clsCommon.fcnGetMessage("MORG154"), Global.CITAD.Common.MessageBoxType.Error)
                     Exit Sub
                 End If
                 subUpdateGroupRight(CLng(strGroupID))
-                MessageBox1.Show("Hmsg6: " + clsCommon.fcnGetMessage("Hmsg6"), CITAD.Common.MessageBoxType.Information)
+                MessageBox1.Show("Hmsg6: " + clsCommon.fcnGetMessage("Hmsg6"), Global.CITAD.Common.MessageBoxType.Info)
             ElseIf hidMenuType.Value = "0" Then
                 'Kiểm tra tài khoản ADMINISTRATORS không được bỏ quyền giao dịch
                 Dim oGroup As New TBLGROUP
@@ -334,12 +334,12 @@ Partial Class Group_RIGHT
                 Dim arrAdminTrans() As String = New String() {"13", "14", "16", "74", "80", "20", "21", "22", "23", "24", "2"}
                 oGroup = mdlGroup.GetById(CLng(strGroupID))
                 If oGroup.GROUP_NAME = "ADMINISTRATORS" And Array.IndexOf(arrAdminTrans, hidMenuID.Value.Trim) > -1 Then
-                    MessageBox1.Show("MORG163: " + clsCommon.fcnGetMessage("MORG163"), CITAD.Common.MessageBoxType.Error)
+                    MessageBox1.Show("MORG163: " + clsCommon.fcnGetMessage("MORG163"), Global.CITAD.Common.MessageBoxType.Error)
                     Exit Sub
                 End If
 
                 subUpdateMenuGroup(CLng(hidMenuID.Value), CLng(strGroupID))
-                MessageBox1.Show("Hmsg7: " + clsCommon.fcnGetMessage("Hmsg7"), CITAD.Common.MessageBoxType.Information)
+                MessageBox1.Show("Hmsg7: " + clsCommon.fcnGetMessage("Hmsg7"), Global.CITAD.Common.MessageBoxType.Info)
             End If
         Catch ex As Exception
             Call clsCommon.fcnWriteLogFile("PhanQuyenChoNhomNguoiSuDung.subSaveData", ex.Message)

@@ -35,7 +35,7 @@ Namespace CITAD.WEB.VB
         ''' </remarks>
         ''' -----------------------------------------------------------------------------
         Public Shared Function fGetBySQLQuery(ByVal MySQL As String) As DataSet
-            Dim v_objDAL As New CITAD.Data.clsDAL
+            Dim v_objDAL As New Global.CITAD.Data.clsDAL
             Return v_objDAL.fcnExecQuery(MySQL)
         End Function
 
@@ -50,7 +50,7 @@ Namespace CITAD.WEB.VB
         ''' </remarks>
         ''' -----------------------------------------------------------------------------
         Public Shared Function fcnGet_Info_From_TBLTRANSACTIONMSG_ORG_TBLCANCEL_TRX(ByVal i_strMsgKey As String) As DataTable
-            Dim v_DAL As New CITAD.Data.clsDAL
+            Dim v_DAL As New Global.CITAD.Data.clsDAL
             Dim v_sql As String
             Dim v_DataSet As DataSet
 
@@ -86,10 +86,10 @@ Namespace CITAD.WEB.VB
         '''  TBLTRANSACTIONMSG_ORG
         '''  ACK va No_Response xay ra o may giao dich</remarks>
         Public Function fcnCreateSql(ByVal bytType As Byte) As String
-            Dim v_objDal As New CITAD.Data.clsDAL
+            Dim v_objDal As New Global.CITAD.Data.clsDAL
             ' Oracle uses SUBSTR and the other database uses SUBSTRING. Both are 1-based, so
             ' (TRX_STATUS, 8, 1) is the eighth character.
-            Dim v_strSubString As Object = IIf(v_objDal.DataBaseType = CITAD.Data.eDataBaseType.Oracle, "SUBSTR", "SUBSTRING")
+            Dim v_strSubString As Object = IIf(v_objDal.DataBaseType = Global.CITAD.Data.eDataBaseType.Oracle, "SUBSTR", "SUBSTRING")
             Dim v_strMySQL As String = ""
             ' Limited to the current business date and to this bank as sender, both read from
             ' Application state. The '' AS ... columns are empty placeholders.
@@ -148,7 +148,7 @@ Namespace CITAD.WEB.VB
             Try
                 Dim v_strTRXType As String = ""
                 Dim v_objTRX As TBLINQ_TRX
-                Dim v_objTransactionMsg As New CITAD.Core.Domain.TBLTRANSACTIONMSG_ORG
+                Dim v_objTransactionMsg As New Global.CITAD.Core.Domain.TBLTRANSACTIONMSG_ORG
                 Dim v_strMessage As String = ""
                 Dim v_strMac As String = ""
 
@@ -219,19 +219,19 @@ Namespace CITAD.WEB.VB
         ''' <remarks>Allow resend RTGS message</remarks>
         Public Function fcnResend(ByVal strMsgKey As String, ByVal strTrxType As String, ByRef bytErr As Byte) As Boolean
 
-            Dim v_objDal As New CITAD.Data.clsDAL
-            Dim v_strSubString As Object = IIf(v_objDal.DataBaseType = CITAD.Data.eDataBaseType.Oracle, "SUBSTR", "SUBSTRING")
+            Dim v_objDal As New Global.CITAD.Data.clsDAL
+            Dim v_strSubString As Object = IIf(v_objDal.DataBaseType = Global.CITAD.Data.eDataBaseType.Oracle, "SUBSTR", "SUBSTRING")
 
             Dim v_strMySQL As String = ""
-            Dim v_objTBLMESSAGE_QUEUE As New CITAD.Data.TBLMESSAGE_QUEUEModule()
+            Dim v_objTBLMESSAGE_QUEUE As New Global.CITAD.Data.TBLMESSAGE_QUEUEModule()
 
             v_objTBLMESSAGE_QUEUE.BeginTransaction()
 
             Try
 
-                Dim v_objMessQueue As New CITAD.Core.Domain.TBLMESSAGE_QUEUE()
+                Dim v_objMessQueue As New Global.CITAD.Core.Domain.TBLMESSAGE_QUEUE()
                 ' Queue rows are keyed by the pair (MSG_KEY, TRX type).
-                Dim v_MassQueueID As New CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, strTrxType)
+                Dim v_MassQueueID As New Global.CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, strTrxType)
 
                 v_objMessQueue = v_objTBLMESSAGE_QUEUE.GetById(v_MassQueueID, True)
 
@@ -278,8 +278,8 @@ Namespace CITAD.WEB.VB
             ' then loads the report rows and the label parameters. It returns False when no key
             ' could be reported. Each key is handled in its own transaction.
             Dim i As Integer
-            Dim v_objTBLCI_LIST As New CITAD.Data.TBLCI_LISTModule
-            Dim v_objTBLCI_LISTOBJ As New CITAD.Core.Domain.TBLCI_LIST
+            Dim v_objTBLCI_LIST As New Global.CITAD.Data.TBLCI_LISTModule
+            Dim v_objTBLCI_LISTOBJ As New Global.CITAD.Core.Domain.TBLCI_LIST
             Dim v_boolIsTBT As Boolean = False 'IsTBTCode
 
             v_objTBLCI_LISTOBJ = v_objTBLCI_LIST.GetById(CLng(i_strCI_ID))
@@ -294,10 +294,10 @@ Namespace CITAD.WEB.VB
 
             Dim v_Booledit As Boolean = True
             Dim arr_MsgKey As New ArrayList
-            Dim v_objTransactionMsg_Org As New CITAD.Data.TBLTRANSACTIONMSG_ORGModule
-            Dim v_objTransactionMsg As New CITAD.Core.Domain.TBLTRANSACTIONMSG_ORG
-            Dim v_objTBLMESSAGE_QUEUE As New CITAD.Data.TBLMESSAGE_QUEUEModule
-            Dim v_objObjTBLMESSAGE_QUEUE As New CITAD.Core.Domain.TBLMESSAGE_QUEUE
+            Dim v_objTransactionMsg_Org As New Global.CITAD.Data.TBLTRANSACTIONMSG_ORGModule
+            Dim v_objTransactionMsg As New Global.CITAD.Core.Domain.TBLTRANSACTIONMSG_ORG
+            Dim v_objTBLMESSAGE_QUEUE As New Global.CITAD.Data.TBLMESSAGE_QUEUEModule
+            Dim v_objObjTBLMESSAGE_QUEUE As New Global.CITAD.Core.Domain.TBLMESSAGE_QUEUE
 
             For Each v_strKeyItem As String In arrMsgKey
                 v_objTBLMESSAGE_QUEUE.BeginTransaction()
@@ -330,7 +330,7 @@ Namespace CITAD.WEB.VB
 
                         ' Queue rows are keyed by the pair (MSG_KEY, TRX_TYPE), so the queue row
                         ' is found through the message's own type.
-                        Dim v_TBLMESSAGE_QUEUEID As New CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID(v_objTransactionMsg.ID, v_objTransactionMsg.TRX_TYPE)
+                        Dim v_TBLMESSAGE_QUEUEID As New Global.CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID(v_objTransactionMsg.ID, v_objTransactionMsg.TRX_TYPE)
 
                         v_objObjTBLMESSAGE_QUEUE = v_objTBLMESSAGE_QUEUE.GetById(v_TBLMESSAGE_QUEUEID)
 
@@ -366,7 +366,7 @@ Namespace CITAD.WEB.VB
                 Return False
             End If
 
-            Dim v_DAL As New CITAD.Data.clsDAL
+            Dim v_DAL As New Global.CITAD.Data.clsDAL
             Dim v_strMSG_KEY As String = ""
 
             For Each v_MSGKEY As String In arr_MsgKey

@@ -43,7 +43,7 @@ Partial Public Class PAD_Approve
             Dim USER_CERT As String = ""
             If USE_ESIGN = True Then
                 If strEsignContent.Length = 0 Then
-                    MessageBox1.Show("MSG262: " & fcnGetMessage("MSG262"), MessageBoxType.Information)
+                    MessageBox1.Show("MSG262: " & fcnGetMessage("MSG262"), MessageBoxType.Info)
                     Exit Sub
                 Else
                     USER_CERT = fcnGetUSER_CERT(Session("gstrLoginID").ToString(), Application("gstrCI_ID").ToString()).ID
@@ -469,7 +469,7 @@ Partial Public Class PAD_Approve
         Response.Redirect("Trx_PAD_A.aspx", False)
     End Sub
     '----------------------------------------------------------------
-    Protected Shadows Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Try
             Dim language As String
             Dim culture As System.Globalization.CultureInfo

@@ -30,7 +30,7 @@ Partial Public Class PasswordExpire
                         subSetControls()
                         Exit Sub
                     Else
-                        MessageBox1.Show("VMSG39: " & clsCommon.fcnGetMessage("Vmsg39"), MessageBoxType.Exclamation)
+                        MessageBox1.Show("VMSG39: " & clsCommon.fcnGetMessage("Vmsg39"), MessageBoxType.Warning)
                         Exit Sub
                     End If
                 Case "mnuPrint"
@@ -39,7 +39,7 @@ Partial Public Class PasswordExpire
                     If datat.Tables(0).Rows.Count > 0 Then
                         fcnPrint()
                     Else
-                        MessageBox1.Show("IGB00R3: " & clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Exclamation)
+                        MessageBox1.Show("IGB00R3: " & clsCommon.fcnGetMessage("IGB00R3"), MessageBoxType.Warning)
                     End If
             End Select
         Catch ex As Exception
@@ -176,7 +176,7 @@ Partial Public Class PasswordExpire
                 Dim cn As Long = Convert.ToInt64(datesystem.ToString("yyyyMMdd")) + n
                 Dim obj As New clsDAL
                 Dim strSql As String = ""
-                If obj.DataBaseType = eDataBaseType.SQL2000 Then
+                If obj.DataBaseType = eDataBaseType.MSSQL Then
 
 
                     ' Keeps users whose first eight characters of LAST_TIME_CHANGE, read as a
@@ -184,13 +184,13 @@ Partial Public Class PasswordExpire
                     ' Oracle9i types set a statement here.
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE cast(SUBSTRING(TBLUSER.LAST_TIME_CHANGE,1,8) as bigint) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
-                If obj.DataBaseType = eDataBaseType.Oracle9i Then
+                If obj.DataBaseType = eDataBaseType.ORACLE Then
 
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE TO_NUMBER(SUBSTR(TBLUSER.LAST_TIME_CHANGE,1,8) ) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
                 dstPasswordExpire = objPasswordExpire.fcnExecQuery(strSql)
             Else
-                MessageBox1.Show("MORG123: " & clsCommon.fcnGetMessage("MORG123"), MessageBoxType.Exclamation)
+                MessageBox1.Show("MORG123: " & clsCommon.fcnGetMessage("MORG123"), MessageBoxType.Warning)
             End If
 
             'Bind data to the GridView control
@@ -331,12 +331,12 @@ Partial Public Class PasswordExpire
                 Dim cn As Long = Convert.ToInt64(datesystem.ToString("yyyyMMdd")) + n
                 Dim obj As New clsDAL
                 Dim strSql As String = ""
-                If obj.DataBaseType = eDataBaseType.SQL2000 Then
+                If obj.DataBaseType = eDataBaseType.MSSQL Then
 
 
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE cast(SUBSTRING(TBLUSER.LAST_TIME_CHANGE,1,8) as bigint) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
-                If obj.DataBaseType = eDataBaseType.Oracle9i Then
+                If obj.DataBaseType = eDataBaseType.ORACLE Then
 
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE TO_NUMBER(SUBSTR(TBLUSER.LAST_TIME_CHANGE,1,8) ) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If

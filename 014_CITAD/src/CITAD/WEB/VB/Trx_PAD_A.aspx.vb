@@ -1,20 +1,13 @@
 Imports CITAD.Controls
 Imports CITAD.Data
 Imports CITAD.Common
-Imports CITAD.Data.FieldNames
-Imports CITAD.Data.ColNames
 Imports System.Data
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 
-Imports CITAD.Common.text.json
 
-Imports VBMS = CITAD.Common.VBMessages
-Imports Resources.CommonLang
 
-Imports CITAD.Data.Model
-Imports CITADUtils = CITAD.Common.Utils
 
 
 Namespace CITAD.WEB.VB
@@ -230,7 +223,7 @@ Partial Class Trx_PAD_A
         Try
             Dim intIndex As Integer
             Dim strTRN_MSG As String
-            Dim obj As New CITAD.Web.clsApproveTransaction 'xml
+            Dim obj As New Global.CITAD.Web.clsApproveTransaction 'xml
             Dim arrError As New ArrayList
             Dim strRet As String = ""
             Dim strUSER_CERT_ID As String = ""
@@ -325,7 +318,7 @@ Partial Class Trx_PAD_A
                     If objCITADSession.Count > 0 Then
                         Response.Redirect(C_DETAIL_FORM, False)
                     Else
-                        MessageBox1.Show("MORG114: " & clsCommon.fcnGetMessage("MORG114"), CITAD.Common.MessageBoxType.Warning)
+                        MessageBox1.Show("MORG114: " & clsCommon.fcnGetMessage("MORG114"), Global.CITAD.Common.MessageBoxType.Warning)
                     End If
 
 
@@ -413,7 +406,7 @@ Partial Class Trx_PAD_A
     End Sub
 
 
-    Protected Shadows Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Try
             Dim languageFromSession As String
             If Session.Item("gstrLanguage") IsNot Nothing Then

@@ -38,7 +38,7 @@ Public Class UserDetail
     ''' <summary>
     ''' Initializes the culture.
     ''' </summary>
-    Protected Sub InitializeCulture()
+    Protected Overrides Sub InitializeCulture()
         Dim stCultureSelect As String = "en-US" 'English
 
         If (Session("gstrLanguage") IsNot Nothing) Then

@@ -629,7 +629,7 @@ Public Class frmNoResponseDetail
                     Case "vi-VN"
                         strMessage = v_msg_key & " Tạo vấn tin thành công"
                 End Select
-                MessageBox1.Show(strMessage, MessageBoxType.Information)
+                MessageBox1.Show(strMessage, MessageBoxType.Info)
             Else
                 strMessage = fcnGetMessage("Trxmsg5") + vbCrLf
                 MessageBox1.Show(strMessage, MessageBoxType.Error)
@@ -663,7 +663,7 @@ Public Class frmNoResponseDetail
                 End If
 
 
-                Me.MessageBox1.Show("MSG801: " & fcnGetMessage("MSG801"), MessageBoxType.Information)
+                Me.MessageBox1.Show("MSG801: " & fcnGetMessage("MSG801"), MessageBoxType.Info)
                 'Load lai end cua List
                 If v_strNextItem.Length > 0 And objCITADSession.Count > 0 Then
                     subLoadTrx(v_strNextItem)
