@@ -162,6 +162,11 @@ namespace CITAD.Web
                 {
                     clsCommon.fcnWriteLogFile("Master.Page_Init", ex.Message);
                 }
+                else
+                {
+                    // Mono drops the redirect's abort once it is caught here: pass it on, so the request ends.
+                    throw;
+                }
             }
         }
 

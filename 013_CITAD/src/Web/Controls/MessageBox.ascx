@@ -27,8 +27,7 @@
                                                 class="btn btn-primary"
                                                 runat="server" Text="OK" 
                                                 Cssclass="btn btn-default"
-                                                CausesValidation="false"
-                                                meta:resourcekey="btnClose"/>
+                                                CausesValidation="false"/>
 
                                         </p>
                                     </td>
