@@ -9,7 +9,7 @@
 INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('BANK_ID', '1202001', '', 'Ma so ngan hang', '1'),
 ('BANK_CODE', '01202001', '', 'Ma ngan hang', '1'),
-('SYSTEM_CODE', 'CITAD', '', 'Ma he thong', '1'),
+('SYSTEM_CODE', 'IBPS', '', 'Ma he thong', '1'),
 ('TAD_ID', '01', '', 'Ma TAD', '1'),
 ('O_RPC_ID', '01', '', 'Ma RPC', '1'),
 ('GLOBAL_DATE', '20240102', '', 'Ngay lam viec', '1'),
@@ -48,13 +48,13 @@ INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('CITAD_DIR', 'CITAD', '', 'Thu muc chuong trinh', '0'),
 ('BACKUP_DIR', 'BACKUP', '', 'Thu muc sao luu', '0'),
 ('COMMUNICATION_DIR', 'COMMUNICATION', '', 'Thu muc truyen thong', '0'),
-('CONNECT_TYPE', '0', '', 'Kieu ket noi', '0'),
+('CONNECT_TYPE', '1', '', 'Kieu ket noi', '0'),
 ('IP_ADDRESS', '127.0.0.1', '', 'Dia chi may chu', '0'),
 ('PORT_NUMBER', '9000', '', 'Cong may chu', '0'),
 ('IP2_ADDRESS', '127.0.0.1', '', 'Dia chi may chu du phong', '0'),
 ('PORT2_NUMBER', '9000', '', 'Cong may chu du phong', '0'),
 ('TIME_AUTO', '60', 's', 'Chu ky tu dong', '0'),
-('MESSAGES_NUM', '50', '', 'So dien mot lan', '0'),
+('MESSAGES_NUM', '10', '', 'So dien mot lan', '0'),
 ('BLOCK_SIZE', '4096', '', 'Kich thuoc khoi', '0');
 
 INSERT INTO TBLDATE_STEP (TRX_DATE, STEP) VALUES ('20240102', '1');
@@ -117,3 +117,16 @@ INSERT INTO TBLMENU_GROUP (MENU_ID, GROUP_ID, ACTION_RIGHT, USED)
 SELECT MENU_ID, 1, 'NEW|EDIT|DELETE|VIEW|SAVE|PRINT|COMPARE|', '1' FROM TBLMENU_LIST;
 INSERT INTO TBLMENU_SERVICE (RIGHT_ID, MENU_ID, TRX_TYPE) VALUES (1, 21, '101001'), (2, 21, '105001'), (3, 21, '501001');
 INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) VALUES (1, 1, '1'), (2, 1, '1'), (3, 1, '1');
+INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
+('FILE_PERCENT', '100', '', 'Ty le file', '0'),
+('PERIOD_NORMAL', '5', 's', 'Chu ky gui', '0'),
+('PHONE_NUMBER', '', '', 'So dien thoai quay so', '0'),
+('ROUTING_CODE', '000000000000000000000000000000', '', 'Ma dinh tuyen', '0'),
+('ERROR_CODE', '0000', '', 'Ma loi', '0'),
+('OPTION_CODE', '00000000', '', 'Ma tuy chon', '0'),
+('TRX_LOOP', '3', '', 'So lan lap', '0'),
+('POS_TRX_DATE', '18', '', 'Vi tri ngay giao dich trong dien', '0'),
+('MSG_TYPE_FTL', '4001', '', 'Loai dien truyen file', '0'),
+('DIALUP_USER', '', '', 'Tai khoan quay so', '0'),
+('DIALUP_PASS', '', '', 'Mat khau quay so', '0'),
+('MODEM_TYPE', '', '', 'Modem', '0');

@@ -28,3 +28,8 @@ INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_
 ('101001', 'LF', 'Low value credit transfer', 'Chuyen tien gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
 ('105001', 'HF', 'High value credit transfer', 'Chuyen tien gia tri cao', 'HF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
 ('501001', 'LM', 'Letter', 'Tra soat', 'LM', '2', 'TBLLETTER_MSG', '2');
+INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
+('12', '00', 'Kieu moi 2.1', 'New style 2.1'),
+('12', '01', 'Kieu moi', 'New style'),
+('12', '02', 'Kieu cu', 'Old style'),
+('12', '03', 'Khac', 'Other');

@@ -27,7 +27,7 @@ running() { [ -S "$SOCK" ] && mariadb-admin --no-defaults -uroot --socket="$SOCK
 # The files a load reads, in order: schema, then functions, then rows.
 load_schema() { # $1 schema name, then the files
   local db=$1; shift
-  client -e "CREATE DATABASE IF NOT EXISTS \`$db\` CHARACTER SET utf8mb4 COLLATE utf8mb4_unicode_ci"
+  client -e "CREATE DATABASE IF NOT EXISTS \`$db\` CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci"
   for f in "$@"; do client --database="$db" < "$f"; done
 }
 
@@ -62,7 +62,7 @@ start() {
       --pid-file="$DATA/mysqld.pid" --log-error="$DATA/error.log" --tmpdir="$DATA" \
       --bind-address=127.0.0.1 --port="$PORT" --skip-name-resolve \
       --sql-mode=ORACLE --lower-case-table-names=1 \
-      --character-set-server=utf8mb4 --collation-server=utf8mb4_unicode_ci \
+      --character-set-server=utf8mb4 --collation-server=utf8mb4_general_ci \
       --innodb-buffer-pool-size=64M --max-connections=200 </dev/null >/dev/null 2>&1 &
     for _ in $(seq 1 60); do running && break; sleep 0.5; done
     running || { tail -20 "$DATA/error.log" >&2; exit 1; }

@@ -9,7 +9,7 @@ runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.c
 passed=0; failed=0
 for t in tests/*/bin/Debug/*.Tests.dll tests/*/bin/Debug/*.Tests.VB.dll; do
   [ -f "$t" ] || continue
-  out=$(mono "$runner" "$t" -parallel none -noshadow 2>&1); rc=$?
+  out=$(xvfb-run -a mono "$runner" "$t" -parallel none -noshadow 2>&1); rc=$?
   echo "$out" | grep -vE '^\s*$'
   line=$(echo "$out" | grep -E '^=== TEST EXECUTION SUMMARY' -A 20 | grep -E 'Total: ' | tail -1)
   total=$(echo "$line" | sed -nE 's/.*Total: ([0-9]+).*/\1/p'); fail=$(echo "$line" | sed -nE 's/.*Failed: ([0-9]+).*/\1/p')

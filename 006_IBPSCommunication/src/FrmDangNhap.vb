@@ -63,7 +63,7 @@ Public Class FrmDangNhap
                 Exit Sub
             End If
 
-            gUserName = drUser("USER_ID").ToString.Trim
+            gUserName = sUserName
             gPass = drUser("PASSWORDS").ToString.Trim
             gPass1 = drUser("PASSWORDS1").ToString.Trim
             gPass2 = drUser("PASSWORDS2").ToString.Trim

@@ -182,7 +182,7 @@ Partial Public Class frmCommunication
             subWriteLog("TelvoTix: Change TimeZone Exception ", ex.ToString)
         End Try
 
-        System.Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
+        If System.Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.STA Then System.Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
         subRegister_Dialup()
         subForm_Load()
     End Sub

@@ -469,7 +469,7 @@ Partial Module mdlCommon
     <STAThread()> _
     Public Sub Main()
         Application.EnableVisualStyles()
-        Thread.CurrentThread.SetApartmentState(ApartmentState.STA)
+        If Thread.CurrentThread.GetApartmentState() <> ApartmentState.STA Then Thread.CurrentThread.SetApartmentState(ApartmentState.STA)
         Application.Run(New frmCommunication)
 
     End Sub

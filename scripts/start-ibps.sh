@@ -1,0 +1,42 @@
+#!/usr/bin/env bash
+# Starts the gateway program (006 IBPSCommunication) under Mono and Xvfb:
+#   builds it and the central-server stand-in, starts the database stand-in (scripts/db.sh),
+#   writes DBConfig.ini, DBConfigGW.ini and Language.ini beside the program where they are
+#   missing, starts the central-server stand-in (stubs/CentralServer) on its folder and then the
+#   program. The stand-in server stops when the program ends.
+# Settings (environment, defaults below): CITAD_CENTRAL_DIR (the central server's folder), and
+# those of scripts/db.sh: CITAD_DB_PORT, CITAD_DB_NAME, CITAD_DB_GW_NAME, CITAD_DB_USER,
+# CITAD_DB_PASSWORD. The seeded user logs in as admin / citad123.
+set -eu
+cd "$(dirname "$0")/.."
+ROOT=$(pwd)
+export MONO_IOMAP=all
+export CITAD_CENTRAL_DIR=${CITAD_CENTRAL_DIR:-$ROOT/.run/central}
+PORT=${CITAD_DB_PORT:-3307}
+DB=${CITAD_DB_NAME:-CITAD}
+DBGW=${CITAD_DB_GW_NAME:-CITADGW}
+DBUSER=${CITAD_DB_USER:-citad}
+DBPASS=${CITAD_DB_PASSWORD:-citad}
+BIN=$ROOT/006_IBPSCommunication/src/bin/Debug
+SRV=$ROOT/stubs/CentralServer/bin/Debug/CentralServer.exe
+
+dotnet build 006_IBPSCommunication/src/IBPSCommunication.vbproj -nologo -v:q -clp:ErrorsOnly
+dotnet build stubs/CentralServer/CentralServer.vbproj -nologo -v:q -clp:ErrorsOnly
+bash scripts/db.sh start
+
+# The program reads these files from its working folder (the format of Common.CommonUsing).
+ini() { # $1 file, $2 schema
+  [ -f "$BIN/$1" ] || printf '[DATABASE]\nDBType=ORA\nServer=127.0.0.1\nDatabase=127.0.0.1:%s/%s\nUser=%s\nPassword=%s\n' \
+    "$PORT" "$2" "$DBUSER" "$DBPASS" > "$BIN/$1"
+}
+ini DBConfig.ini "$DB"
+ini DBConfigGW.ini "$DBGW"
+[ -f "$BIN/Language.ini" ] || printf '[LANGUAGE]\nLanguage=VN\nAutoType=00\nOrderType=00\n' > "$BIN/Language.ini"
+
+mkdir -p "$ROOT/.run" "$CITAD_CENTRAL_DIR"
+mono "$SRV" "$CITAD_CENTRAL_DIR" > "$ROOT/.run/central-server.log" 2>&1 &
+SRV_PID=$!
+trap 'kill $SRV_PID 2>/dev/null || true' EXIT
+
+cd "$BIN"
+xvfb-run -a -s "-screen 0 1280x1024x24" mono IBPSCommunication.exe "$@"
