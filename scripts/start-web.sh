@@ -7,20 +7,26 @@
 #   scripts/start-web.sh [--no-build]
 # Settings (environment): CITAD_WEB_PORT (the site's port, default 8080), CITAD_WEB_FCGI_PORT
 # (the FastCGI server's, default CITAD_WEB_PORT + 1); the database's as in scripts/db.sh.
+# Another small site (scripts/start-debug.sh) reuses this script with CITAD_WEB_SITE (its root),
+# CITAD_WEB_RUN (its run folder), CITAD_WEB_PROJECTS (what is built), CITAD_WEB_BINS (the build
+# output folders copied into bin/) and CITAD_WEB_INDEX (its start page).
 set -eu
 cd "$(dirname "$0")/.."
 ROOT=$(pwd)
 PORT=${CITAD_WEB_PORT:-8080}
 FCGI_PORT=${CITAD_WEB_FCGI_PORT:-$((PORT + 1))}
-SITE=$ROOT/013_CITAD/src/Web
-RUN=$ROOT/.run/web
+SITE=${CITAD_WEB_SITE:-$ROOT/013_CITAD/src/Web}
+RUN=${CITAD_WEB_RUN:-$ROOT/.run/web}
+INDEX=${CITAD_WEB_INDEX:-Default.aspx}
 export MONO_IOMAP=all
+# ASP.NET compiles the Visual Basic pages with vbnc, which Debian lacks: stubs/vbnc stands in.
+export PATH="$ROOT/stubs/vbnc:$PATH"
 
 mkdir -p "$RUN"
 if [ "${1:-}" != --no-build ]; then
   # 014 builds 013 and all it references. The output goes to a file, so that no build server that
   # outlives the build holds the caller's output open.
-  for proj in 014_CITAD/src/App.vbproj stubs/Oracle.DataAccess/Oracle.DataAccess.csproj; do
+  for proj in ${CITAD_WEB_PROJECTS:-014_CITAD/src/App.vbproj stubs/Oracle.DataAccess/Oracle.DataAccess.csproj}; do
     dotnet build "$proj" -nologo -v:q -clp:ErrorsOnly >"$RUN/build.log" 2>&1 || { cat "$RUN/build.log" >&2; exit 1; }
   done
 fi
@@ -30,7 +36,7 @@ bash scripts/db.sh start >/dev/null
 # The site's code (013 with all it references, 014) and the Oracle client stand-in, which NHibernate
 # loads by name. A file is copied only when it differs, so an unchanged site is not reloaded.
 mkdir -p "$SITE/bin"
-for dir in 013_CITAD/src/bin/Debug 014_CITAD/src/bin/Debug stubs/Oracle.DataAccess/bin/Debug; do
+for dir in ${CITAD_WEB_BINS:-013_CITAD/src/bin/Debug 014_CITAD/src/bin/Debug stubs/Oracle.DataAccess/bin/Debug}; do
   for f in "$dir"/*.dll "$dir"/*.pdb; do
     [ -f "$f" ] || continue
     cmp -s "$f" "$SITE/bin/$(basename "$f")" || cp "$f" "$SITE/bin/"
@@ -66,8 +72,8 @@ http {
     listen 127.0.0.1:$PORT;
     root $SITE;
     location / {
-      index Default.aspx;
-      fastcgi_index Default.aspx;
+      index $INDEX;
+      fastcgi_index $INDEX;
       include /etc/nginx/fastcgi_params;
       fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
       fastcgi_param PATH_INFO "";

@@ -1,9 +1,9 @@
 #!/usr/bin/env bash
 # Stops the servers scripts/start-web.sh started (nginx, then mono's FastCGI server), by the process
-# IDs it wrote under .run/web. The database stand-in keeps running: scripts/db.sh stop stops it.
+# IDs it wrote under .run/web (or CITAD_WEB_RUN). The database stand-in keeps running: scripts/db.sh stop stops it.
 set -eu
 cd "$(dirname "$0")/.."
-RUN=$(pwd)/.run/web
+RUN=${CITAD_WEB_RUN:-$(pwd)/.run/web}
 for name in nginx fastcgi; do
   pid=$(cat "$RUN/$name.pid" 2>/dev/null || true)
   if [ -n "$pid" ] && kill -0 "$pid" 2>/dev/null; then

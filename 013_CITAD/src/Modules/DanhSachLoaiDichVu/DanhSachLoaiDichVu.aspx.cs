@@ -82,7 +82,7 @@ namespace CITAD.Modules.DanhSachLoaiDichVu
                 pstrServ_Code = grvLoaiDichVu.SelectedValue.ToString();
                 // The selected code goes back to the opener through window.returnValue, and the
                 // dialog then closes.
-                Response.Write("<script> window.returnValue = pstrServ_Code; window.close()</script> ");
+                Response.Write("<script> window.returnValue = '" + pstrServ_Code + "'; window.close()</script> ");
             }
             catch (Exception ex)
             {

@@ -608,7 +608,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                             if (((HtmlInputCheckBox)row.FindControl("chkOneOutTrans")).Checked == true)
                             {
                                 _ArrayListTRX_DATE.Add(dgvOutgoingTransaction.DataKeys[row.RowIndex]["TRX_DATE"].ToString());
-                                _ArrayListO_CI_CODE.Add(dgvOutgoingTransaction.DataKeys[row.RowIndex]["O_CI_ID"].ToString());
+                                _ArrayListO_CI_CODE.Add(dgvOutgoingTransaction.DataKeys[row.RowIndex]["O_CI_CODE"].ToString());
                                 _ArrayListRELATION_NO.Add(dgvOutgoingTransaction.DataKeys[row.RowIndex]["RELATION_NO"].ToString());
                             }
                         }

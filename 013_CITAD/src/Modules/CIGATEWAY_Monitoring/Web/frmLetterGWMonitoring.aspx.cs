@@ -404,7 +404,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                             if (this.grvIncomingProcessByDB.Rows.Count > 0)
                             {
                                 Session["SerianNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[3].FindControl("txtSerianNo")).Text;
-                                Session["RelationNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[4].FindControl("txtInRelationNo")).Text;
+                                Session["RelationNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[4].FindControl("txtInSerial_No_Org")).Text;
                                 Session["OCICODE_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[5].FindControl("txtOCICode")).Text;
                                 Session["Amount_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[6].FindControl("txtInAMT")).Text;
                             }
@@ -1095,7 +1095,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 if (this.dgvIncomingTransaction.Rows.Count > 0)
                 {
                     Session["txtSerianNo_IS"] = ((TextBox)this.dgvIncomingTransaction.HeaderRow.Cells[3].FindControl("txtSerianNo")).Text.Trim();
-                    Session["txtInRelationNo_IS"] = ((TextBox)this.dgvIncomingTransaction.HeaderRow.Cells[4].FindControl("txtInRelationNo")).Text.Trim();
+                    Session["txtInRelationNo_IS"] = ((TextBox)this.dgvIncomingTransaction.HeaderRow.Cells[4].FindControl("txtSerial_No_Org")).Text.Trim();
                     Session["txtOCICode_IS"] = ((TextBox)this.dgvIncomingTransaction.HeaderRow.Cells[5].FindControl("txtOCICode")).Text.Trim();
                     Session["txtInAMT_IS"] = ((TextBox)this.dgvIncomingTransaction.HeaderRow.Cells[6].FindControl("txtInAMT")).Text.Trim();
                 }
@@ -1146,7 +1146,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             if (this.grvIncomingProcessByDB.Rows.Count > 0)
             {
                 Session["SerianNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[3].FindControl("txtSerianNo")).Text;
-                Session["RelationNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[4].FindControl("txtInRelationNo")).Text;
+                Session["RelationNo_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[4].FindControl("txtInSerial_No_Org")).Text;
                 Session["OCICODE_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[5].FindControl("txtOCICode")).Text;
                 Session["Amount_IncomingProcessByDB"] = ((TextBox)this.grvIncomingProcessByDB.HeaderRow.Cells[6].FindControl("txtInAMT")).Text;
             }

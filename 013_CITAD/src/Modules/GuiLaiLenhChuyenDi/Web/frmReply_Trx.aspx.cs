@@ -146,7 +146,7 @@ namespace CITAD.Modules.GuiLaiLenhChuyenDi.Web
                     if (((HtmlInputCheckBox)grvRow.FindControl("chkOne")).Checked == true)
                     {
                         string sMSG_Key = grvDanhSachGD.DataKeys[grvRow.RowIndex].Value.ToString();
-                        string sTrx_Status = grvDanhSachGD.Rows[grvRow.RowIndex].Cells[3].Text.ToString();
+                        string sTrx_Status = grvDanhSachGD.DataKeys[grvRow.RowIndex]["TRX_TYPE"].ToString();
 
                         objMessageDAL.BeginTransaction();
                         //---lay ra thong tin TBLMESSAGE_QUEUE---------------------

@@ -336,7 +336,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             if (count > 0)
             {
                 Session["gstrMasterForm"] = "TraCuuDuLieu/frmLookUp_Trx.aspx";
-                Response.Redirect("../HienThiNoiDungLenhChuyentien/frmTrx_View.aspx");
+                Response.Redirect("../HienThiNoiDungLenhChuyenTien/frmTrx_View.aspx");
             }
             else
             {
@@ -2894,7 +2894,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
 
                 }
                 Session["gstrMasterForm"] = "TraCuuDuLieu/frmLookUp_Trx.aspx";
-                Response.Redirect("../HienThiNoiDungLenhChuyentien/frmTrx_View.aspx");
+                Response.Redirect("../HienThiNoiDungLenhChuyenTien/frmTrx_View.aspx");
 
             }
         }

@@ -262,14 +262,14 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                     // characters 2 to 4 are 000, with 0000 itself excluded.
                     strWhereORG += "INNER JOIN TBLMESSAGE_QUEUE qu on tblTrans.Trx_Date=qu.trx_date and tblTrans.Serial_No=qu.serial_no and qu.trx_type='501001'";
 
-                    strWHERE += "AND " + strSUBSTR_FUNCTION + "(tblTrans.RESPONSE_CODE,2,3) = '000' ";
+                    strWHERE += " AND " + strSUBSTR_FUNCTION + "(tblTrans.RESPONSE_CODE,2,3) = '000' ";
                     strWHERE += "AND tblTrans.RESPONSE_CODE <> '0000' ";
                 }
                 else if (cboStatusList.SelectedValue == "MLNS02_Value")
                 {
                     // Status MLNS02 takes either a non-000 response or no matching 501001 queue
                     // row.
-                    strWHERE += "AND (" + strSUBSTR_FUNCTION + "(tblTrans.RESPONSE_CODE,2,3) <> '000' ";
+                    strWHERE += " AND (" + strSUBSTR_FUNCTION + "(tblTrans.RESPONSE_CODE,2,3) <> '000' ";
                     strWHERE += "OR tblTrans.Trx_Date not in (SELECT qu.TRX_DATE FROM TBLMESSAGE_QUEUE qu ";
                     strWHERE += "WHERE qu.TRX_DATE=tblTrans.TRX_DATE AND qu.SERIAL_NO=tblTrans.SERIAL_NO ";
                     strWHERE += "AND  qu.TRX_TYPE='501001')) ";
@@ -277,7 +277,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                 else if (cboStatusList.SelectedValue == "MLNS03_Value")
                 {
                     // Status MLNS03 means no response code yet, whether empty or NULL.
-                    strWHERE += "AND (RESPONSE_CODE= '' OR RESPONSE_CODE IS NULL) ";
+                    strWHERE += " AND (RESPONSE_CODE= '' OR RESPONSE_CODE IS NULL) ";
 
                 }
                 strWHERE += " AND tblTrans.O_CI_ID='" + Application["gstrCI_ID"].ToString().Replace("'", "''") + "' ";
@@ -480,7 +480,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             {
                 Session["gstrMasterForm"] = "TraCuuDuLieu/frmLookUpTrx_MLNS.aspx";
                 // The master form path is stored first so the detail page can return here.
-                Response.Redirect("../HienThiNoiDungLenhChuyentien/frmTrx_View.aspx");
+                Response.Redirect("../HienThiNoiDungLenhChuyenTien/frmTrx_View.aspx");
             }
             else
             {

@@ -735,7 +735,7 @@ namespace CITAD.Modules.VanTinHanMucTongThe.Web
                     }
                     //2. Thực hiện xóa bảng TBLMESSAGE_QUEUE
                     TBLMESSAGE_QUEUE l_tblMSG_QUEUE = new TBLMESSAGE_QUEUE();
-                    TBLMESSAGE_QUEUE.DomainObjectID v_objMSG_QUEUE = new TBLMESSAGE_QUEUE.DomainObjectID(strMsg_key, strTrxType);
+                    TBLMESSAGE_QUEUE.DomainObjectID v_objMSG_QUEUE = new TBLMESSAGE_QUEUE.DomainObjectID(strMsg_key, l_TBLINQ_OVERALL_LIMIT.TRX_TYPE);
                     l_tblMSG_QUEUE = l_TBLMESSAGE_QUEUEModule.GetById(v_objMSG_QUEUE);
                     l_TBLMESSAGE_QUEUEModule.Delete(l_tblMSG_QUEUE);
 

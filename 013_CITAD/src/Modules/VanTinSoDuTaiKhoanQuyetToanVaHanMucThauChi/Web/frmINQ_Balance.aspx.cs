@@ -247,9 +247,7 @@ namespace CITAD.Modules.VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.Web
                 }
             }
             txtMsg_Key.Text = i_tblINQ_BALANCE.ID;
-            // strTrxType is a page field and is not kept across postbacks. A delete handler reads
-            // it on a fresh page instance, where it is "" unless something set it earlier in that
-            // request.
+            // strTrxType is a page field and is not kept across postbacks.
             strTrxType = i_tblINQ_BALANCE.TRX_TYPE;
             if (i_tblINQ_BALANCE.WAIT_CR_SUM == null || i_tblINQ_BALANCE.WAIT_CR_SUM.ToString() == "")
             {
@@ -681,9 +679,8 @@ namespace CITAD.Modules.VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.Web
 
                 //delete message queue
                 TBLMESSAGE_QUEUE v_tblMESSAGE_QUEUE = new TBLMESSAGE_QUEUE();
-                // The queue entry is keyed by the message key plus TRX_TYPE. strTrxType comes from
-                // the page field, not from tblINQ_BALANCE.TRX_TYPE.
-                TBLMESSAGE_QUEUE.DomainObjectID id = new TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, strTrxType);
+                // The queue entry is keyed by the message key plus TRX_TYPE.
+                TBLMESSAGE_QUEUE.DomainObjectID id = new TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, tblINQ_BALANCE.TRX_TYPE);
                 v_tblMESSAGE_QUEUE = v_mdlMSG.GetById(id);
                 v_mdlMSG.Delete(v_tblMESSAGE_QUEUE);
 
@@ -811,7 +808,7 @@ namespace CITAD.Modules.VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.Web
 
                 //delete message queue
                 TBLMESSAGE_QUEUE v_tblMESSAGE_QUEUE = new TBLMESSAGE_QUEUE();
-                TBLMESSAGE_QUEUE.DomainObjectID id = new TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, strTrxType);
+                TBLMESSAGE_QUEUE.DomainObjectID id = new TBLMESSAGE_QUEUE.DomainObjectID(strMsgKey, tblINQ_BALANCE.TRX_TYPE);
                 v_tblMESSAGE_QUEUE = v_mdlMSG.GetById(id);
                 v_mdlMSG.Delete(v_tblMESSAGE_QUEUE);
                 //deleted record

@@ -559,13 +559,13 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
             Session["arlTRX_DATE"] = l_arlTRX_DATE;
             Session["arlO_CI_CODE"] = l_arlO_CI_CODE;
             Session["arlRELATION_NO"] = l_arlRELATION_NO;
-            Session["isExport"] = "True";
+            Session["isExportGTW"] = "True";
             Response.Redirect("frmTrxCore_View.aspx", false);
         }
 
         private void fcnRemoveSession()
         {
-            Session.Remove("isExport");
+            Session.Remove("isExportGTW");
         }
 
         #region Grid

@@ -159,15 +159,15 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
                     break;
                 case "mnuEdit":
                     iCountSelected = 0;
-                    Session.Remove(C_EnvConTrolList);
-                    // Counts the checked rows and keeps the TYPE key of the last one. The count
-                    // then tells apart none, one and several selections.
+                    m_objCITADSession.Clear();
+                    // Counts the checked rows and keeps their TYPE keys in the list the detail page
+                    // reads. The count then tells apart none, one and several selections.
                     foreach (GridViewRow gr in grvEnvControlList.Rows)
                     {
                         if (((HtmlInputCheckBox)gr.FindControl("chkOne")).Checked)
                         {
                             iCountSelected = iCountSelected + 1;
-                            Session[C_EnvConTrolList] = grvEnvControlList.DataKeys[gr.RowIndex]["TYPE"].ToString();
+                            m_objCITADSession.Add(grvEnvControlList.DataKeys[gr.RowIndex]["TYPE"].ToString());
                         }
                     }
                     if (iCountSelected > 1) // chỉ chọn 1 record

@@ -148,9 +148,8 @@ Partial Class PCDetail
             If Not Page.IsPostBack Then 'First load page
                 'Set control from UserRight
                 subSetControls()
-                ' A missing session key makes ToString throw. An empty value leaves the form
-                ' unfilled and shows warning IGB00R15.
-                If Not Session("HDD_ID_MayThamGiaHeThong").ToString = "" Then
+                ' A missing or empty value leaves the form unfilled and shows warning IGB00R15.
+                If Not CStr(Session("HDD_ID_MayThamGiaHeThong")) = "" Then
                     ' CLng accepts larger values, but CInt then throws for ids outside the Int32
                     ' range.
                     fcnLoadHddSerial(CInt(CLng(Session("HDD_ID_MayThamGiaHeThong").ToString)))

@@ -77,7 +77,7 @@ Public Class PASSWORD_CHANGE
             If lstUser.Count > 0 Then
                 txtUserID.Text = lstUser(0).ID
             Else
-                Response.Redirect("login.aspx", False)
+                Response.Redirect("frmLogin.aspx", False)
             End If
         Catch ex As Exception
             MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error)
@@ -118,7 +118,7 @@ Public Class PASSWORD_CHANGE
             If Session(C_LOGINID) IsNot Nothing Then
                 fcnLoadUser(Session(C_LOGINID))
             Else
-                Response.Redirect("login.aspx", False)
+                Response.Redirect("frmLogin.aspx", False)
             End If
         Catch ex As Exception
             MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error)
@@ -141,7 +141,7 @@ Public Class PASSWORD_CHANGE
                     fcnComparePass(lstUser(0).PASSWORDS, lstUser(0).PASSWORDS1, lstUser(0).PASSWORDS2)
                 End If
             Else
-                Response.Redirect("login.aspx", False)
+                Response.Redirect("frmLogin.aspx", False)
             End If
         Catch ex As Exception
             MessageBox1.Show("MSG001: " & clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error)

@@ -717,6 +717,7 @@ Public Class UserDetail
 
                 objUser.DESCRIPTION = Me.txtDESCRIPTION.Text.Trim
                 Dim objUserModule As New TBLUSERModule
+                objUserModule.BeginTransaction()
                 objUserModule.Save(objUser)
 
 

@@ -645,7 +645,7 @@ Public Class frmNoResponseDetail
         Try
             Dim l_ResendSC As New clsNoResponse
             Dim v_msg_key As String = hidMsg_Key.Value.Trim()
-            Dim v_strTrxType As String = txtTrxType.Text.Trim()
+            Dim v_strTrxType As String = mdlTBLTRANSACTIONMSG_ORG.GetById(v_msg_key).TRX_TYPE
             Dim v_IsUgentInterBank As Byte
             ' The value v_IsUgentInterBank holds after the call picks the error text: 1 gives
             ' MSG802, anything else MSG803.

@@ -1,0 +1,209 @@
+<%@ Page Title="Hiển thị nội dung lệnh chuyển tiền" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.HienThiNoiDungLenhChuyentien.Web.frmTrx_View" %>
+<asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+    <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
+    <asp:UpdatePanel ID="UpdatePanel1" runat="server">
+        <ContentTemplate>
+            <br />
+            <asp:Label ID="lblRelation_No" runat="server" Text="Số bút toán"></asp:Label>
+            <asp:TextBox ID="txtRelation_No" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblTRX_TYPE" runat="server" Text="Loại dịch vụ"></asp:Label>
+            <asp:TextBox ID="txtServ_code" runat="server"></asp:TextBox>
+            <asp:Label ID="lblTrxTypeName" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblO_CI_ID" runat="server" Text="Ngân hàng gửi lệnh"></asp:Label>
+            <asp:TextBox ID="txtO_CI_Code" runat="server"></asp:TextBox>
+            <asp:Label ID="lblO_CI_Name" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblTrx_Date" runat="server" Text="Ngày giao dịch"></asp:Label>
+            <asp:TextBox ID="txtTrx_Date" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblR_CI_ID" runat="server" Text="Ngân hàng nhận lệnh"></asp:Label>
+            <asp:TextBox ID="txtR_CI_Code" runat="server"></asp:TextBox>
+            <asp:Label ID="lblReceivingBank" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblTellerID" runat="server" Text="Người lập"></asp:Label>
+            <asp:TextBox ID="txtUser_ID" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblAmount" runat="server" Text="Số tiền"></asp:Label>
+            <asp:TextBox ID="txtAmount" runat="server"></asp:TextBox>
+            <asp:TextBox ID="txtCurrency" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblSerialNo" runat="server" Text="Số hiệu"></asp:Label>
+            <asp:TextBox ID="txtSerial_No" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblSD_Time" runat="server" Text="Thời điểm gửi"></asp:Label>
+            <asp:TextBox ID="txtSD_Time" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblStatus" runat="server" Text="Trạng thái"></asp:Label>
+            <asp:TextBox ID="txtStatus" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="grbSendingInfo" runat="server" Text="Thông tin người chuyển"></asp:Label>
+            <br />
+            <asp:Label ID="lblSD_Name" runat="server" Text="Tên"></asp:Label>
+            <asp:TextBox ID="txtSD_Name" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblSD_Addr" runat="server" Text="Địa chỉ"></asp:Label>
+            <asp:TextBox ID="txtSD_Addr" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblSD_Accnt" runat="server" Text="Tài khoản"></asp:Label>
+            <asp:TextBox ID="txtSD_Accnt" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblSD_Code" runat="server" Text="Mã khách hàng"></asp:Label>
+            <asp:TextBox ID="txtSD_Code" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblO_Indirect_Id" runat="server" Text="Ngân hàng người chuyển"></asp:Label>
+            <asp:TextBox ID="txtO_Indirect_Code" runat="server"></asp:TextBox>
+            <asp:Label ID="lblO_Indirect_Name" runat="server"></asp:Label>
+            <fieldset id="fdsTPCP" runat="server" visible="false">
+                <br />
+                <asp:Label ID="lblGovBonds_Code" runat="server" Text="Mã trái phiếu"></asp:Label>
+                <asp:TextBox ID="txtGovBonds_Code" runat="server"></asp:TextBox>
+            </fieldset>
+            <fieldset id="Fieldset3" runat="server">
+                <br />
+                <asp:Label ID="grbReceivingInfo" runat="server" Text="Thông tin người nhận"></asp:Label>
+                <br />
+                <asp:Label ID="lblRV_Name" runat="server" Text="Tên"></asp:Label>
+                <asp:TextBox ID="txtRV_Name" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblRV_Addr" runat="server" Text="Địa chỉ"></asp:Label>
+                <asp:TextBox ID="txtRV_Addr" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblRV_Accnt" runat="server" Text="Tài khoản"></asp:Label>
+                <asp:TextBox ID="txtRV_Accnt" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblRV_Code" runat="server" Text="Mã khách hàng"></asp:Label>
+                <asp:TextBox ID="txtRV_Code" runat="server"></asp:TextBox>
+                <asp:Label ID="lblRV_Code_Name" runat="server"></asp:Label>
+                <br />
+                <asp:Label ID="lblRV_At" runat="server" Text="Ngân hàng người nhận"></asp:Label>
+                <asp:TextBox ID="txtR_Indirect_Code" runat="server"></asp:TextBox>
+                <asp:Label ID="lblR_Indirect_Name" runat="server"></asp:Label>
+            </fieldset>
+            <br />
+            <asp:Label ID="lblTax_Code" runat="server" Text="Mã số thuế"></asp:Label>
+            <asp:TextBox ID="txtTax_Code" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblReference" runat="server" Text="Số tham chiếu"></asp:Label>
+            <asp:TextBox ID="txtReference" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblContent" runat="server" Text="Nội dung"></asp:Label>
+            <asp:TextBox ID="txtContent" runat="server"></asp:TextBox>
+            <fieldset id="fdsInterbankMarket" runat="server" visible="false">
+                <br />
+                <asp:Label ID="lblLNH" runat="server" Text="Thông tin thị trường liên ngân hàng"></asp:Label>
+                <br />
+                <asp:Label ID="lblNgayGiaoDich" runat="server" Text="Ngày giao dịch"></asp:Label>
+                <asp:TextBox ID="dtpTRX_Date" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblLoaiGiaoDich" runat="server" Text="Loại giao dịch"></asp:Label>
+                <asp:TextBox ID="txtTrxType" runat="server"></asp:TextBox>
+                <asp:Label ID="lblTrxType" runat="server"></asp:Label>
+                <br />
+                <asp:Label ID="lblLaiSuat" runat="server" Text="Lãi suất"></asp:Label>
+                <asp:TextBox ID="txtLaiSuat" runat="server"></asp:TextBox>
+                <asp:Label ID="lblNam" runat="server" Text="%/năm"></asp:Label>
+                <br />
+                <asp:Label ID="lblKyHan" runat="server" Text="Kỳ hạn"></asp:Label>
+                <asp:TextBox ID="txtKyHan" runat="server"></asp:TextBox>
+                <asp:Label ID="lblNgay" runat="server" Text="ngày"></asp:Label>
+                <br />
+                <asp:Label ID="lblLoaiTien" runat="server" Text="Loại tiền"></asp:Label>
+                <asp:TextBox ID="txtCurrency2" runat="server"></asp:TextBox>
+                <asp:Label ID="lblCurrency" runat="server"></asp:Label>
+                <br />
+                <asp:Label ID="lblLoaiGTCG" runat="server" Text="Loại giấy tờ có giá"></asp:Label>
+                <asp:TextBox ID="txtValuablePapers" runat="server"></asp:TextBox>
+                <asp:Label ID="lblValuablePapers" runat="server"></asp:Label>
+            </fieldset>
+            <fieldset id="fdsKBNN" runat="server" visible="false">
+                <br />
+                <asp:Label ID="lblThongTinDanhChoKBNN" runat="server" Text="Thông tin dành cho kho bạc nhà nước"></asp:Label>
+                <br />
+                <asp:Label ID="lblSoThamChieu" runat="server" Text="Số tham chiếu"></asp:Label>
+                <asp:TextBox ID="txtSoThamCHieu" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblSoCT" runat="server" Text="Số chứng từ"></asp:Label>
+                <asp:TextBox ID="txtSoCT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblKyHieuCT" runat="server" Text="Ký hiệu chứng từ"></asp:Label>
+                <asp:TextBox ID="txtKyHieuCT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="Label10" runat="server" Text="Tên người nộp thuế"></asp:Label>
+                <asp:TextBox ID="txtTNT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="Label16" runat="server" Text="Địa chỉ người nộp thuế"></asp:Label>
+                <asp:TextBox ID="txtDNT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblSD_TaxCode" runat="server" Text="Mã số thuế"></asp:Label>
+                <asp:TextBox ID="txtSD_TaxCode" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblDBHC" runat="server" Text="Mã địa bàn hành chính"></asp:Label>
+                <asp:TextBox ID="txtMaDBHC" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblTitleCQT" runat="server" Text="Mã cơ quan thu"></asp:Label>
+                <asp:TextBox ID="txtCQT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblTenCQT" runat="server" Text="Tên cơ quan thu"></asp:Label>
+                <asp:TextBox ID="txtTenCQT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblNNT" runat="server" Text="Ngày nộp thuế"></asp:Label>
+                <asp:TextBox ID="txtNNT" runat="server"></asp:TextBox>
+                <br />
+                <asp:Label ID="lblLTH" runat="server" Text="Loại thu"></asp:Label>
+                <asp:DropDownList ID="cboLTH" runat="server"></asp:DropDownList>
+                <br />
+                <asp:Label ID="lblDichThu" runat="server" Text="Đích thu"></asp:Label>
+                <asp:RadioButton ID="rboNopNSNN" runat="server" Checked="true" GroupName="grprboNopNSNN" Text="Nộp NSNN" />
+                <asp:RadioButton ID="rboTKTamThu" runat="server" GroupName="grprboNopNSNN" Text="Tài khoản tạm thu" />
+                <asp:RadioButton ID="rboTKThuHoi" runat="server" GroupName="grprboNopNSNN" Text="Tài khoản thu hồi" />
+                <br />
+                <asp:Label ID="lblTheoQD" runat="server" Text="Theo quyết định"></asp:Label>
+                <asp:CheckBox ID="chkKiemToanNN" runat="server" Text="Kiểm toán nhà nước" />
+                <asp:CheckBox ID="chkThanhTraTC" runat="server" Text="Thanh tra tài chính" />
+                <asp:CheckBox ID="chkThanhTraCP" runat="server" Text="Thanh tra chính phủ" />
+                <asp:CheckBox ID="chkCQKhac" runat="server" Text="Cơ quan khác" />
+                <asp:GridView ID="dgvMLNS" runat="server" AutoGenerateColumns="false" OnPageIndexChanging="dgvMLNS_PageIndexChanging">
+                  <Columns>
+                    <asp:BoundField DataField="txtSoThongBao" HeaderText="Số tờ khai" />
+                    <asp:BoundField DataField="txtNgayThongBao" HeaderText="Ngày tờ khai" />
+                    <asp:BoundField DataField="txtNoiDungVST" HeaderText="Nội dung" />
+                    <asp:BoundField DataField="txtSTN" HeaderText="Số tiền" />
+                    <asp:BoundField DataField="txtNDKCode" HeaderText="Mã nội dung kinh tế" />
+                    <asp:BoundField DataField="txtMCHCode" HeaderText="Mã chương" />
+                  </Columns>
+                </asp:GridView>
+            </fieldset>
+            <br />
+            <asp:Label ID="lblEIS_OP1" runat="server" Text="Loại nghiệp vụ"></asp:Label>
+            <asp:TextBox ID="txtEIS_OP1" runat="server"></asp:TextBox>
+            <asp:Label ID="lblEIS_OP1Name" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblEIS_OP2" runat="server" Text="Nội dung thanh toán"></asp:Label>
+            <asp:TextBox ID="txtEIS_OP2" runat="server"></asp:TextBox>
+            <asp:Label ID="lblEIS_OP2Name" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblFee_Flag" runat="server" Text="Phí"></asp:Label>
+            <asp:TextBox ID="txtFee_Flag" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblFee_CI_ID" runat="server" Text="Ngân hàng thu phí"></asp:Label>
+            <asp:TextBox ID="txtFee_CI_Code" runat="server"></asp:TextBox>
+            <asp:Label ID="lblFee_CI_Name" runat="server"></asp:Label>
+            <asp:Button ID="btnPrevious" runat="server" CausesValidation="false" Text="Trước" OnClick="btnPrevious_Click" />
+            <asp:Button ID="btnNext" runat="server" CausesValidation="false" Text="Sau" OnClick="btnNext_Click" />
+            <asp:Button ID="btnClose" runat="server" CausesValidation="false" Text="Đóng" OnClick="btnClose_Click" />
+            <asp:Label ID="Label30" runat="server" Text="/"></asp:Label>
+            <asp:Label ID="lblTotal" runat="server"></asp:Label>
+            <br />
+            <asp:Label ID="lblSD_Identify" runat="server" Text="Số CMND"></asp:Label>
+            <asp:TextBox ID="txtSD_Identify" runat="server"></asp:TextBox>
+            <br />
+            <asp:Label ID="lblRV_Identify" runat="server" Text="Số CMND"></asp:Label>
+            <asp:TextBox ID="txtRV_Identify" runat="server"></asp:TextBox>
+            <asp:HiddenField ID="hidMsg_Key" runat="server" />
+            <asp:HiddenField ID="hidMasterForm" runat="server" />
+            <br />
+        </ContentTemplate>
+    </asp:UpdatePanel>
+</asp:Content>
