@@ -3,6 +3,9 @@
 // parameter names and error messages the programs use into what MySqlConnector and MariaDB (run in
 // sql_mode=ORACLE by scripts/db.sh) take and give.
 using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data.Common;
 using System.Text;
 using System.Text.RegularExpressions;
 using MySqlConnector;
@@ -138,6 +141,102 @@ namespace OracleStandIn
                 case 4091: ora = "ORA-02289"; break;
             }
             return ora == null ? (Exception)ex : new InvalidOperationException(ora + ": " + ex.Message, ex);
+        }
+    }
+
+    /// <summary>The parameter list of both client stand-ins: names match with or without their ":" / "@".</summary>
+    public abstract class ParameterCollection<T> : DbParameterCollection where T : DbParameter
+    {
+        private readonly List<T> _items = new List<T>();
+
+        public override int Count { get { return _items.Count; } }
+        public override object SyncRoot { get { return ((ICollection)_items).SyncRoot; } }
+
+        public override int Add(object value)
+        {
+            _items.Add((T)value);
+            return _items.Count - 1;
+        }
+
+        public override void AddRange(Array values)
+        {
+            foreach (object value in values) Add(value);
+        }
+
+        public override void Clear()
+        {
+            _items.Clear();
+        }
+
+        public override bool Contains(object value)
+        {
+            return _items.Contains((T)value);
+        }
+
+        public override bool Contains(string value)
+        {
+            return IndexOf(value) >= 0;
+        }
+
+        public override void CopyTo(Array array, int index)
+        {
+            ((ICollection)_items).CopyTo(array, index);
+        }
+
+        public override IEnumerator GetEnumerator()
+        {
+            return _items.GetEnumerator();
+        }
+
+        public override int IndexOf(object value)
+        {
+            return _items.IndexOf((T)value);
+        }
+
+        public override int IndexOf(string parameterName)
+        {
+            string name = OracleToMySql.ParameterName(parameterName);
+            return _items.FindIndex(p => string.Equals(OracleToMySql.ParameterName(p.ParameterName), name, StringComparison.OrdinalIgnoreCase));
+        }
+
+        public override void Insert(int index, object value)
+        {
+            _items.Insert(index, (T)value);
+        }
+
+        public override void Remove(object value)
+        {
+            _items.Remove((T)value);
+        }
+
+        public override void RemoveAt(int index)
+        {
+            _items.RemoveAt(index);
+        }
+
+        public override void RemoveAt(string parameterName)
+        {
+            RemoveAt(IndexOf(parameterName));
+        }
+
+        protected override DbParameter GetParameter(int index)
+        {
+            return _items[index];
+        }
+
+        protected override DbParameter GetParameter(string parameterName)
+        {
+            return _items[IndexOf(parameterName)];
+        }
+
+        protected override void SetParameter(int index, DbParameter value)
+        {
+            _items[index] = (T)value;
+        }
+
+        protected override void SetParameter(string parameterName, DbParameter value)
+        {
+            _items[IndexOf(parameterName)] = (T)value;
         }
     }
 }

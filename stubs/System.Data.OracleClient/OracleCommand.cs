@@ -214,104 +214,12 @@ namespace System.Data.OracleClient
         }
     }
 
-    public sealed class OracleParameterCollection : DbParameterCollection
+    public sealed class OracleParameterCollection : ParameterCollection<OracleParameter>
     {
-        private readonly List<OracleParameter> _items = new List<OracleParameter>();
-
-        public override int Count { get { return _items.Count; } }
-        public override object SyncRoot { get { return ((ICollection)_items).SyncRoot; } }
-
         public OracleParameter Add(OracleParameter value)
         {
-            _items.Add(value);
+            Add((object)value);
             return value;
-        }
-
-        public override int Add(object value)
-        {
-            _items.Add((OracleParameter)value);
-            return _items.Count - 1;
-        }
-
-        public override void AddRange(Array values)
-        {
-            foreach (object value in values) Add(value);
-        }
-
-        public override void Clear()
-        {
-            _items.Clear();
-        }
-
-        public override bool Contains(object value)
-        {
-            return _items.Contains((OracleParameter)value);
-        }
-
-        public override bool Contains(string value)
-        {
-            return IndexOf(value) >= 0;
-        }
-
-        public override void CopyTo(Array array, int index)
-        {
-            ((ICollection)_items).CopyTo(array, index);
-        }
-
-        public override IEnumerator GetEnumerator()
-        {
-            return _items.GetEnumerator();
-        }
-
-        public override int IndexOf(object value)
-        {
-            return _items.IndexOf((OracleParameter)value);
-        }
-
-        public override int IndexOf(string parameterName)
-        {
-            string name = OracleToMySql.ParameterName(parameterName);
-            return _items.FindIndex(p => string.Equals(OracleToMySql.ParameterName(p.ParameterName), name, StringComparison.OrdinalIgnoreCase));
-        }
-
-        public override void Insert(int index, object value)
-        {
-            _items.Insert(index, (OracleParameter)value);
-        }
-
-        public override void Remove(object value)
-        {
-            _items.Remove((OracleParameter)value);
-        }
-
-        public override void RemoveAt(int index)
-        {
-            _items.RemoveAt(index);
-        }
-
-        public override void RemoveAt(string parameterName)
-        {
-            RemoveAt(IndexOf(parameterName));
-        }
-
-        protected override DbParameter GetParameter(int index)
-        {
-            return _items[index];
-        }
-
-        protected override DbParameter GetParameter(string parameterName)
-        {
-            return _items[IndexOf(parameterName)];
-        }
-
-        protected override void SetParameter(int index, DbParameter value)
-        {
-            _items[index] = (OracleParameter)value;
-        }
-
-        protected override void SetParameter(string parameterName, DbParameter value)
-        {
-            _items[IndexOf(parameterName)] = (OracleParameter)value;
         }
     }
 }
