@@ -22,7 +22,7 @@ namespace Oracle.DataAccess.Client
         XmlType
     }
 
-    public sealed class OracleParameter : DbParameter
+    public sealed class OracleParameter : DbParameter, IStandInParameter
     {
         private DbType? _dbType;
 
@@ -58,7 +58,7 @@ namespace Oracle.DataAccess.Client
             _dbType = null;
         }
 
-        internal MySqlParameter ToMySql()
+        MySqlParameter IStandInParameter.ToMySql()
         {
             MySqlParameter parameter = new MySqlParameter(OracleToMySql.ParameterName(ParameterName), Value ?? DBNull.Value);
             if (_dbType.HasValue) parameter.DbType = _dbType.Value;

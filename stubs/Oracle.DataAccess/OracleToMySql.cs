@@ -5,6 +5,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Data;
 using System.Data.Common;
 using System.Text;
 using System.Text.RegularExpressions;
@@ -237,6 +238,101 @@ namespace OracleStandIn
         protected override void SetParameter(string parameterName, DbParameter value)
         {
             _items[IndexOf(parameterName)] = (T)value;
+        }
+    }
+
+    /// <summary>A parameter of either stand-in, as MySqlConnector takes it.</summary>
+    internal interface IStandInParameter
+    {
+        MySqlParameter ToMySql();
+    }
+
+    /// <summary>The command of both client stand-ins: each execution runs the Oracle SQL text, with
+    /// ":name" bind variables, as a MySqlConnector command on the connection's MariaDB session.</summary>
+    public abstract class CommandBase : DbCommand
+    {
+        private int _commandTimeout = 30;
+        private CommandType _commandType = CommandType.Text;
+
+        public override string CommandText { get; set; }
+
+        public override int CommandTimeout
+        {
+            get { return _commandTimeout; }
+            set { _commandTimeout = value; }
+        }
+
+        public override CommandType CommandType
+        {
+            get { return _commandType; }
+            set { _commandType = value; }
+        }
+
+        public override bool DesignTimeVisible { get; set; }
+        public override UpdateRowSource UpdatedRowSource { get; set; }
+
+        internal abstract MySqlConnection InnerConnection { get; }
+        internal abstract MySqlTransaction InnerTransaction { get; }
+
+        public override void Cancel()
+        {
+        }
+
+        public override void Prepare()
+        {
+        }
+
+        private MySqlCommand Build()
+        {
+            MySqlCommand command = new MySqlCommand(OracleToMySql.Sql(CommandText), InnerConnection);
+            command.Transaction = InnerTransaction;
+            command.CommandTimeout = _commandTimeout;
+            command.CommandType = _commandType;
+            foreach (IStandInParameter parameter in DbParameterCollection)
+                command.Parameters.Add(parameter.ToMySql());
+            return command;
+        }
+
+        public override int ExecuteNonQuery()
+        {
+            using (MySqlCommand command = Build())
+            {
+                try
+                {
+                    return command.ExecuteNonQuery();
+                }
+                catch (MySqlException ex)
+                {
+                    throw OracleToMySql.Error(ex);
+                }
+            }
+        }
+
+        public override object ExecuteScalar()
+        {
+            using (MySqlCommand command = Build())
+            {
+                try
+                {
+                    return command.ExecuteScalar();
+                }
+                catch (MySqlException ex)
+                {
+                    throw OracleToMySql.Error(ex);
+                }
+            }
+        }
+
+        protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior)
+        {
+            try
+            {
+                return Build().ExecuteReader(behavior);
+            }
+            catch (MySqlException ex)
+            {
+                throw OracleToMySql.Error(ex);
+            }
         }
     }
 }

@@ -10,13 +10,11 @@ using OracleStandIn;
 
 namespace System.Data.OracleClient
 {
-    public sealed class OracleCommand : DbCommand
+    public sealed class OracleCommand : CommandBase
     {
         private OracleConnection _connection;
         private OracleTransaction _transaction;
         private readonly OracleParameterCollection _parameters = new OracleParameterCollection();
-        private int _commandTimeout = 30;
-        private CommandType _commandType = CommandType.Text;
 
         public OracleCommand()
         {
@@ -26,20 +24,6 @@ namespace System.Data.OracleClient
         {
             CommandText = commandText;
             _connection = connection;
-        }
-
-        public override string CommandText { get; set; }
-
-        public override int CommandTimeout
-        {
-            get { return _commandTimeout; }
-            set { _commandTimeout = value; }
-        }
-
-        public override CommandType CommandType
-        {
-            get { return _commandType; }
-            set { _commandType = value; }
         }
 
         public new OracleConnection Connection
@@ -55,9 +39,6 @@ namespace System.Data.OracleClient
         }
 
         public new OracleParameterCollection Parameters { get { return _parameters; } }
-
-        public override bool DesignTimeVisible { get; set; }
-        public override UpdateRowSource UpdatedRowSource { get; set; }
 
         protected override DbConnection DbConnection
         {
@@ -78,66 +59,8 @@ namespace System.Data.OracleClient
             return new OracleParameter();
         }
 
-        public override void Cancel()
-        {
-        }
-
-        public override void Prepare()
-        {
-        }
-
-        private MySqlCommand Build()
-        {
-            MySqlCommand command = new MySqlCommand(OracleToMySql.Sql(CommandText), _connection == null ? null : _connection.Inner);
-            command.Transaction = _transaction == null ? null : _transaction.Inner;
-            command.CommandTimeout = _commandTimeout;
-            command.CommandType = _commandType;
-            foreach (OracleParameter parameter in _parameters)
-                command.Parameters.Add(parameter.ToMySql());
-            return command;
-        }
-
-        public override int ExecuteNonQuery()
-        {
-            using (MySqlCommand command = Build())
-            {
-                try
-                {
-                    return command.ExecuteNonQuery();
-                }
-                catch (MySqlException ex)
-                {
-                    throw OracleToMySql.Error(ex);
-                }
-            }
-        }
-
-        public override object ExecuteScalar()
-        {
-            using (MySqlCommand command = Build())
-            {
-                try
-                {
-                    return command.ExecuteScalar();
-                }
-                catch (MySqlException ex)
-                {
-                    throw OracleToMySql.Error(ex);
-                }
-            }
-        }
-
-        protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior)
-        {
-            try
-            {
-                return Build().ExecuteReader(behavior);
-            }
-            catch (MySqlException ex)
-            {
-                throw OracleToMySql.Error(ex);
-            }
-        }
+        internal override MySqlConnection InnerConnection { get { return _connection == null ? null : _connection.Inner; } }
+        internal override MySqlTransaction InnerTransaction { get { return _transaction == null ? null : _transaction.Inner; } }
     }
 
     public sealed class OracleDataAdapter : DbDataAdapter
@@ -163,7 +86,7 @@ namespace System.Data.OracleClient
     {
     }
 
-    public sealed class OracleParameter : DbParameter
+    public sealed class OracleParameter : DbParameter, IStandInParameter
     {
         private DbType? _dbType;
 
@@ -205,7 +128,7 @@ namespace System.Data.OracleClient
             _dbType = null;
         }
 
-        internal MySqlParameter ToMySql()
+        MySqlParameter IStandInParameter.ToMySql()
         {
             MySqlParameter parameter = new MySqlParameter(OracleToMySql.ParameterName(ParameterName), Value ?? DBNull.Value);
             if (_dbType.HasValue) parameter.DbType = _dbType.Value;
