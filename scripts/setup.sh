@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Installs with apt-get what the build, the programs and the tests need; skips what is there.
 set -e
-pkgs="gcc libc6-dev mono-complete mono-fastcgi-server4 nginx-light xvfb xauth mariadb-server"
+pkgs="gcc libc6-dev procps mono-complete mono-fastcgi-server4 nginx-light xvfb xauth mariadb-server"
 missing=""
 for p in $pkgs; do
   dpkg-query -W -f='${Status}' "$p" 2>/dev/null | grep -q "install ok installed" || missing="$missing $p"

@@ -12,11 +12,6 @@ cd "$(dirname "$0")/.."
 ROOT=$(pwd)
 export MONO_IOMAP=all
 export CITAD_CENTRAL_DIR=${CITAD_CENTRAL_DIR:-$ROOT/.run/central}
-PORT=${CITAD_DB_PORT:-3307}
-DB=${CITAD_DB_NAME:-CITAD}
-DBGW=${CITAD_DB_GW_NAME:-CITADGW}
-DBUSER=${CITAD_DB_USER:-citad}
-DBPASS=${CITAD_DB_PASSWORD:-citad}
 BIN=$ROOT/006_IBPSCommunication/src/bin/Debug
 SRV=$ROOT/stubs/CentralServer/bin/Debug/CentralServer.exe
 
@@ -24,14 +19,7 @@ dotnet build 006_IBPSCommunication/src/IBPSCommunication.vbproj -nologo -v:q -cl
 dotnet build stubs/CentralServer/CentralServer.vbproj -nologo -v:q -clp:ErrorsOnly
 bash scripts/db.sh start
 
-# The program reads these files from its working folder (the format of Common.CommonUsing).
-ini() { # $1 file, $2 schema
-  [ -f "$BIN/$1" ] || printf '[DATABASE]\nDBType=ORA\nServer=127.0.0.1\nDatabase=127.0.0.1:%s/%s\nUser=%s\nPassword=%s\n' \
-    "$PORT" "$2" "$DBUSER" "$DBPASS" > "$BIN/$1"
-}
-ini DBConfig.ini "$DB"
-ini DBConfigGW.ini "$DBGW"
-[ -f "$BIN/Language.ini" ] || printf '[LANGUAGE]\nLanguage=VN\nAutoType=00\nOrderType=00\n' > "$BIN/Language.ini"
+source scripts/gateway-ini.sh
 
 mkdir -p "$ROOT/.run" "$CITAD_CENTRAL_DIR"
 mono "$SRV" "$CITAD_CENTRAL_DIR" > "$ROOT/.run/central-server.log" 2>&1 &

@@ -88,4 +88,12 @@ fi
 
 for _ in $(seq 1 60); do up "$PORT" && up "$FCGI_PORT" && break; sleep 0.5; done
 up "$PORT" && up "$FCGI_PORT" || { tail -20 "$RUN/fastcgi.out" "$RUN/nginx-error.log" >&2; exit 1; }
+# The site's first request starts the application (pages compiled, database opened): wait until
+# it answers without a server error.
+answers() (
+  exec 3<>"/dev/tcp/127.0.0.1/$PORT" || return 1
+  printf 'GET /%s HTTP/1.0\r\nHost: 127.0.0.1\r\n\r\n' "$INDEX" >&3
+  head -1 <&3 | grep -qv ' 5[0-9][0-9] '
+)
+for _ in $(seq 1 120); do answers 2>/dev/null && break; sleep 1; done
 echo "http://127.0.0.1:$PORT/"

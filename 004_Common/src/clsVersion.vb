@@ -78,7 +78,7 @@ Public Class clsVersion
             Dim arrFolder() As String = fcnGetFolder()
             Dim DInfo As DirectoryInfo
             For i As Integer = 0 To arrFolder.Length - 1
-                DInfo = New DirectoryInfo(PATH_BACKUP + "\" + arrFolder(i))
+                DInfo = New DirectoryInfo((PATH_BACKUP + "\" + arrFolder(i)).Replace("\"c, IO.Path.DirectorySeparatorChar))
                 If DInfo.Exists = False Then
                     DInfo.Create()
                 End If
@@ -138,13 +138,13 @@ Public Class clsVersion
                     ' Names absent from PATH are skipped without error. A file that a release adds
                     ' for the first time therefore has no backup copy, and the rollback in
                     ' fcnCopyNewFile does not remove it.
-                    If File.Exists(PATH + "\" + fileName(i)) = True Then
-                        upFile = New FileInfo(PATH + "\" + fileName(i))
+                    If File.Exists((PATH + "\" + fileName(i)).Replace("\"c, IO.Path.DirectorySeparatorChar)) = True Then
+                        upFile = New FileInfo((PATH + "\" + fileName(i)).Replace("\"c, IO.Path.DirectorySeparatorChar))
                         ' The backup keeps the file's relative path under PATH_BACKUP. That folder
                         ' must already exist, and fcnCreateFolderBackup creates folders only three
                         ' levels deep. A listed file deeper than that makes CopyTo throw, which
                         ' ends the loop and returns False.
-                        dwFile = New FileInfo(PATH_BACKUP + "\" + fileName(i))
+                        dwFile = New FileInfo((PATH_BACKUP + "\" + fileName(i)).Replace("\"c, IO.Path.DirectorySeparatorChar))
                         ' Clears read-only and other attributes on an existing backup copy, since
                         ' CopyTo with overwrite fails on a read-only target.
                         If dwFile.Exists = True Then

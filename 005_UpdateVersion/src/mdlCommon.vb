@@ -49,12 +49,12 @@ Module mdlCommon
 
             arrVer = sVERSION_UPDATE_INFO.Split("#"c)
 
-            gCITAD_BK_DIR = gVERSION_DIR & "\" & sPrefix & gDATE_CI_VERSION & gCI_VERSION & "\CIWEB"
+            gCITAD_BK_DIR = (gVERSION_DIR & "\" & sPrefix & gDATE_CI_VERSION & gCI_VERSION & "\CIWEB").Replace("\"c, Path.DirectorySeparatorChar)
             If Not Directory.Exists(gCITAD_BK_DIR) Then
                 Directory.CreateDirectory(gCITAD_BK_DIR)
             End If
 
-            gIBPSCommunication_BK_DIR = gVERSION_DIR & "\" & sPrefix & gDATE_CI_VERSION & gCI_VERSION & "\COM"
+            gIBPSCommunication_BK_DIR = (gVERSION_DIR & "\" & sPrefix & gDATE_CI_VERSION & gCI_VERSION & "\COM").Replace("\"c, Path.DirectorySeparatorChar)
             If Not Directory.Exists(gIBPSCommunication_BK_DIR) Then
                 Directory.CreateDirectory(gIBPSCommunication_BK_DIR)
             End If
@@ -237,7 +237,6 @@ Module mdlCommon
             clsDALGW.Connect()
         End If
 
-        result = clsDALGW.ExecNonQueries(arrSQL, True)
         Dim i As Integer
         Dim bolFlag As Boolean
 
@@ -523,7 +522,7 @@ Module mdlCommon
 
         Application.Exit()
 
-        Shell(gIBPSCommunication_DIR & "\IBPSCommunication.exe", AppWinStyle.MinimizedFocus, False)
+        Shell(Path.GetFullPath((gIBPSCommunication_DIR & "\IBPSCommunication.exe").Replace("\"c, Path.DirectorySeparatorChar)), AppWinStyle.MinimizedFocus, False)
 
 
     End Sub

@@ -306,7 +306,7 @@ Partial Module mdlCommon
                 For Each p As Process In processInstances
                     p.Kill()
                 Next
-                Shell(gUPDATER_DIR & "\UpdateVersion.exe")
+                Shell(IO.Path.GetFullPath((gUPDATER_DIR & "\UpdateVersion.exe").Replace("\"c, IO.Path.DirectorySeparatorChar)))
                 ' The End statement after Application.Exit terminates the process at once, so
                 ' nothing after this runs.
                 Application.Exit()
