@@ -3,7 +3,13 @@
 -- central bank, one user with a known password, one group with rights on the menu, one registered
 -- PC. Dates are yyyyMMdd text and times yyyyMMddHHmmss text, as the programs write them.
 --   user:     admin / citad123   (TBLUSER.PASSWORDS = MD5 of the password as upper-case hex)
---   bank:     CI_ID 1202001, CI_CODE 01202001;  central bank CI_ID 1101014, CI_CODE 01101014
+--   bank:     CI_ID 1202001, CI_CODE 01202001;  central bank CI_ID 1101014, CI_CODE 01101014;
+--             a receiving bank CI_ID 1301001, CI_CODE 01301001 (direct members; characters 3-5 of a
+--             CI_CODE are its CI system, as the gateway and the transfer page read them)
+--   services: TRX_TYPE as the gateway (006) numbers them: first digit 1 low value / 2 high value
+--             (CAT_ID 1 / 2), the next two the kind (01 credit, 02 balance warning, 04 inquiry,
+--             05 debit, 06 letter, 09 fund return), the last three 001 the order itself, other
+--             numbers the messages about it
 --   PC:       HDD_ID 1, COMPUTER_NAME localhost, HDD_SERIAL CITAD-DEV
 
 INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
@@ -28,7 +34,8 @@ INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('AUTO_APP_TIMEOUT', '60', 's', 'Chu ky duyet tu dong', '1'),
 ('APPROVE_MULTI_TRX', '0', '', 'Duyet nhieu lenh', '1'),
 ('CONFIRM_MULTI_TRX', '0', '', 'Kiem tra nhieu lenh', '1'),
-('REINPUTITEMS', '00000', '', 'Yeu to nhap lai', '1'),
+('REINPUTITEMS', '0000000000', '', 'Yeu to nhap lai', '1'),
+('MOREIMPORT', '0', '', 'Nhap nhieu lenh', '1'),
 ('RELATION_NO_FORMAT', 'N', '', 'Dang so but toan', '1'),
 ('ORG_READONLY', 'F', '', 'Khoa sua lenh goc', '1'),
 ('IMP_LETTER', '0', '', 'Nhap tra soat', '1'),
@@ -60,33 +67,89 @@ INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 INSERT INTO TBLDATE_STEP (TRX_DATE, STEP) VALUES ('20240102', '1');
 
 INSERT INTO TBLPROVINCE_LIST (PROVINCE_ID, PROVINCE_NAME, CONNECT_TYPE) VALUES ('01', 'Ha Noi', '1');
-INSERT INTO TBLCI_SYSTEM (CI_SYSTEM_ID, CI_SYSTEM_NAME, CI_NAME) VALUES (1, 'CITAD', 'He thong CITAD');
+INSERT INTO TBLCI_SYSTEM (CI_SYSTEM_ID, CI_SYSTEM_NAME, CI_NAME) VALUES
+(202, 'NHTN', 'Ngan hang thu nghiem'), (101, 'NHNN', 'Ngan hang Nha nuoc'), (301, 'NHTN2', 'Ngan hang nhan thu nghiem');
 INSERT INTO TBLSERVER_LIST (SERVER_ID, PROVINCE_ID, SERVER_NAME, SERVER_CLASS) VALUES (1, '01', 'RPC Ha Noi', '1');
 INSERT INTO TBLCI_LIST (CI_ID, CI_CODE, CI_SYSTEM_ID, SERVER_ID, PROVINCE_ID, USED, CI_TYPE, CI_CLASS, CI_NAME, BRANCH_NAME, ADDRESS, PHONE_NUMBER, DIRECT_TYPE) VALUES
-(1202001, '01202001', 1, 1, '01', 'U', '1', '1', 'Ngan hang thu nghiem', 'Hoi so', 'Ha Noi', '', 'D'),
-(1101014, '01101014', 1, 1, '01', 'U', '1', '1', 'So giao dich NHNN', 'So giao dich', 'Ha Noi', '', 'D');
+(1202001, '01202001', 202, 1, '01', 'U', '1', '1', 'Ngan hang thu nghiem', 'Hoi so', 'Ha Noi', '', '1'),
+(1101014, '01101014', 101, 1, '01', 'U', '1', '1', 'So giao dich NHNN', 'So giao dich', 'Ha Noi', '', '1'),
+(1301001, '01301001', 301, 1, '01', 'U', '1', '1', 'Ngan hang nhan thu nghiem', 'Hoi so', 'Ha Noi', '', '1');
 
 INSERT INTO TBLCURRENCY (ID, CURRENCY, NAME_V, NAME_E, COUNTRYNAME_V, COUNTRYNAME_E) VALUES
 ('VND', 'VND', 'Dong Viet Nam', 'Vietnam Dong', 'Viet Nam', 'Vietnam'),
 ('USD', 'USD', 'Do la My', 'US Dollar', 'My', 'United States');
 INSERT INTO TBLTRX_TYPE (ID, NAME_V, NAME_E, COMMENTS) VALUES
-('DEFAULT_ID_GET_VERSION_DATE', 'Ngay phien ban', 'Version date', '20240101');
-INSERT INTO TBLCATEGORISE_LIST (ID, NAME_V, NAME_E) VALUES (1, 'Chuyen tien', 'Transfer'), (2, 'Tra soat', 'Letter');
+('901', 'Ngay phien ban', 'Version date', '20240101');
+INSERT INTO TBLCATEGORISE_LIST (ID, NAME_V, NAME_E) VALUES (1, 'Gia tri thap', 'Low value'), (2, 'Gia tri cao', 'High value');
 INSERT INTO TBLSTATUS_LIST (ID, NAME_V, NAME_E) VALUES (0, 'Cho xu ly', 'Waiting'), (1, 'Da xu ly', 'Processed');
 INSERT INTO TBLFEE (FEE_CODE, FEE_NAME_V, FEE_NAME_E) VALUES ('0', 'Nguoi chuyen tra', 'Sender pays'), ('1', 'Nguoi nhan tra', 'Receiver pays');
-INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('01', 'Chuyen tien');
-INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('001', 'Thanh toan');
+INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('30', 'Chuyen tien co'), ('31', 'Chuyen tien no');
+INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('100', 'Thanh toan hang hoa dich vu');
 INSERT INTO TBLLISTRESPONSECODE (RESPONSE_CODE, DESCRIPTION_V, DESCRIPTION_E, RESEND, AUTO_IQ) VALUES
-('0000', 'Thanh cong', 'Success', '0', '0'),
-('????', 'Chua co tra loi', 'No response yet', '1', '1');
+('0000', 'Thanh cong', 'Success', 'F', 'F'),
+('????', 'Chua co tra loi', 'No response yet', 'T', 'T');
 INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
-('101001', 'LF', 'Low value credit transfer', 'Chuyen tien gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
-('105001', 'HF', 'High value credit transfer', 'Chuyen tien gia tri cao', 'HF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
-('501001', 'LM', 'Letter', 'Tra soat', 'LM', '2', 'TBLLETTER_MSG', '2');
+('101001', 'LF', 'Low value credit transfer', 'Chuyen tien co gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('201001', 'HF', 'High value credit transfer', 'Chuyen tien co gia tri cao', 'HF', '2', 'TBLTRANSACTIONMSG_ORG', '1'),
+('105001', 'PA', 'Low value debit transfer', 'Chuyen tien no gia tri thap', 'PA', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('205001', 'HP', 'High value debit transfer', 'Chuyen tien no gia tri cao', 'HP', '2', 'TBLTRANSACTIONMSG_ORG', '1'),
+('101006', 'LC', 'Low value cancel request', 'Yeu cau huy gia tri thap', 'LC', '1', 'TBLCANCEL_TRX', '1'),
+('201006', 'HC', 'High value cancel request', 'Yeu cau huy gia tri cao', 'HC', '2', 'TBLCANCEL_TRX', '1'),
+('105003', 'LA', 'Low value debit accepted', 'Chap nhan lenh no gia tri thap', 'LA', '1', 'TBLPRE_AUTH_DEBITX', '1'),
+('105004', 'LU', 'Low value debit refused', 'Tu choi lenh no gia tri thap', 'LU', '1', 'TBLPRE_AUTH_DEBITX', '1'),
+('205003', 'HA', 'High value debit accepted', 'Chap nhan lenh no gia tri cao', 'HA', '2', 'TBLPRE_AUTH_DEBITX', '1'),
+('205004', 'HU', 'High value debit refused', 'Tu choi lenh no gia tri cao', 'HU', '2', 'TBLPRE_AUTH_DEBITX', '1'),
+('106001', 'LM', 'Low value letter', 'Tra soat gia tri thap', 'LM', '1', 'TBLLETTER_MSG', '2'),
+('206001', 'HM', 'High value letter', 'Tra soat gia tri cao', 'HM', '2', 'TBLLETTER_MSG', '2'),
+('106002', 'LS', 'Low value letter reply', 'Tra loi tra soat gia tri thap', 'LS', '1', 'TBLLETTER_MSGX', '2'),
+('206002', 'HS', 'High value letter reply', 'Tra loi tra soat gia tri cao', 'HS', '2', 'TBLLETTER_MSGX', '2'),
+('109001', 'LR', 'Low value fund return request', 'Yeu cau hoan chuyen gia tri thap', 'LR', '1', 'TBLFUND_RETURN', '2'),
+('209001', 'HR', 'High value fund return request', 'Yeu cau hoan chuyen gia tri cao', 'HR', '2', 'TBLFUND_RETURN', '2'),
+('109002', 'LE', 'Low value fund return accepted', 'Chap nhan hoan chuyen gia tri thap', 'LE', '1', 'TBLFUND_RETURNX', '2'),
+('209002', 'HE', 'High value fund return accepted', 'Chap nhan hoan chuyen gia tri cao', 'HE', '2', 'TBLFUND_RETURNX', '2'),
+('109003', 'LT', 'Low value fund return refused', 'Tu choi hoan chuyen gia tri thap', 'LT', '1', 'TBLFUND_RETURNX', '2'),
+('209003', 'HT', 'High value fund return refused', 'Tu choi hoan chuyen gia tri cao', 'HT', '2', 'TBLFUND_RETURNX', '2'),
+('202001', 'WR', 'Balance warning registration', 'Dang ky canh bao so du', 'WR', '2', 'TBLREG_WARNING_BALANCE', '2'),
+('104002', 'OI', 'Overall limit inquiry', 'Van tin han muc tong the', 'OI', '1', 'TBLINQ_OVERALL_LIMIT', '2'),
+('204001', 'BI', 'Settlement balance inquiry', 'Van tin so du tai khoan quyet toan', 'BI', '2', 'TBLINQ_BALANCE', '2'),
+('909090', 'RC', 'Data recovery request from RPC', 'Yeu cau khoi phuc du lieu tu RPC', 'RC', '2', 'TBLRECOVERY', '2');
+INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS) VALUES
+('RHV120', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV120', 'High value data file RHV120', ''),
+('RLV120', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV120', 'Low value data file RLV120', ''),
+('RHV520', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV520', 'High value data file RHV520', ''),
+('RLV520', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV520', 'Low value data file RLV520', ''),
+('RHV620', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV620', 'High value data file RHV620', ''),
+('RLV620', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV620', 'Low value data file RLV620', ''),
+('RHV920', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV920', 'High value data file RHV920', ''),
+('RLV920', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV920', 'Low value data file RLV920', ''),
+('RHV126', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV126', 'High value data file RHV126', ''),
+('RLV126', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV126', 'Low value data file RLV126', '');
+
+-- The message layout of the orders (column LF, HF, PA, HP: the field's place in the message). The
+-- head is the one every message starts with, as 004's objMESSAGE lays it out (system, message
+-- type, service, status, date, send time, sender code and id, RPC, response code, response time,
+-- serial number, process time, TAD), filled by the message builders of 006 and 007 (SYSTEM_CODE,
+-- O_RPC_ID, RESPOND_TIME, PROCESS_TIME and TAD_ID are theirs); then the fields of an order as 006's
+-- gateway map carries them, with its sizes. MAC and signatures are made over the message and stay
+-- out of it. The code defines no layout for the other services: their rows are not here.
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LF, HF, PA, HP) VALUES
+('SYSTEM_CODE', 1, 'AN', 4, 'F', 1, 1, 1, 1), ('MSG_TYPE', 2, 'AN', 4, 'F', 2, 2, 2, 2), ('TRX_TYPE', 3, 'AN', 6, 'F', 3, 3, 3, 3),
+('ERR_STATUS', 4, 'AN', 4, 'F', 4, 4, 4, 4), ('TRX_DATE', 5, 'AN', 8, 'F', 5, 5, 5, 5), ('SD_TIME', 6, 'AN', 14, 'F', 6, 6, 6, 6),
+('O_CI_CODE', 7, 'AN', 12, 'F', 7, 7, 7, 7), ('O_CI_ID', 8, 'AN', 8, 'F', 8, 8, 8, 8), ('O_RPC_ID', 9, 'AN', 5, 'F', 9, 9, 9, 9),
+('RESPONSE_CODE', 10, 'AN', 4, 'F', 10, 10, 10, 10), ('RESPOND_TIME', 11, 'AN', 14, 'F', 11, 11, 11, 11), ('SERIAL_NO', 12, 'AN', 8, 'F', 12, 12, 12, 12),
+('PROCESS_TIME', 13, 'AN', 14, 'F', 13, 13, 13, 13), ('TAD_ID', 14, 'AN', 5, 'F', 14, 14, 14, 14), ('R_CI_CODE', 15, 'AN', 12, 'F', 15, 15, 15, 15),
+('O_INDIRECT_CODE', 16, 'AN', 12, 'F', 16, 16, 16, 16), ('R_INDIRECT_CODE', 17, 'AN', 12, 'F', 17, 17, 17, 17), ('FEE_CI_CODE', 18, 'AN', 12, 'F', 18, 18, 18, 18),
+('CURRENCY', 19, 'AN', 3, 'F', 19, 19, 19, 19), ('AMOUNT', 20, 'N', 22, 'T', 20, 20, 20, 20), ('SD_NAME', 21, 'AN', 70, 'F', 21, 21, 21, 21),
+('SD_ADDR', 22, 'AN', 100, 'F', 22, 22, 22, 22), ('SD_ACCNT', 23, 'AN', 25, 'F', 23, 23, 23, 23), ('RV_NAME', 24, 'AN', 70, 'F', 24, 24, 24, 24),
+('RV_ADDR', 25, 'AN', 100, 'F', 25, 25, 25, 25), ('RV_ACCNT', 26, 'AN', 25, 'F', 26, 26, 26, 26), ('CONTENT', 27, 'AN', 210, 'F', 27, 27, 27, 27),
+('OPERT1', 28, 'AN', 2, 'F', 28, 28, 28, 28), ('OPERT2', 29, 'AN', 3, 'F', 29, 29, 29, 29), ('RELATION_NO', 30, 'AN', 40, 'F', 30, 30, 30, 30),
+('SD_IDENTIFY', 31, 'AN', 25, 'F', 31, 31, 31, 31), ('RV_IDENTIFY', 32, 'AN', 25, 'F', 32, 32, 32, 32), ('FEE_FLAG', 33, 'AN', 1, 'F', 33, 33, 33, 33),
+('REFERENCE', 34, 'AN', 100, 'F', 34, 34, 34, 34), ('TAX_CODE', 35, 'AN', 25, 'F', 35, 35, 35, 35), ('SD_CODE', 36, 'AN', 20, 'F', 36, 36, 36, 36),
+('RV_CODE', 37, 'AN', 20, 'F', 37, 37, 37, 37);
 
 INSERT INTO TBLACTION (ACTION_ID, NAME_V, NAME_E) VALUES
 ('NEW', 'Them', 'New'), ('EDIT', 'Sua', 'Edit'), ('DELETE', 'Xoa', 'Delete'), ('VIEW', 'Xem', 'View'),
-('SAVE', 'Ghi', 'Save'), ('PRINT', 'In', 'Print'), ('COMPARE', 'Doi chieu', 'Compare');
+('SAVE', 'Ghi', 'Save'), ('PRINT', 'In', 'Print'), ('COMPARE', 'Doi chieu', 'Compare'), ('QUERY', 'Truy van', 'Query');
 
 INSERT INTO TBLUSER (USER_ID, USER_NAME, DESCRIPTION, CHANGE_PASSWORD_AT_NEXT_LOGIN, PERIOD_TIME_CHANGE, LAST_TIME_CHANGE, DATE_OF_BIRTH, IS_LOCKED, PASSWORDS, PASSWORDS1, PASSWORDS2, MALE, MULTI_APP) VALUES
 ('admin', 'Quan tri', 'Nguoi quan tri', '0', 36500, '20240101000000', '19800101', '0', 'E49FA764D48982186F4D13C3D265C1D4', '', '', '1', '1');
@@ -95,28 +158,89 @@ INSERT INTO TBLUSER_GROUP (USER_ID, GROUP_ID, USED) VALUES ('admin', 1, '1');
 INSERT INTO TBLHDD_SERIAL (HDD_ID, COMPUTER_NAME, HDD_SERIAL, IS_LOCKED) VALUES (1, 'localhost', 'CITAD-DEV', '0');
 INSERT INTO TBLGENID (TABLENAME, CURRENTID) VALUES ('TBLHDD_SERIAL', 1), ('TBLGROUP', 1);
 
--- The menu: top entries (PARENT_ID 0) and pages under Modules/ (PATH); every entry is open to group 1.
+-- The menu: top entries (PARENT_ID 0) and pages under Modules/ (PATH). MENU_ID is the number the
+-- page checks (CitadMenuID). RUN_AT 'C': the rights trees of UserDetail and Group_RIGHT show only
+-- these. MENU_TYPE 1: a menu whose rights are services (TBLMENU_SERVICE + TBLGROUP_RIGHT);
+-- 0: a menu whose rights are the actions of its ACTION_RIGHT (TBLMENU_GROUP). Group 1 has them all.
 INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYPE, ACTION_RIGHT, RUN_AT, VISIBLE, PATH, SQ) VALUES
-(1, 0, 'He thong', 'System', 0, '', 'S', '1', '', 1),
-(2, 0, 'Giao dich', 'Transactions', 0, '', 'S', '1', '', 2),
-(3, 0, 'Tra cuu', 'Lookup', 0, '', 'S', '1', '', 3),
-(11, 1, 'Nguoi su dung', 'Users', 1, 'NEW|EDIT|DELETE|', 'S', '1', 'TaoNguoiSuDung/UserList.aspx', 11),
-(12, 1, 'Nhom nguoi su dung', 'Groups', 1, 'NEW|EDIT|DELETE|', 'S', '1', 'TaoNhomNguoiSuDung/GroupList.aspx', 12),
-(13, 1, 'Phan quyen', 'Group rights', 1, 'EDIT|', 'S', '1', 'PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx', 13),
-(14, 1, 'May tham gia he thong', 'PCs', 1, 'NEW|EDIT|DELETE|', 'S', '1', 'MayThamGiaHeThong/PCList.aspx', 14),
-(15, 1, 'Doi mat khau', 'Change password', 1, 'EDIT|', 'S', '1', 'Login/ChangePass.aspx', 15),
-(16, 1, 'Thong tin he thong', 'System settings', 1, 'EDIT|', 'S', '1', 'ThongTinHeThongNganHang/frmEnv_Control_List.aspx', 16),
-(27, 1, 'Xu ly dau ngay', 'Start of day', 1, 'EDIT|', 'S', '1', 'XuLyDauNgay/XuLyDauNgay.aspx', 17),
-(21, 2, 'Tao lenh chuyen tien', 'New transfer', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'S', '1', 'TaoLenhChuyenTien/frmOrg.aspx', 21),
-(22, 2, 'Kiem tra lenh chuyen tien', 'Check transfers', 1, 'EDIT|', 'S', '1', 'KiemTraLenhChuyenTien/frmConf.aspx', 22),
-(23, 2, 'Kiem soat lenh chuyen tien', 'Approve transfers', 1, 'EDIT|', 'S', '1', 'KiemSoatLenhChuyenTien/frmApprove.aspx', 23),
-(31, 3, 'Tra cuu giao dich', 'Find transactions', 1, 'VIEW|PRINT|', 'S', '1', 'TraCuuDuLieu/frmLookUp_Trx.aspx', 31),
-(32, 3, 'Danh sach ngan hang', 'Banks', 1, 'VIEW|', 'S', '1', 'DanhSachNganHang/CIList.aspx', 32),
-(51, 3, 'Doi chieu', 'Compare', 1, 'VIEW|PRINT|COMPARE|', 'S', '1', 'DoiChieu/Compare.aspx', 33);
+(1, 0, 'He thong', 'System', 0, '', 'C', '1', '', 1),
+(2, 0, 'Giao dich', 'Transactions', 0, '', 'C', '1', '', 2),
+(3, 0, 'Tra cuu', 'Lookup', 0, '', 'C', '1', '', 3),
+(13, 1, 'Nguoi su dung', 'Users', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TaoNguoiSuDung/UserList.aspx', 11),
+(14, 1, 'Nhom nguoi su dung', 'Groups', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TaoNhomNguoiSuDung/GroupList.aspx', 12),
+(16, 1, 'May tham gia he thong', 'PCs', 0, 'NEW|EDIT|DELETE|VIEW|QUERY|', 'C', '1', 'MayThamGiaHeThong/PCList.aspx', 13),
+(74, 1, 'Thay doi mat khau', 'Change password', 0, 'EDIT|VIEW|', 'C', '1', 'Login/ChangePass.aspx', 14),
+(76, 1, 'Thiet lap tham so moi truong', 'System settings', 0, 'EDIT|', 'C', '1', 'ThongTinHeThongNganHang/frmEnv_Control_List.aspx', 15),
+(6, 1, 'Thong tin he thong ngan hang', 'Bank system information', 0, 'SAVE|', 'C', '1', 'ThongTinHeThongNganHang/frmCIInformation.aspx', 16),
+(80, 1, 'Cau hinh ket noi', 'Connection settings', 0, 'SAVE|', 'C', '1', 'Config/Config.aspx', 17),
+(5, 1, 'Bang ma ngan hang', 'Bank codes', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'BangMaNganHang/frmCIList.aspx', 18),
+(8, 1, 'Loai nghiep vu 1', 'Operation types 1', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'LoaiNghiepVu/frmOperation1List.aspx', 19),
+(9, 1, 'Loai nghiep vu 2', 'Operation types 2', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'LoaiNghiepVu/frmOperation2List.aspx', 20),
+(11, 1, 'Xac dinh yeu to kiem tra', 'Check items', 0, 'SAVE|', 'C', '1', 'XacPelroroYeuToKiemTra/TransactionCofirmDefine.aspx', 21),
+(12, 1, 'Nhap luy ke', 'Cumulative input', 0, 'SAVE|', 'C', '1', 'NhapLuyKe/NhapLuyKe.aspx', 22),
+(62, 1, 'Ma tin dien tra loi tu RPC', 'RPC response codes', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TinhTrangDichVuVaThongBaoLoi/frmMsgStatusRPC.aspx', 23),
+(63, 1, 'Trang thai tin dien', 'Message statuses', 0, 'EDIT|', 'C', '1', 'TinhTrangDichVuVaThongBaoLoi/frmMsgStatus.aspx', 24),
+(64, 1, 'Ma dich vu', 'Service codes', 0, 'EDIT|', 'C', '1', 'TinhTrangDichVuVaThongBaoLoi/frmService.aspx', 25),
+(65, 1, 'Cac file giao dich', 'Transaction files', 0, 'VIEW|', 'C', '1', 'TinhTrangDichVuVaThongBaoLoi/frmFileTrx.aspx', 26),
+(71, 1, 'Tao yeu cau khoi phuc du lieu tu RPC', 'New RPC recovery request', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TaoYeuCauKhoiPhucDuLieuTuRPC/frmRestoreFromRPCCreate_List.aspx', 27),
+(72, 1, 'Kiem soat yeu cau khoi phuc du lieu tu RPC', 'Approve RPC recovery requests', 0, 'EDIT|', 'C', '1', 'KiemSoatYeuCauKhoiPhucDuLieuTuRPC/frmRestoreFromRPCApprove_List.aspx', 28),
+(78, 1, 'Giam sat truy cap ung dung', 'Application access monitor', 0, 'DELETE|QUERY|', 'C', '1', 'GiamSatTruyCapUngDung/frmUsing.aspx', 29),
+(20, 1, 'Mo khoa truy cap ung dung', 'Unlock application access', 0, 'DELETE|QUERY|', 'C', '1', '', 30),
+(26, 2, 'Tao lenh chuyen tien', 'New transfer', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhChuyenTien/frmOrg.aspx', 31),
+(27, 2, 'Kiem tra lenh chuyen tien', 'Check transfers', 1, 'EDIT|', 'C', '1', 'KiemTraLenhChuyenTien/frmConf.aspx', 32),
+(28, 2, 'Kiem soat lenh chuyen tien', 'Approve transfers', 1, 'EDIT|', 'C', '1', 'KiemSoatLenhChuyenTien/frmApprove.aspx', 33),
+(73, 2, 'Gui lai lenh chuyen di', 'Resend outgoing transfers', 0, 'EDIT|', 'C', '1', 'GuiLaiLenhChuyenDi/frmReply_Trx.aspx', 34),
+(30, 2, 'Lenh chuyen tien di cho xu ly', 'Outgoing orders without response', 0, 'VIEW|EDIT|PRINT|', 'C', '1', 'LenhChuyenTienDiChoXuLy/NoResponse.aspx', 35),
+(31, 2, 'Tao yeu cau huy giao dich', 'New cancel request', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHuyGiaoDich/Cancel.aspx', 36),
+(32, 2, 'Kiem soat yeu cau huy giao dich', 'Approve cancel requests', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHuyGiaoDich/AppCancel.aspx', 37),
+(33, 2, 'Tao lenh hoan chuyen', 'New fund return', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHoanChuyen/frmFundReturnCreate_List.aspx', 38),
+(34, 2, 'Kiem soat lenh hoan chuyen', 'Approve fund returns', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHoanChuyen/frmFundReturnApprove.aspx', 39),
+(35, 2, 'Tao lenh tra soat', 'New letter', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhTraSoat/frmLetterMsgCreate_List.aspx', 40),
+(36, 2, 'Kiem soat lenh tra soat', 'Approve letters', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhTraSoat/frmLetterMsgApprove_List.aspx', 41),
+(37, 2, 'Tao lenh dang ky canh bao', 'New warning registration', 0, 'NEW|EDIT|DELETE|SAVE|', 'C', '1', 'TaoLenhDangKyCanhBao/frmRegWarning.aspx', 42),
+(38, 2, 'Kiem soat lenh dang ky canh bao', 'Approve warning registrations', 0, 'EDIT|', 'C', '1', 'KiemSoatLenhDangKyCanhBao/frmAppWarning.aspx', 43),
+(39, 2, 'Van tin han muc tong the', 'Overall limit inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx', 44),
+(41, 2, 'Van tin so du tai khoan quyet toan', 'Settlement balance inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi/frmINQ_Balance.aspx', 45),
+(43, 2, 'Kiem soat lenh chuyen den', 'Approve incoming transfers', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx', 46),
+(44, 2, 'Tao tra loi lenh chuyen no den', 'Reply to incoming debits', 1, 'NEW|EDIT|', 'C', '1', 'TaoTraLoiLenhChuyenNoDenKhongXacNhan/frmTrx_PAD_C.aspx', 47),
+(45, 2, 'Duyet tra loi lenh chuyen no den', 'Approve replies to incoming debits', 1, 'EDIT|', 'C', '1', 'DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx', 48),
+(46, 2, 'Tao tra loi tra soat den', 'Reply to incoming letters', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiTraSoatDen/DanhSachLenhTraSoatDen.aspx', 49),
+(47, 2, 'Duyet tra loi tra soat den', 'Approve letter replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiTraSoatDen/frmTrx_LM_A.aspx', 50),
+(48, 2, 'Tao tra loi yeu cau hoan chuyen den', 'Reply to incoming fund returns', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C.aspx', 51),
+(49, 2, 'Duyet tra loi yeu cau hoan chuyen den', 'Approve fund return replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A.aspx', 52),
+(55, 3, 'Tra cuu du lieu', 'Data lookup', 1, 'VIEW|PRINT|', 'C', '1', 'TraCuuDuLieu/frmLookUp_Trx.aspx', 61),
+(54, 3, 'In giay bao', 'Print advice notes', 1, 'VIEW|PRINT|', 'C', '1', 'InGiayBao/InGiayBao.aspx', 62),
+(84, 3, 'In yeu cau tra soat', 'Print letters', 0, 'VIEW|PRINT|', 'C', '1', 'InYeuCauTraSoat/InYeuCauTraSoat.aspx', 63),
+(52, 3, 'Bang ke giao dich trong ngay', 'Daily transaction list', 0, 'VIEW|PRINT|', 'C', '1', 'BangKeGiaoDichTrongNgay/BangKeGiaoDichTrongNgay.aspx', 64),
+(53, 3, 'Bang ket qua giao dich cuoi ngay', 'End of day results', 0, 'QUERY|PRINT|', 'C', '1', 'BangKetQuaGiaoDichCuoiNgay/BangKetQuaGiaoDichCuoiNgay.aspx', 65),
+(51, 3, 'Doi chieu', 'Compare', 0, 'VIEW|PRINT|COMPARE|', 'C', '1', 'DoiChieu/Compare.aspx', 66),
+(88, 3, 'Bang ke thanh toan trai phieu Chinh phu', 'Government bond payments', 0, 'PRINT|', 'C', '1', 'ZENTARELGovBond/ZENTARELGovBond.aspx', 67),
+(59, 3, 'Theo doi xu ly qua CIGATEWAY', 'CIGATEWAY processing', 0, 'VIEW|PRINT|', 'C', '1', 'CIGATEWAY_Monitoring/frmCIGateWayProc.aspx', 68),
+(29, 3, 'Theo doi tra soat qua CIGATEWAY', 'CIGATEWAY letters', 0, 'VIEW|', 'C', '1', 'CIGATEWAY_Monitoring/frmLetterGWMonitoring.aspx', 69),
+(69, 3, 'Canh bao han muc tong the', 'Overall limit warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoHanMucTongThe/frmWarning_Overall_Limit.aspx', 70),
+(70, 3, 'Canh bao so du tai khoan quyet toan', 'Settlement balance warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoSoDuTaiKhoan/frmWarning.aspx', 71),
+(21, 3, 'Thong ke truy cap ung dung', 'Application access statistics', 0, 'PRINT|QUERY|', 'C', '1', 'ThongKeTruyCapUngDung/frmUserLog.aspx', 72),
+(22, 3, 'Thong ke het han mat khau', 'Password expiry', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeHetHanMatKhau/PasswordExpire.aspx', 73),
+(23, 3, 'Thong ke khong su dung chuong trinh', 'Users not using', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeKhongSuDungChuongTrinh/NotUsing.aspx', 74),
+(24, 3, 'Thong ke thong tin su dung chuong trinh', 'Program use', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeThongTinSuDungChuongTrinh/Audit.aspx', 75);
 INSERT INTO TBLMENU_GROUP (MENU_ID, GROUP_ID, ACTION_RIGHT, USED)
-SELECT MENU_ID, 1, 'NEW|EDIT|DELETE|VIEW|SAVE|PRINT|COMPARE|', '1' FROM TBLMENU_LIST;
-INSERT INTO TBLMENU_SERVICE (RIGHT_ID, MENU_ID, TRX_TYPE) VALUES (1, 21, '101001'), (2, 21, '105001'), (3, 21, '501001');
-INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) VALUES (1, 1, '1'), (2, 1, '1'), (3, 1, '1');
+SELECT MENU_ID, 1, ACTION_RIGHT, '1' FROM TBLMENU_LIST WHERE MENU_TYPE = 0;
+-- The services of the service menus (RIGHT_ID = MENU_ID * 100 + n), all granted to group 1.
+INSERT INTO TBLMENU_SERVICE (RIGHT_ID, MENU_ID, TRX_TYPE) VALUES
+(2601, 26, '101001'), (2602, 26, '201001'), (2701, 27, '101001'), (2702, 27, '201001'), (2801, 28, '101001'), (2802, 28, '201001'),
+(3101, 31, '101006'), (3102, 31, '201006'), (3201, 32, '101006'), (3202, 32, '201006'),
+(3301, 33, '109001'), (3302, 33, '209001'), (3401, 34, '109001'), (3402, 34, '209001'),
+(3501, 35, '106001'), (3502, 35, '206001'), (3601, 36, '106001'), (3602, 36, '206001'),
+(4301, 43, '101001'), (4302, 43, '201001'), (4303, 43, '105001'), (4304, 43, '205001'),
+(4305, 43, '106001'), (4306, 43, '206001'), (4307, 43, '109001'), (4308, 43, '209001'),
+(4401, 44, '105003'), (4402, 44, '105004'), (4403, 44, '205003'), (4404, 44, '205004'),
+(4501, 45, '105003'), (4502, 45, '105004'), (4503, 45, '205003'), (4504, 45, '205004'),
+(4601, 46, '106002'), (4602, 46, '206002'), (4701, 47, '106002'), (4702, 47, '206002'),
+(4801, 48, '109002'), (4802, 48, '209002'), (4803, 48, '109003'), (4804, 48, '209003'),
+(4901, 49, '109002'), (4902, 49, '209002'), (4903, 49, '109003'), (4904, 49, '209003'),
+(5401, 54, '101001'), (5402, 54, '201001'), (5403, 54, '106001'), (5404, 54, '206001'),
+(5501, 55, '101001'), (5502, 55, '201001'), (5503, 55, '106001'), (5504, 55, '206001'), (5505, 55, '109001'), (5506, 55, '209001');
+INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) SELECT RIGHT_ID, 1, '1' FROM TBLMENU_SERVICE;
 INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('FILE_PERCENT', '100', '', 'Ty le file', '0'),
 ('PERIOD_NORMAL', '5', 's', 'Chu ky gui', '0'),

@@ -1,6 +1,7 @@
 -- The rows a start of the gateway part of 006 needs on the gateway schema (loaded by
 -- scripts/db.sh after db/schema_gw.sql): its settings in TBLCI_PARA_GTW (folders relative to the
--- program's folder) and the code tables it joins there, as in db/seed.sql.
+-- program's folder) and the code tables it joins there, as in db/seed.sql (of the services, the
+-- orders and letters that the gateway's files carry).
 INSERT INTO TBLCI_PARA_GTW (PARA_NAME, PARA_VALUE) VALUES
 ('PATH_FILE_INCOMING', 'GTW/INCOMING'),
 ('PATH_FILE_OUTGOING', 'GTW/OUTGOING'),
@@ -19,15 +20,24 @@ INSERT INTO TBLCI_PARA_GTW (PARA_NAME, PARA_VALUE) VALUES
 ('CONVERT_OUTGOING_UNICODE', '0');
 
 INSERT INTO TBLCI_LIST (CI_ID, CI_CODE, CI_SYSTEM_ID, SERVER_ID, PROVINCE_ID, USED, CI_TYPE, CI_CLASS, CI_NAME, BRANCH_NAME, ADDRESS, PHONE_NUMBER, DIRECT_TYPE) VALUES
-(1202001, '01202001', 1, 1, '01', 'U', '1', '1', 'Ngan hang thu nghiem', 'Hoi so', 'Ha Noi', '', 'D'),
-(1101014, '01101014', 1, 1, '01', 'U', '1', '1', 'So giao dich NHNN', 'So giao dich', 'Ha Noi', '', 'D');
+(1202001, '01202001', 202, 1, '01', 'U', '1', '1', 'Ngan hang thu nghiem', 'Hoi so', 'Ha Noi', '', '1'),
+(1101014, '01101014', 101, 1, '01', 'U', '1', '1', 'So giao dich NHNN', 'So giao dich', 'Ha Noi', '', '1'),
+(1301001, '01301001', 301, 1, '01', 'U', '1', '1', 'Ngan hang nhan thu nghiem', 'Hoi so', 'Ha Noi', '', '1');
 INSERT INTO TBLFEE (FEE_CODE, FEE_NAME_V, FEE_NAME_E) VALUES ('0', 'Nguoi chuyen tra', 'Sender pays'), ('1', 'Nguoi nhan tra', 'Receiver pays');
-INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('01', 'Chuyen tien');
-INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('001', 'Thanh toan');
+INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('30', 'Chuyen tien co'), ('31', 'Chuyen tien no');
+INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('100', 'Thanh toan hang hoa dich vu');
 INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
-('101001', 'LF', 'Low value credit transfer', 'Chuyen tien gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
-('105001', 'HF', 'High value credit transfer', 'Chuyen tien gia tri cao', 'HF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
-('501001', 'LM', 'Letter', 'Tra soat', 'LM', '2', 'TBLLETTER_MSG', '2');
+('101001', 'LF', 'Low value credit transfer', 'Chuyen tien co gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('201001', 'HF', 'High value credit transfer', 'Chuyen tien co gia tri cao', 'HF', '2', 'TBLTRANSACTIONMSG_ORG', '1'),
+('105001', 'PA', 'Low value debit transfer', 'Chuyen tien no gia tri thap', 'PA', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
+('205001', 'HP', 'High value debit transfer', 'Chuyen tien no gia tri cao', 'HP', '2', 'TBLTRANSACTIONMSG_ORG', '1'),
+('106001', 'LM', 'Low value letter', 'Tra soat gia tri thap', 'LM', '1', 'TBLLETTER_MSG', '2'),
+('206001', 'HM', 'High value letter', 'Tra soat gia tri cao', 'HM', '2', 'TBLLETTER_MSG', '2'),
+('106002', 'LS', 'Low value letter reply', 'Tra loi tra soat gia tri thap', 'LS', '1', 'TBLLETTER_MSGX', '2'),
+('206002', 'HS', 'High value letter reply', 'Tra loi tra soat gia tri cao', 'HS', '2', 'TBLLETTER_MSGX', '2');
+INSERT INTO TBLLISTRESPONSECODE (RESPONSE_CODE, DESCRIPTION_V, DESCRIPTION_E, RESEND, AUTO_IQ) VALUES
+('0000', 'Thanh cong', 'Success', 'F', 'F'),
+('????', 'Chua co tra loi', 'No response yet', 'T', 'T');
 INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('12', '00', 'Kieu moi 2.1', 'New style 2.1'),
 ('12', '01', 'Kieu moi', 'New style'),

@@ -793,21 +793,24 @@ namespace CITAD.Common
         }
 
         /// <summary>
-        /// Of the given service codes ("LA,LU,HA,HU"), those the user may work with in any menu,
-        /// comma separated.
+        /// The orders that the given services act on ("HC,LC": cancel requests, "LA,LU,HA,HU":
+        /// replies to debits), for those of them the user may work with in any menu: the service
+        /// codes of the orders (TBLTRANSACTIONMSG_ORG) of the same value class (CAT_ID), comma
+        /// separated ("LF,PA"). The callers test an order's MSG_KEY prefix against it.
         /// </summary>
         public static string fcnGetAccessTRX_TYPE(string i_strSERV_CODEs, string i_strUserID)
         {
             List<string> lstAllowed = new List<string>(fcnJoin(fcnQuery(string.Format(C_USER_SERVICES, "GR", "SL.SERV_CODE"), i_strUserID)).Split(','));
-            List<string> lstResult = new List<string>();
+            ArrayList lstOrders = new ArrayList();
             foreach (string strCode in (i_strSERV_CODEs ?? "").Split(','))
             {
-                if (strCode.Trim() != "" && lstAllowed.Contains(strCode.Trim()) && !lstResult.Contains(strCode.Trim()))
+                if (strCode.Trim() != "" && lstAllowed.Contains(strCode.Trim()))
                 {
-                    lstResult.Add(strCode.Trim());
+                    lstOrders.AddRange(fcnQuery("SELECT O.SERV_CODE FROM TBLSERVICE_LIST O INNER JOIN TBLSERVICE_LIST SL ON SL.CAT_ID = O.CAT_ID"
+                                                + " WHERE O.TABLE_NAME = :p0 AND SL.SERV_CODE = :p1", "TBLTRANSACTIONMSG_ORG", strCode.Trim()));
                 }
             }
-            return string.Join(",", lstResult.ToArray());
+            return fcnJoin(lstOrders);
         }
 
         /// <summary>

@@ -113,9 +113,9 @@ Public Class GatewayProgramTests
         Dim sKey As String = "HF" & sDate.Substring(2) & sSerial
         ' A high-value transfer as the site queues it: type at 9, date at 19, sender at 53,
         ' response code at 66, serial number at 84.
-        Dim sMsg As String = ("IBPS1001105001" & "0000" & sDate & "000000" & Space(20) & "01202001" & Space(5) & "????" & Space(14) & sSerial).PadRight(200, "X"c)
-        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS, RESPONSE_CODE) VALUES (:p0, '105001', :p1, :p2, 1202001, 1101014, '000000000000000', '8', '????')", sKey, sDate, sSerial)
-        Sql("INSERT INTO TBLMESSAGE_QUEUE (MSG_KEY, TRX_TYPE, SERIAL_NO, TRX_DATE, MSG_CONTENT, PROCESS, PRIORITY, SQ, R_CI_ID) VALUES (:p0, '105001', :p1, :p2, :p3, 'F', 1, :p4, 1101014)", sKey, sSerial, sDate, sMsg, sDate & "000000")
+        Dim sMsg As String = ("IBPS1001201001" & "0000" & sDate & "000000" & Space(20) & "01202001" & Space(5) & "????" & Space(14) & sSerial).PadRight(200, "X"c)
+        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS, RESPONSE_CODE) VALUES (:p0, '201001', :p1, :p2, 1202001, 1101014, '000000000000000', '8', '????')", sKey, sDate, sSerial)
+        Sql("INSERT INTO TBLMESSAGE_QUEUE (MSG_KEY, TRX_TYPE, SERIAL_NO, TRX_DATE, MSG_CONTENT, PROCESS, PRIORITY, SQ, R_CI_ID) VALUES (:p0, '201001', :p1, :p2, :p3, 'F', 1, :p4, 1101014)", sKey, sSerial, sDate, sMsg, sDate & "000000")
         Try
             Connect()
             m_frm.subViewMsgInQueue()

@@ -1,5 +1,4 @@
-<%@ Page Title="Duyệt trả lời tra soát đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Modules.DuyetTraLoiTraSoatDen.Web.frmLM_Approve" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Duyệt trả lời tra soát đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.DuyetTraLoiTraSoatDen.Web.frmLM_Approve" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <script type="text/javascript">
@@ -68,7 +67,7 @@
                     <td><asp:TextBox ID="txtTrx_Date_Org" runat="server" ReadOnly="true"></asp:TextBox></td>
                     <td><asp:Label ID="lblTrx_Type" runat="server" Text="Loại giao dịch"></asp:Label></td>
                     <td>
-                        <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Enabled="false" />
+                        <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Checked="true" Enabled="false" />
                         <asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Enabled="false" />
                     </td>
                 </tr>

@@ -1,5 +1,4 @@
-<%@ Page Title="Hiển thị nội dung trả lời hoàn chuyển đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen.frmFundReturnReply_View" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Hiển thị nội dung trả lời hoàn chuyển đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="BRIVANEX.Web.Modules.HienThiNoiDungTraLoiHoanChuyenDen.frmFundReturnReply_View" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
@@ -44,7 +43,7 @@
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblReply" runat="server" Text="Trả lời"></asp:Label></td>
-                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" Enabled="false" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblReject_Reason" runat="server" Text="Lý do từ chối"></asp:Label></td>

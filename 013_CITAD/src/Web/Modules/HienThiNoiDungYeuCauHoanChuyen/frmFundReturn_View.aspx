@@ -1,5 +1,4 @@
-<%@ Page Title="Hiển thị nội dung yêu cầu hoàn chuyển" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen.frmFundReturn_View" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Hiển thị nội dung yêu cầu hoàn chuyển" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen.frmFundReturn_View" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
@@ -60,7 +59,7 @@
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblReply" runat="server" Text="Trả lời"></asp:Label></td>
-                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" Enabled="false" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblReject_Reason" runat="server" Text="Lý do từ chối"></asp:Label></td>

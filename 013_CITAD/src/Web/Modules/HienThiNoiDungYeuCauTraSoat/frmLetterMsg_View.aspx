@@ -1,5 +1,4 @@
-<%@ Page Title="Hiển thị nội dung yêu cầu tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat.frmLetterMsg_View" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Hiển thị nội dung yêu cầu tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat.frmLetterMsg_View" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
@@ -83,7 +82,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbFlow_Lag" runat="server" Text="Chiều giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" Enabled="false" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblRelation_No_Org" runat="server" Text="Số tham chiếu gốc"></asp:Label></td>
@@ -92,7 +91,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbTrx_Type_Org" runat="server" Text="Loại giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Enabled="false" /> <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblSerial_No_Org" runat="server" Text="Số bút toán gốc"></asp:Label></td>

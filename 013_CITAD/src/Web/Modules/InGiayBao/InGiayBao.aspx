@@ -1,5 +1,4 @@
-<%@ Page Title="In giấy báo" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="BRIVANEX.Modules.InGiayBao.Web.InGiayBao1" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="In giấy báo" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="BRIVANEX.Modules.InGiayBao.Web.InGiayBao1" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>

@@ -1,5 +1,4 @@
-<%@ Page Title="In yêu cầu tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Modules.InYeuCauTraSoat.Web.InYeuCauTraSoat" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="In yêu cầu tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.InYeuCauTraSoat.Web.InYeuCauTraSoat" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>

@@ -1,5 +1,4 @@
-<%@ Page Title="Kiểm soát lệnh tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="BRIVANEX.Modules.KiemSoatLenhTraSoat.Web.frmLetterMsgApprove" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Kiểm soát lệnh tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="BRIVANEX.Modules.KiemSoatLenhTraSoat.Web.frmLetterMsgApprove" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <script type="text/javascript">
@@ -90,7 +89,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbFlow_Lag" runat="server" Text="Chiều giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" Enabled="false" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblO_InDirect_Org" runat="server" Text="NH gửi gián tiếp"></asp:Label></td>
@@ -103,7 +102,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbTrx_Type_Org" runat="server" Text="Loại giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" /> <asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" /></td>
+                    <td><asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Checked="true" /> <asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblR_InDirect_Org" runat="server" Text="NH nhận gián tiếp"></asp:Label></td>

@@ -1,5 +1,5 @@
 <%@ Page Title="Tạo lệnh hoàn chuyển" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="BRIVANEX.Modules.TaoLenhHoanChuyen.Web.frmFundReturnCreate" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback, and the code unchecks both Reply buttons while no record is shown. --%>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>

@@ -1,5 +1,4 @@
-<%@ Page Title="Tạo lệnh tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Modules.TaoLenhTraSoat.Web.frmLetterMsgCreate" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Tạo lệnh tra soát" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.TaoLenhTraSoat.Web.frmLetterMsgCreate" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
@@ -83,7 +82,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbFlow_Lag" runat="server" Text="Chiều giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" AutoPostBack="true" OnCheckedChanged="rdbSend_CheckedChanged" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" AutoPostBack="true" OnCheckedChanged="rdbReceive_CheckedChanged" /></td>
+                    <td><asp:RadioButton ID="rdbSend" runat="server" GroupName="Flow" Text="Đi" Checked="true" AutoPostBack="true" OnCheckedChanged="rdbSend_CheckedChanged" /> <asp:RadioButton ID="rdbReceive" runat="server" GroupName="Flow" Text="Đến" AutoPostBack="true" OnCheckedChanged="rdbReceive_CheckedChanged" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblRelation_No_Org" runat="server" Text="Số tham chiếu gốc"></asp:Label></td>
@@ -92,7 +91,7 @@
                 <tr><td colspan="2"><b><asp:Label ID="grbTrx_Type_Org" runat="server" Text="Loại giao dịch gốc"></asp:Label></b></td></tr>
                 <tr>
                     <td></td>
-                    <td><asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" /> <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" /></td>
+                    <td><asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Checked="true" /> <asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblSerial_No_Org" runat="server" Text="Số bút toán gốc"></asp:Label></td>

@@ -1,5 +1,4 @@
-<%@ Page Title="Tạo trả lời lệnh chuyển Nợ đến không xác nhận" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Modules.TaoTraLoiLenhChuyenNoDenKhongXacNhan.Web.frmPAD_Create" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Tạo trả lời lệnh chuyển Nợ đến không xác nhận" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.TaoTraLoiLenhChuyenNoDenKhongXacNhan.Web.frmPAD_Create" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <asp:ScriptManager ID="ScriptManager1" runat="server"></asp:ScriptManager>
@@ -36,7 +35,7 @@
                 </tr>
                 <tr>
                     <td><asp:Label ID="Label32" runat="server" Text="Trả lời"></asp:Label></td>
-                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" AutoPostBack="true" OnCheckedChanged="rdbAccept_CheckedChanged" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" AutoPostBack="true" OnCheckedChanged="rdbReject_CheckedChanged" /></td>
+                    <td><asp:RadioButton ID="rdbAccept" runat="server" GroupName="Reply" Text="Chấp nhận" Checked="true" AutoPostBack="true" OnCheckedChanged="rdbAccept_CheckedChanged" /> <asp:RadioButton ID="rdbReject" runat="server" GroupName="Reply" Text="Từ chối" AutoPostBack="true" OnCheckedChanged="rdbReject_CheckedChanged" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="Label18" runat="server" Text="Thời gian gửi"></asp:Label></td>

@@ -1,5 +1,4 @@
-<%@ Page Title="Tạo trả lời tra soát đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" EnableEventValidation="false" Inherits="CITAD.Modules.TaoTraLoiTraSoatDen.Web.TaoLenhTraLoiTraSoatDen" %>
-<%-- EnableEventValidation is off: on Mono a radio button group with no button checked fails the event validation of every postback. --%>
+<%@ Page Title="Tạo trả lời tra soát đến" Language="C#" MasterPageFile="~/CITAD.Master" AutoEventWireup="true" Inherits="CITAD.Modules.TaoTraLoiTraSoatDen.Web.TaoLenhTraLoiTraSoatDen" %>
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
@@ -72,7 +71,7 @@
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblTrx_Type" runat="server" Text="Loại giao dịch"></asp:Label></td>
-                    <td><asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Enabled="false" /> <asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Enabled="false" /></td>
+                    <td><asp:RadioButton ID="rdbLV" runat="server" GroupName="TrxType" Text="Giá trị thấp" Checked="true" Enabled="false" /> <asp:RadioButton ID="rdbHV" runat="server" GroupName="TrxType" Text="Giá trị cao" Enabled="false" /></td>
                 </tr>
                 <tr>
                     <td><asp:Label ID="lblSerial_No_Org" runat="server" Text="Số bút toán gốc"></asp:Label></td>
