@@ -28,7 +28,7 @@ INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('IKEY_PROVIDER', '', '', 'Nha cung cap IKEY', '1'),
 ('IKEY_SERIAL', '', '', 'So IKEY', '0'),
 ('USE_PALMVEIN', '0', '', 'Dung van tay', '1'),
-('USE_GATEWAY', '0', '', 'Dung cong ket noi', '1'),
+('USE_GATEWAY', '1', '', 'Dung cong ket noi', '1'),
 ('APPR_AUTO', '0', '', 'Duyet tu dong', '1'),
 ('APPR_NUM', '50', '', 'So lenh duyet', '1'),
 ('AUTO_APP_TIMEOUT', '60', 's', 'Chu ky duyet tu dong', '1'),
@@ -254,3 +254,36 @@ INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('DIALUP_USER', '', '', 'Tai khoan quay so', '0'),
 ('DIALUP_PASS', '', '', 'Mat khau quay so', '0'),
 ('MODEM_TYPE', '', '', 'Modem', '0');
+-- The gateway's file layouts (006 reads them over this schema's connection): the bank's orders
+-- that its core system drops for the gateway (FILECODE 01CIOCS, direction 0, the new style), and
+-- the orders to the bank that the gateway writes for the core system (01GWINC, direction 1). One
+-- order a line, the fields as "|" + three-digit field code + value, the codes those of the
+-- gateway's import table (F3 = TRX_TYPE ...).
+INSERT INTO TBLFILES_DEFINE (FILEID, FILEDIRECTION, FILENAMEFORMAT, FILETYPE, MSGLENGTH, FILESPLITER, LINESPLITER, READINGMETHOD, READINGMETHODLENGTH, HEADER, FOOTER, FILEENCODE, ROWENCODE, LINECOUNT, TABLENAME, "CONDITION", PREFIX, SURFIX, FILEMAC, MACFORMAT, FILECODE, UFLAG) VALUES
+(1, '0', 'VCIOCS#DyyyyMMdd#N4', '0', 0, CHR(13) || CHR(10), '|', '0', 3, '', '', '5', '', 0, 'TBLTRANSACTIONMSG_GTW', '', '', '', '0', '', '01CIOCS', '1'),
+(2, '1', 'VGWINC#DyyyyMMddHHmmss', '0', 0, CHR(13) || CHR(10), '|', '0', 3, '', '', '5', '', 0, 'TBLTRANSACTIONMSG_GTW', '', '', '', '0', '', '01GWINC', '1');
+INSERT INTO TBLFILES_DEFINE_DETAIL (FILEID, FIELDID, FIELDCODE, FIELDNAME, DATATYPE, FIELDLENGTH, VALUEPOS, VALUELENGTH, PADSIDE, PADSTRING, DEFAULTVALUE, CHECKNULL)
+SELECT F.FILEID, D.FIELDID, D.FIELDCODE, D.FIELDNAME, 'AN', D.FIELDLENGTH, 0, 0, 'R', ' ', '', D.CHECKNULL
+FROM TBLFILES_DEFINE F, (
+  SELECT 1 FIELDID, '3' FIELDCODE, 'TRX_TYPE' FIELDNAME, 6 FIELDLENGTH, '1' CHECKNULL FROM DUAL
+  UNION ALL SELECT 2, '12', 'TRX_DATE', 8, '1' FROM DUAL
+  UNION ALL SELECT 3, '110', 'RELATION_NO', 40, '1' FROM DUAL
+  UNION ALL SELECT 4, '21', 'O_CI_CODE', 12, '1' FROM DUAL
+  UNION ALL SELECT 5, '22', 'R_CI_CODE', 12, '1' FROM DUAL
+  UNION ALL SELECT 6, '7', 'O_INDIRECT_CODE', 12, '1' FROM DUAL
+  UNION ALL SELECT 7, '19', 'R_INDIRECT_CODE', 12, '1' FROM DUAL
+  UNION ALL SELECT 8, '26', 'CURRENCY', 3, '1' FROM DUAL
+  UNION ALL SELECT 9, '27', 'AMOUNT', 22, '1' FROM DUAL
+  UNION ALL SELECT 10, '28', 'SD_NAME', 70, '0' FROM DUAL
+  UNION ALL SELECT 11, '29', 'SD_ADDR', 100, '0' FROM DUAL
+  UNION ALL SELECT 12, '30', 'SD_ACCNT', 25, '0' FROM DUAL
+  UNION ALL SELECT 13, '31', 'RV_NAME', 70, '0' FROM DUAL
+  UNION ALL SELECT 14, '32', 'RV_ADDR', 100, '0' FROM DUAL
+  UNION ALL SELECT 15, '33', 'RV_ACCNT', 25, '0' FROM DUAL
+  UNION ALL SELECT 16, '34', 'CONTENT', 210, '0' FROM DUAL
+  UNION ALL SELECT 17, '36', 'OPERT1', 2, '0' FROM DUAL
+  UNION ALL SELECT 18, '37', 'OPERT2', 3, '0' FROM DUAL) D;
+INSERT INTO TBLFILES_DEFINE_DETAIL (FILEID, FIELDID, FIELDCODE, FIELDNAME, DATATYPE, FIELDLENGTH, VALUEPOS, VALUELENGTH, PADSIDE, PADSTRING, DEFAULTVALUE, CHECKNULL) VALUES
+(2, 19, '11', 'SERIAL_NO', 'AN', 8, 0, 0, 'R', ' ', '', '0'),
+(2, 20, '6', 'SD_TIME', 'AN', 14, 0, 0, 'R', ' ', '', '0'),
+(2, 21, '10', 'RESPONSE_CODE', 'AN', 4, 0, 0, 'R', ' ', '', '0');

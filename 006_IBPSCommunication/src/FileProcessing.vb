@@ -535,7 +535,7 @@ Public Class FileProcessing
             ' missing.
             arrFolder = sFileName.Split("\"c)
             If arrFolder.Length > 1 Then
-                sFolderName = sFileName.Substring(0, sFileName.Length - arrFolder(arrFolder.Length - 1).Length)
+                sFolderName = sFileName.Substring(0, sFileName.Length - arrFolder(arrFolder.Length - 1).Length).Replace("\"c, Path.DirectorySeparatorChar)
                 If Not Directory.Exists(sFolderName) Then
                     Directory.CreateDirectory(sFolderName)
                 End If
@@ -571,7 +571,7 @@ Public Class FileProcessing
         Dim s_FileName As String
         Dim i, index As Integer
         Dim arrName() As String
-        Dim s As String() = {"\"}
+        Dim s As String() = {"\", Path.DirectorySeparatorChar}
         Try
             s_FileName = sFileName
             ' A trailing numeric copy suffix is dropped first, so "ABC(2)" is matched as "ABC".
@@ -848,7 +848,7 @@ Public Class FileProcessing
         Dim sSpliter As String
         Dim iret As Integer
         Dim TypeCode As DefineTypeCode
-        Dim s As String() = {"\"}
+        Dim s As String() = {"\", Path.DirectorySeparatorChar}
         Dim arr() As String
         Dim iPos As Integer
         Dim iMsgLength As Integer

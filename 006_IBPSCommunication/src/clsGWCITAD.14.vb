@@ -235,7 +235,7 @@ Partial Public Class clsGWCITAD
                     fullFileName = allFiles(i).Trim
                     ' ProcessingTime holds the bare file name, not a time. It is used as FILE_NAME
                     ' and to move the file, while ProcessingDate holds the timestamp.
-                    tempStr = fullFileName.Trim.Split("\"c)
+                    tempStr = fullFileName.Trim.Split("\"c, Path.DirectorySeparatorChar)
                     ProcessingTime = tempStr(tempStr.Length - 1).Trim
                     FileNameGen = ProcessingTime
                     tempStr = Nothing

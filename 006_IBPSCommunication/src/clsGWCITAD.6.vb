@@ -334,7 +334,7 @@ Partial Public Class clsGWCITAD
         Try
             Dim strCreate_Time As String
             If System.IO.Directory.Exists(pathOut + "\" + _TRX_DATE) = False Then
-                System.IO.Directory.CreateDirectory(pathOut + "\" + _TRX_DATE)
+                System.IO.Directory.CreateDirectory((pathOut + "\" + _TRX_DATE).Replace("\"c, System.IO.Path.DirectorySeparatorChar))
             End If
             ' The "hh" pattern is the 12-hour clock, so a file created at 15:04:05 is stored as
             ' ...030405.

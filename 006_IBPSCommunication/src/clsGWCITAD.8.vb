@@ -43,7 +43,7 @@ Partial Public Class clsGWCITAD
             If strDestinationPath.Trim() = "" Then
                 strDestinationPath = System.AppDomain.CurrentDomain.BaseDirectory.ToString() & "\gPATH_FILE_RESPONSE_Default".ToString()
             End If
-            Dim strNowPath As String = strDestinationPath
+            Dim strNowPath As String = strDestinationPath.Replace("\"c, Path.DirectorySeparatorChar)
             If (Not Directory.Exists(strNowPath)) Then
                 Directory.CreateDirectory(strNowPath)
             End If
@@ -95,9 +95,9 @@ Partial Public Class clsGWCITAD
         Dim strFileError As String
         Dim strOldPath As String
         Try
-            strOldPath = strSourcePath & "\" & strFileName
+            strOldPath = (strSourcePath & "\" & strFileName).Replace("\"c, Path.DirectorySeparatorChar)
             If Not Directory.Exists(strDestinationPath + "\" + Me._TRX_DATE) Then
-                Directory.CreateDirectory(strDestinationPath + "\" + Me._TRX_DATE)
+                Directory.CreateDirectory((strDestinationPath + "\" + Me._TRX_DATE).Replace("\"c, Path.DirectorySeparatorChar))
             End If
             strFileError = strDestinationPath + "\" + Me._TRX_DATE + "\" + strFileName
             ' File.Copy with overwrite fails on a read-only target, so the attribute is cleared
@@ -123,9 +123,9 @@ Partial Public Class clsGWCITAD
         Dim strFileError As String
         Dim strOldPath As String
         Try
-            strOldPath = strSourcePath & "\" & strFileNameErr
+            strOldPath = (strSourcePath & "\" & strFileNameErr).Replace("\"c, Path.DirectorySeparatorChar)
             If Not Directory.Exists(strDestinationPath + "\" + Me._TRX_DATE) Then
-                Directory.CreateDirectory(strDestinationPath + "\" + Me._TRX_DATE)
+                Directory.CreateDirectory((strDestinationPath + "\" + Me._TRX_DATE).Replace("\"c, Path.DirectorySeparatorChar))
             End If
             strFileError = strDestinationPath + "\" + Me._TRX_DATE + "\" + strFileNameErr
             ' File.Copy with overwrite fails on a read-only target, so the attribute is cleared

@@ -67,9 +67,13 @@ namespace OracleStandIn
 
         private static readonly Regex ToChar = new Regex(@"\bTO_CHAR\s*\(\s*$", RegexOptions.IgnoreCase);
 
+        /// <summary>Names that Oracle lets a column have and that MariaDB reserves.</summary>
+        private static readonly HashSet<string> Reserved = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "CONDITION" };
+
         /// <summary>
         /// Oracle bind variables ":name" become "@name" (outside quoted text); TO_CHAR with one
-        /// argument, which MariaDB refuses for numbers, becomes the stored function ORA_TO_CHAR.
+        /// argument, which MariaDB refuses for numbers, becomes the stored function ORA_TO_CHAR;
+        /// a column name that MariaDB reserves is quoted.
         /// </summary>
         public static string Sql(string sql)
         {
@@ -90,6 +94,14 @@ namespace OracleStandIn
                          && (i == 0 || sql[i - 1] != ':'))
                 {
                     sb.Append('@');
+                }
+                else if (char.IsLetter(c) && (i == 0 || !(char.IsLetterOrDigit(sql[i - 1]) || sql[i - 1] == '_' || sql[i - 1] == ':' || sql[i - 1] == '@')))
+                {
+                    int end = i;
+                    while (end < sql.Length && (char.IsLetterOrDigit(sql[end]) || sql[end] == '_')) end++;
+                    string word = sql.Substring(i, end - i);
+                    sb.Append(Reserved.Contains(word) ? "\"" + word + "\"" : word);
+                    i = end - 1;
                 }
                 else
                 {

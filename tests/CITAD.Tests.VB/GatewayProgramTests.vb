@@ -14,8 +14,6 @@ Imports IBPSCommunication
 Public Class GatewayProgramTests
     Implements IClassFixture(Of DisplayFixture), IDisposable
 
-    Private Const ANY As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance
-    Private Shared ReadOnly tModule As Type = GetType(objCom).Assembly.GetType("IBPSCommunication.mdlCommon")
     Private ReadOnly m_sDir As String = Path.Combine(Path.GetTempPath(), "citad_ibps_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_server As CentralServer.Server
     Private ReadOnly m_stop As New ManualResetEvent(False)
@@ -24,22 +22,13 @@ Public Class GatewayProgramTests
     Private ReadOnly m_db As OracleConnection
 
     Public Sub New()
-        Dim root As String = Path.GetDirectoryName(GetType(GatewayProgramTests).Assembly.Location)
-        Do Until File.Exists(Path.Combine(root, "scripts", "db.sh"))
-            root = Path.GetDirectoryName(root)
-        Loop
-        Using p As Process = Process.Start(New ProcessStartInfo("bash", "scripts/db.sh start") With {.WorkingDirectory = root, .UseShellExecute = False})
-            p.WaitForExit()
-        End Using
-        m_db = New OracleConnection("Data Source=127.0.0.1:3307/CITAD;User Id=citad;Password=citad")
-        m_db.Open()
+        m_db = OpenDatabase("CITAD")
         m_server = New CentralServer.Server(Path.Combine(m_sDir, "central"))
         Environment.SetEnvironmentVariable("CITAD_CENTRAL_DIR", m_server.Dir)
         m_serving = New Thread(Sub() m_server.Run(m_stop))
         m_serving.Start()
         ' The program reads DBConfig.ini (as scripts/start-ibps.sh writes it) from its working folder.
-        File.WriteAllText(Path.Combine(m_sDir, "DBConfig.ini"), "[DATABASE]" & vbLf & "DBType=ORA" & vbLf & "Server=127.0.0.1" & vbLf &
-                          "Database=127.0.0.1:3307/CITAD" & vbLf & "User=citad" & vbLf & "Password=citad" & vbLf)
+        WriteDBConfig(Path.Combine(m_sDir, "DBConfig.ini"), "CITAD")
         Dim sCwd As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = m_sDir
         Try
@@ -64,23 +53,9 @@ Public Class GatewayProgramTests
         Directory.Delete(m_sDir, True)
     End Sub
 
-    Private Shared Function Run(ByVal sName As String, ByVal ParamArray args() As Object) As Object
-        Return tModule.GetMethod(sName, ANY).Invoke(Nothing, args)
-    End Function
-
-    Private Shared Function Field(ByVal sName As String) As Object
-        Return tModule.GetField(sName, ANY).GetValue(Nothing)
-    End Function
-
-    ''' <summary>Runs SQL with :p0, :p1 ... bound to the values; returns the first value read.</summary>
+    ''' <summary>Runs SQL on the CITAD schema (GatewayProgramHelpers.Sql).</summary>
     Private Function Sql(ByVal sText As String, ByVal ParamArray values() As Object) As Object
-        Using cmd As New OracleCommand(sText, m_db)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.Add(New OracleParameter(":p" & i, values(i)))
-            Next
-            If sText.StartsWith("SELECT") Then Return cmd.ExecuteScalar()
-            Return cmd.ExecuteNonQuery()
-        End Using
+        Return GatewayProgramHelpers.Sql(m_db, sText, values)
     End Function
 
     ''' <summary>Opens the session as the Connect button does (subConnectRPC), clock apart.</summary>
