@@ -194,7 +194,7 @@ INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYP
 (31, 2, 'Tao yeu cau huy giao dich', 'New cancel request', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHuyGiaoDich/Cancel.aspx', 36),
 (32, 2, 'Kiem soat yeu cau huy giao dich', 'Approve cancel requests', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHuyGiaoDich/AppCancel.aspx', 37),
 (33, 2, 'Tao lenh hoan chuyen', 'New fund return', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHoanChuyen/frmFundReturnCreate_List.aspx', 38),
-(34, 2, 'Kiem soat lenh hoan chuyen', 'Approve fund returns', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHoanChuyen/frmFundReturnApprove.aspx', 39),
+(34, 2, 'Kiem soat lenh hoan chuyen', 'Approve fund returns', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHoanChuyen/frmFundReturnApprove_List.aspx', 39),
 (35, 2, 'Tao lenh tra soat', 'New letter', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhTraSoat/frmLetterMsgCreate_List.aspx', 40),
 (36, 2, 'Kiem soat lenh tra soat', 'Approve letters', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhTraSoat/frmLetterMsgApprove_List.aspx', 41),
 (37, 2, 'Tao lenh dang ky canh bao', 'New warning registration', 0, 'NEW|EDIT|DELETE|SAVE|', 'C', '1', 'TaoLenhDangKyCanhBao/frmRegWarning.aspx', 42),

@@ -33,6 +33,30 @@ namespace CITAD.Tests
             Assert.Equal("3:admin:KIEM TRA LENH " + strSerial, DatabaseTests.Run(FindLetter));
         }
 
+        /// <summary>
+        /// A fund return saved in Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx, found and chosen
+        /// in Modules/KiemSoatLenhHoanChuyen/frmFundReturnApprove_List.aspx, opens in the approve page.
+        /// </summary>
+        [Fact]
+        public void FundReturnChosenInTheApproveListOpensInTheApprovePage()
+        {
+            const string C_strCreate = "Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx", C_strList = "Modules/KiemSoatLenhHoanChuyen/frmFundReturnApprove_List.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strCreate, null);
+            string strDate = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtTrx_Date_Org_Day\"[^>]*>").Value, "value");
+            string strSerial = (DateTime.Now.Ticks % 100000000).ToString("00000000");
+            SaveSentTransfer(strSerial, strDate.Substring(6, 4) + strDate.Substring(3, 2) + strDate.Substring(0, 2), "FR" + strSerial, 1101014, "0000", null);
+            strPage = m_objSite.Send(C_strCreate, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No_Org", Field + "txtRelation_No_Org=FR" + strSerial));
+            m_objSite.Send(C_strCreate, Form(strPage, Field + "btnSave=x", Field + "txtReturn_Reason=HOAN CHUYEN " + strSerial));
+            // The approver works in a session of his own, which the create page has not touched.
+            SiteClient objApprover = new SiteClient();
+            objApprover.LogIn("admin", "citad123");
+            strPage = objApprover.Send(C_strList, null);
+            strPage = objApprover.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "txtRelation_No=FR" + strSerial));
+            strPage = objApprover.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "grvListTrx", "__EVENTARGUMENT=Select$0"));
+            Assert.Equal(strSerial, Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No_Org\"[^>]*>").Value, "value"));
+        }
+
         private static void FindLetter()
         {
             string strResult = "";
