@@ -81,13 +81,31 @@ INSERT INTO TBLCURRENCY (ID, CURRENCY, NAME_V, NAME_E, COUNTRYNAME_V, COUNTRYNAM
 INSERT INTO TBLTRX_TYPE (ID, NAME_V, NAME_E, COMMENTS) VALUES
 ('901', 'Ngay phien ban', 'Version date', '20240101');
 INSERT INTO TBLCATEGORISE_LIST (ID, NAME_V, NAME_E) VALUES (1, 'Gia tri thap', 'Low value'), (2, 'Gia tri cao', 'High value');
-INSERT INTO TBLSTATUS_LIST (ID, NAME_V, NAME_E) VALUES (0, 'Cho xu ly', 'Waiting'), (1, 'Da xu ly', 'Processed');
+INSERT INTO TBLSTATUS_LIST (ID, NAME_V, NAME_E) VALUES (0, 'Cho xu ly', 'Waiting'), (1, 'Moi lap', 'New');
+-- The PROCESS values the pages and the gateway write, named as the pages' status filters name
+-- them: 10-12 are the states of an incoming order's reply, 13 an approval left to an approver,
+-- 14 an order without response that was blocked (reported).
+INSERT INTO TBLSTATUS_LIST (ID, NAME_V, NAME_E) VALUES
+(2, 'Cho kiem tra', 'Waiting for check'), (3, 'Cho duyet', 'Waiting for approval'), (4, 'Da kiem tra', 'Checked'),
+(5, 'Da duyet', 'Approved'), (6, 'Bi tra lai', 'Returned'), (7, 'Da xu ly', 'Processed'), (8, 'Cho duyet', 'Waiting for approval'),
+(9, 'Da gui', 'Sent'), (10, 'Tra loi cho duyet', 'Reply waiting for approval'), (11, 'Tra loi da duyet', 'Reply approved'),
+(12, 'Tra loi bi tra lai', 'Reply returned'), (13, 'Cho duyet', 'Waiting for approval'), (14, 'Da phong toa', 'Blocked');
 INSERT INTO TBLFEE (FEE_CODE, FEE_NAME_V, FEE_NAME_E) VALUES ('0', 'Nguoi chuyen tra', 'Sender pays'), ('1', 'Nguoi nhan tra', 'Receiver pays');
 INSERT INTO TBLOPERATION1 (OPERT1, NAME) VALUES ('30', 'Chuyen tien co'), ('31', 'Chuyen tien no');
 INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('100', 'Thanh toan hang hoa dich vu');
 INSERT INTO TBLLISTRESPONSECODE (RESPONSE_CODE, DESCRIPTION_V, DESCRIPTION_E, RESEND, AUTO_IQ) VALUES
 ('0000', 'Thanh cong', 'Success', 'F', 'F'),
 ('????', 'Chua co tra loi', 'No response yet', 'T', 'T');
+-- The answers the gateway writes and the reports count: "_000" answered (the look-ups' "Thanh cong"),
+-- 8103 an order that a cancel request cancelled, 5516 a debit order the receiving bank refused,
+-- ZZZZ, 1230 and 2230 no answer yet (the day's no-response count).
+INSERT INTO TBLLISTRESPONSECODE (RESPONSE_CODE, DESCRIPTION_V, DESCRIPTION_E, RESEND, AUTO_IQ) VALUES
+('1000', 'Thanh cong', 'Successful', 'F', 'F'), ('2000', 'Thanh cong', 'Successful', 'F', 'F'),
+('3000', 'Thanh cong', 'Successful', 'F', 'F'), ('4000', 'Thanh cong', 'Successful', 'F', 'F'),
+('5000', 'Thanh cong', 'Successful', 'F', 'F'), ('6000', 'Thanh cong', 'Successful', 'F', 'F'),
+('8103', 'Lenh da bi huy', 'Order cancelled', 'F', 'F'), ('5516', 'Lenh no bi tu choi', 'Debit order refused', 'F', 'F'),
+('ZZZZ', 'Chua co tra loi', 'No response yet', 'F', 'T'), ('1230', 'Chua co tra loi', 'No response yet', 'F', 'T'),
+('2230', 'Chua co tra loi', 'No response yet', 'F', 'T');
 INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
 ('101001', 'LF', 'Low value credit transfer', 'Chuyen tien co gia tri thap', 'LF', '1', 'TBLTRANSACTIONMSG_ORG', '1'),
 ('201001', 'HF', 'High value credit transfer', 'Chuyen tien co gia tri cao', 'HF', '2', 'TBLTRANSACTIONMSG_ORG', '1'),
@@ -113,6 +131,10 @@ INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_
 ('104002', 'OI', 'Overall limit inquiry', 'Van tin han muc tong the', 'OI', '1', 'TBLINQ_OVERALL_LIMIT', '2'),
 ('204001', 'BI', 'Settlement balance inquiry', 'Van tin so du tai khoan quyet toan', 'BI', '2', 'TBLINQ_BALANCE', '2'),
 ('909090', 'RC', 'Data recovery request from RPC', 'Yeu cau khoi phuc du lieu tu RPC', 'RC', '2', 'TBLRECOVERY', '2');
+-- The inquiry about a sent order that the no-response page creates (LI, HI; the gateway's 101002, 201002).
+INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
+('101002', 'LI', 'Low value transfer inquiry', 'Van tin lenh gia tri thap', 'LI', '1', 'TBLINQ_TRX', '1'),
+('201002', 'HI', 'High value transfer inquiry', 'Van tin lenh gia tri cao', 'HI', '2', 'TBLINQ_TRX', '1');
 INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS) VALUES
 ('RHV120', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV120', 'High value data file RHV120', ''),
 ('RLV120', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV120', 'Low value data file RLV120', ''),
@@ -164,8 +186,9 @@ INSERT INTO TBLGENID (TABLENAME, CURRENTID) VALUES ('TBLHDD_SERIAL', 1), ('TBLGR
 -- 0: a menu whose rights are the actions of its ACTION_RIGHT (TBLMENU_GROUP). Group 1 has them all.
 INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYPE, ACTION_RIGHT, RUN_AT, VISIBLE, PATH, SQ) VALUES
 (1, 0, 'He thong', 'System', 0, '', 'C', '1', '', 1),
-(2, 0, 'Giao dich', 'Transactions', 0, '', 'C', '1', '', 2),
-(3, 0, 'Tra cuu', 'Lookup', 0, '', 'C', '1', '', 3),
+(25, 0, 'Giao dich di', 'Outgoing transactions', 0, '', 'C', '1', '', 2),
+(42, 0, 'Giao dich den', 'Incoming transactions', 0, '', 'C', '1', '', 3),
+(56, 0, 'Tra cuu', 'Lookup', 0, '', 'C', '1', '', 4),
 (13, 1, 'Nguoi su dung', 'Users', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TaoNguoiSuDung/UserList.aspx', 11),
 (14, 1, 'Nhom nguoi su dung', 'Groups', 0, 'NEW|EDIT|DELETE|', 'C', '1', 'TaoNhomNguoiSuDung/GroupList.aspx', 12),
 (16, 1, 'May tham gia he thong', 'PCs', 0, 'NEW|EDIT|DELETE|VIEW|QUERY|', 'C', '1', 'MayThamGiaHeThong/PCList.aspx', 13),
@@ -186,43 +209,43 @@ INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYP
 (72, 1, 'Kiem soat yeu cau khoi phuc du lieu tu RPC', 'Approve RPC recovery requests', 0, 'EDIT|', 'C', '1', 'KiemSoatYeuCauKhoiPhucDuLieuTuRPC/frmRestoreFromRPCApprove_List.aspx', 28),
 (78, 1, 'Giam sat truy cap ung dung', 'Application access monitor', 0, 'DELETE|QUERY|', 'C', '1', 'GiamSatTruyCapUngDung/frmUsing.aspx', 29),
 (20, 1, 'Mo khoa truy cap ung dung', 'Unlock application access', 0, 'DELETE|QUERY|', 'C', '1', '', 30),
-(26, 2, 'Tao lenh chuyen tien', 'New transfer', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhChuyenTien/frmOrg.aspx', 31),
-(27, 2, 'Kiem tra lenh chuyen tien', 'Check transfers', 1, 'EDIT|', 'C', '1', 'KiemTraLenhChuyenTien/frmConf.aspx', 32),
-(28, 2, 'Kiem soat lenh chuyen tien', 'Approve transfers', 1, 'EDIT|', 'C', '1', 'KiemSoatLenhChuyenTien/frmApprove.aspx', 33),
-(73, 2, 'Gui lai lenh chuyen di', 'Resend outgoing transfers', 0, 'EDIT|', 'C', '1', 'GuiLaiLenhChuyenDi/frmReply_Trx.aspx', 34),
-(30, 2, 'Lenh chuyen tien di cho xu ly', 'Outgoing orders without response', 0, 'VIEW|EDIT|PRINT|', 'C', '1', 'LenhChuyenTienDiChoXuLy/NoResponse.aspx', 35),
-(31, 2, 'Tao yeu cau huy giao dich', 'New cancel request', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHuyGiaoDich/Cancel.aspx', 36),
-(32, 2, 'Kiem soat yeu cau huy giao dich', 'Approve cancel requests', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHuyGiaoDich/AppCancel.aspx', 37),
-(33, 2, 'Tao lenh hoan chuyen', 'New fund return', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHoanChuyen/frmFundReturnCreate_List.aspx', 38),
-(34, 2, 'Kiem soat lenh hoan chuyen', 'Approve fund returns', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHoanChuyen/frmFundReturnApprove_List.aspx', 39),
-(35, 2, 'Tao lenh tra soat', 'New letter', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhTraSoat/frmLetterMsgCreate_List.aspx', 40),
-(36, 2, 'Kiem soat lenh tra soat', 'Approve letters', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhTraSoat/frmLetterMsgApprove_List.aspx', 41),
-(37, 2, 'Tao lenh dang ky canh bao', 'New warning registration', 0, 'NEW|EDIT|DELETE|SAVE|', 'C', '1', 'TaoLenhDangKyCanhBao/frmRegWarning.aspx', 42),
-(38, 2, 'Kiem soat lenh dang ky canh bao', 'Approve warning registrations', 0, 'EDIT|', 'C', '1', 'KiemSoatLenhDangKyCanhBao/frmAppWarning.aspx', 43),
-(39, 2, 'Van tin han muc tong the', 'Overall limit inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx', 44),
-(41, 2, 'Van tin so du tai khoan quyet toan', 'Settlement balance inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi/frmINQ_Balance.aspx', 45),
-(43, 2, 'Kiem soat lenh chuyen den', 'Approve incoming transfers', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx', 46),
-(44, 2, 'Tao tra loi lenh chuyen no den', 'Reply to incoming debits', 1, 'NEW|EDIT|', 'C', '1', 'TaoTraLoiLenhChuyenNoDenKhongXacNhan/frmTrx_PAD_C.aspx', 47),
-(45, 2, 'Duyet tra loi lenh chuyen no den', 'Approve replies to incoming debits', 1, 'EDIT|', 'C', '1', 'DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx', 48),
-(46, 2, 'Tao tra loi tra soat den', 'Reply to incoming letters', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiTraSoatDen/DanhSachLenhTraSoatDen.aspx', 49),
-(47, 2, 'Duyet tra loi tra soat den', 'Approve letter replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiTraSoatDen/frmTrx_LM_A.aspx', 50),
-(48, 2, 'Tao tra loi yeu cau hoan chuyen den', 'Reply to incoming fund returns', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C.aspx', 51),
-(49, 2, 'Duyet tra loi yeu cau hoan chuyen den', 'Approve fund return replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A.aspx', 52),
-(55, 3, 'Tra cuu du lieu', 'Data lookup', 1, 'VIEW|PRINT|', 'C', '1', 'TraCuuDuLieu/frmLookUp_Trx.aspx', 61),
-(54, 3, 'In giay bao', 'Print advice notes', 1, 'VIEW|PRINT|', 'C', '1', 'InGiayBao/InGiayBao.aspx', 62),
-(84, 3, 'In yeu cau tra soat', 'Print letters', 0, 'VIEW|PRINT|', 'C', '1', 'InYeuCauTraSoat/InYeuCauTraSoat.aspx', 63),
-(52, 3, 'Bang ke giao dich trong ngay', 'Daily transaction list', 0, 'VIEW|PRINT|', 'C', '1', 'BangKeGiaoDichTrongNgay/BangKeGiaoDichTrongNgay.aspx', 64),
-(53, 3, 'Bang ket qua giao dich cuoi ngay', 'End of day results', 0, 'QUERY|PRINT|', 'C', '1', 'BangKetQuaGiaoDichCuoiNgay/BangKetQuaGiaoDichCuoiNgay.aspx', 65),
-(51, 3, 'Doi chieu', 'Compare', 0, 'VIEW|PRINT|COMPARE|', 'C', '1', 'DoiChieu/Compare.aspx', 66),
-(88, 3, 'Bang ke thanh toan trai phieu Chinh phu', 'Government bond payments', 0, 'PRINT|', 'C', '1', 'ZENTARELGovBond/ZENTARELGovBond.aspx', 67),
-(59, 3, 'Theo doi xu ly qua CIGATEWAY', 'CIGATEWAY processing', 0, 'VIEW|PRINT|', 'C', '1', 'CIGATEWAY_Monitoring/frmCIGateWayProc.aspx', 68),
-(29, 3, 'Theo doi tra soat qua CIGATEWAY', 'CIGATEWAY letters', 0, 'VIEW|', 'C', '1', 'CIGATEWAY_Monitoring/frmLetterGWMonitoring.aspx', 69),
-(69, 3, 'Canh bao han muc tong the', 'Overall limit warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoHanMucTongThe/frmWarning_Overall_Limit.aspx', 70),
-(70, 3, 'Canh bao so du tai khoan quyet toan', 'Settlement balance warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoSoDuTaiKhoan/frmWarning.aspx', 71),
-(21, 3, 'Thong ke truy cap ung dung', 'Application access statistics', 0, 'PRINT|QUERY|', 'C', '1', 'ThongKeTruyCapUngDung/frmUserLog.aspx', 72),
-(22, 3, 'Thong ke het han mat khau', 'Password expiry', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeHetHanMatKhau/PasswordExpire.aspx', 73),
-(23, 3, 'Thong ke khong su dung chuong trinh', 'Users not using', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeKhongSuDungChuongTrinh/NotUsing.aspx', 74),
-(24, 3, 'Thong ke thong tin su dung chuong trinh', 'Program use', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeThongTinSuDungChuongTrinh/Audit.aspx', 75);
+(26, 25, 'Tao lenh chuyen tien', 'New transfer', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhChuyenTien/frmOrg.aspx', 31),
+(27, 25, 'Kiem tra lenh chuyen tien', 'Check transfers', 1, 'EDIT|', 'C', '1', 'KiemTraLenhChuyenTien/frmConf.aspx', 32),
+(28, 25, 'Kiem soat lenh chuyen tien', 'Approve transfers', 1, 'EDIT|', 'C', '1', 'KiemSoatLenhChuyenTien/frmApprove.aspx', 33),
+(73, 25, 'Gui lai lenh chuyen di', 'Resend outgoing transfers', 0, 'EDIT|', 'C', '1', 'GuiLaiLenhChuyenDi/frmReply_Trx.aspx', 34),
+(30, 25, 'Lenh chuyen tien di cho xu ly', 'Outgoing orders without response', 0, 'VIEW|EDIT|PRINT|', 'C', '1', 'LenhChuyenTienDiChoXuLy/NoResponse.aspx', 35),
+(31, 25, 'Tao yeu cau huy giao dich', 'New cancel request', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHuyGiaoDich/Cancel.aspx', 36),
+(32, 25, 'Kiem soat yeu cau huy giao dich', 'Approve cancel requests', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHuyGiaoDich/AppCancel.aspx', 37),
+(33, 25, 'Tao lenh hoan chuyen', 'New fund return', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhHoanChuyen/frmFundReturnCreate_List.aspx', 38),
+(34, 25, 'Kiem soat lenh hoan chuyen', 'Approve fund returns', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhHoanChuyen/frmFundReturnApprove_List.aspx', 39),
+(35, 25, 'Tao lenh tra soat', 'New letter', 1, 'NEW|EDIT|DELETE|SAVE|PRINT|', 'C', '1', 'TaoLenhTraSoat/frmLetterMsgCreate_List.aspx', 40),
+(36, 25, 'Kiem soat lenh tra soat', 'Approve letters', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhTraSoat/frmLetterMsgApprove_List.aspx', 41),
+(37, 25, 'Tao lenh dang ky canh bao', 'New warning registration', 0, 'NEW|EDIT|DELETE|SAVE|', 'C', '1', 'TaoLenhDangKyCanhBao/frmRegWarning.aspx', 42),
+(38, 25, 'Kiem soat lenh dang ky canh bao', 'Approve warning registrations', 0, 'EDIT|', 'C', '1', 'KiemSoatLenhDangKyCanhBao/frmAppWarning.aspx', 43),
+(39, 25, 'Van tin han muc tong the', 'Overall limit inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx', 44),
+(41, 25, 'Van tin so du tai khoan quyet toan', 'Settlement balance inquiry', 0, 'NEW|DELETE|', 'C', '1', 'VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi/frmINQ_Balance.aspx', 45),
+(43, 42, 'Kiem soat lenh chuyen den', 'Approve incoming transfers', 1, 'EDIT|PRINT|', 'C', '1', 'KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx', 46),
+(44, 42, 'Tao tra loi lenh chuyen no den', 'Reply to incoming debits', 1, 'NEW|EDIT|', 'C', '1', 'TaoTraLoiLenhChuyenNoDenKhongXacNhan/frmTrx_PAD_C.aspx', 47),
+(45, 42, 'Duyet tra loi lenh chuyen no den', 'Approve replies to incoming debits', 1, 'EDIT|', 'C', '1', 'DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx', 48),
+(46, 42, 'Tao tra loi tra soat den', 'Reply to incoming letters', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiTraSoatDen/DanhSachLenhTraSoatDen.aspx', 49),
+(47, 42, 'Duyet tra loi tra soat den', 'Approve letter replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiTraSoatDen/frmTrx_LM_A.aspx', 50),
+(48, 42, 'Tao tra loi yeu cau hoan chuyen den', 'Reply to incoming fund returns', 1, 'NEW|EDIT|PRINT|', 'C', '1', 'TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C.aspx', 51),
+(49, 42, 'Duyet tra loi yeu cau hoan chuyen den', 'Approve fund return replies', 1, 'EDIT|PRINT|', 'C', '1', 'DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A.aspx', 52),
+(55, 56, 'Tra cuu du lieu', 'Data lookup', 1, 'VIEW|PRINT|', 'C', '1', 'TraCuuDuLieu/frmLookUp_Trx.aspx', 61),
+(54, 56, 'In giay bao', 'Print advice notes', 1, 'VIEW|PRINT|', 'C', '1', 'InGiayBao/InGiayBao.aspx', 62),
+(84, 56, 'In yeu cau tra soat', 'Print letters', 0, 'VIEW|PRINT|', 'C', '1', 'InYeuCauTraSoat/InYeuCauTraSoat.aspx', 63),
+(52, 56, 'Bang ke giao dich trong ngay', 'Daily transaction list', 0, 'VIEW|PRINT|', 'C', '1', 'BangKeGiaoDichTrongNgay/BangKeGiaoDichTrongNgay.aspx', 64),
+(53, 56, 'Bang ket qua giao dich cuoi ngay', 'End of day results', 0, 'QUERY|PRINT|', 'C', '1', 'BangKetQuaGiaoDichCuoiNgay/BangKetQuaGiaoDichCuoiNgay.aspx', 65),
+(51, 56, 'Doi chieu', 'Compare', 0, 'VIEW|PRINT|COMPARE|', 'C', '1', 'DoiChieu/Compare.aspx', 66),
+(88, 56, 'Bang ke thanh toan trai phieu Chinh phu', 'Government bond payments', 0, 'PRINT|', 'C', '1', 'ZENTARELGovBond/ZENTARELGovBond.aspx', 67),
+(59, 56, 'Theo doi xu ly qua CIGATEWAY', 'CIGATEWAY processing', 0, 'VIEW|PRINT|', 'C', '1', 'CIGATEWAY_Monitoring/frmCIGateWayProc.aspx', 68),
+(29, 56, 'Theo doi tra soat qua CIGATEWAY', 'CIGATEWAY letters', 0, 'VIEW|', 'C', '1', 'CIGATEWAY_Monitoring/frmLetterGWMonitoring.aspx', 69),
+(69, 56, 'Canh bao han muc tong the', 'Overall limit warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoHanMucTongThe/frmWarning_Overall_Limit.aspx', 70),
+(70, 56, 'Canh bao so du tai khoan quyet toan', 'Settlement balance warnings', 0, 'VIEW|', 'C', '1', 'CanhBaoSoDuTaiKhoan/frmWarning.aspx', 71),
+(21, 56, 'Thong ke truy cap ung dung', 'Application access statistics', 0, 'PRINT|QUERY|', 'C', '1', 'ThongKeTruyCapUngDung/frmUserLog.aspx', 72),
+(22, 56, 'Thong ke het han mat khau', 'Password expiry', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeHetHanMatKhau/PasswordExpire.aspx', 73),
+(23, 56, 'Thong ke khong su dung chuong trinh', 'Users not using', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeKhongSuDungChuongTrinh/NotUsing.aspx', 74),
+(24, 56, 'Thong ke thong tin su dung chuong trinh', 'Program use', 0, 'VIEW|PRINT|QUERY|', 'C', '1', 'ThongKeThongTinSuDungChuongTrinh/Audit.aspx', 75);
 INSERT INTO TBLMENU_GROUP (MENU_ID, GROUP_ID, ACTION_RIGHT, USED)
 SELECT MENU_ID, 1, ACTION_RIGHT, '1' FROM TBLMENU_LIST WHERE MENU_TYPE = 0;
 -- The services of the service menus (RIGHT_ID = MENU_ID * 100 + n), all granted to group 1.
@@ -241,6 +264,28 @@ INSERT INTO TBLMENU_SERVICE (RIGHT_ID, MENU_ID, TRX_TYPE) VALUES
 (5401, 54, '101001'), (5402, 54, '201001'), (5403, 54, '106001'), (5404, 54, '206001'),
 (5501, 55, '101001'), (5502, 55, '201001'), (5503, 55, '106001'), (5504, 55, '206001'), (5505, 55, '109001'), (5506, 55, '209001');
 INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) SELECT RIGHT_ID, 1, '1' FROM TBLMENU_SERVICE;
+-- The replies to the bank's own debit orders, letters and fund returns, approved in menu 43.
+INSERT INTO TBLMENU_SERVICE (RIGHT_ID, MENU_ID, TRX_TYPE) VALUES
+(4309, 43, '105003'), (4310, 43, '105004'), (4311, 43, '205003'), (4312, 43, '205004'), (4313, 43, '106002'),
+(4314, 43, '206002'), (4315, 43, '109002'), (4316, 43, '109003'), (4317, 43, '209002'), (4318, 43, '209003');
+INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) SELECT RIGHT_ID, 1, '1' FROM TBLMENU_SERVICE WHERE RIGHT_ID BETWEEN 4309 AND 4318;
+-- The ids the code writes to TBLUSER_LOG for log-out (3) and log-in (81), named for frmUserLog and
+-- shown in no menu; and the screens that no other menu row reaches. The convert page lists what
+-- menu 27 grants, the gateway failures check menu 59, the take-back mode (ReMAC) menu 43.
+INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYPE, ACTION_RIGHT, RUN_AT, VISIBLE, PATH, SQ) VALUES
+(3, 0, 'Dang xuat', 'Log out', 0, '', 'C', '0', '', 90),
+(81, 0, 'Dang nhap', 'Log in', 0, '', 'C', '0', '', 91),
+(82, 25, 'Chuyen doi lenh gia tri thap sang gia tri cao', 'Convert low value orders to high value', 0, 'EDIT|', 'C', '1', 'ChuyenDoiTuLVSangHV/frmConvertLVtoHV.aspx', 46),
+(83, 25, 'Khoa/mo khoa giao dich', 'Lock and unlock transactions', 0, 'EDIT|', 'C', '1', 'KhoaMoKhoaGiaoDich/KhoaMoKhoaGiaoDich.aspx', 47),
+(85, 25, 'Tinh trang giao dich gui di', 'Send queue', 0, 'VIEW|', 'C', '1', 'TinhTrangGiaoDichGuiDi/frmMessageQueue.aspx', 48),
+(87, 42, 'Thoai duyet lenh chuyen den', 'Take back incoming approvals', 0, 'EDIT|', 'C', '1', 'KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx?ReMAC=1', 53),
+(89, 56, 'Tra cuu giao dich MLNS', 'MLNS transaction lookup', 0, 'VIEW|', 'C', '1', 'TraCuuDuLieu/frmLookUpTrx_MLNS.aspx', 76),
+(90, 56, 'Tra cuu he thong hop tac thu', 'Collaborative collection lookup', 0, 'VIEW|', 'C', '1', 'TraCuuDuLieu/frmCollaborationCollect.aspx', 77),
+(91, 56, 'Tra cuu thong tin chung thu', 'Certificate lookup', 0, 'VIEW|', 'C', '1', 'TraCuuDuLieu/frmCertInfo.aspx', 78),
+(92, 56, 'Giao dich xu ly khong thanh cong qua CIGATEWAY', 'CIGATEWAY failures', 0, 'VIEW|', 'C', '1', 'CIGATEWAY_Monitoring/frmCIGateWayProcError.aspx', 79),
+(93, 56, 'Xuat lai giao dich den qua CIGATEWAY', 'Export incoming transactions again', 0, 'EDIT|', 'C', '1', 'CIGATEWAY_Monitoring/frmExport.aspx', 80);
+INSERT INTO TBLMENU_GROUP (MENU_ID, GROUP_ID, ACTION_RIGHT, USED)
+SELECT MENU_ID, 1, ACTION_RIGHT, '1' FROM TBLMENU_LIST WHERE MENU_ID IN (82, 83, 85, 87, 89, 90, 91, 92, 93);
 INSERT INTO TBLENV_CONTROL (TYPE, VALUE, UNIT, DESCRIPTION, DISPLAY) VALUES
 ('FILE_PERCENT', '100', '', 'Ty le file', '0'),
 ('PERIOD_NORMAL', '5', 's', 'Chu ky gui', '0'),
@@ -287,3 +332,22 @@ INSERT INTO TBLFILES_DEFINE_DETAIL (FILEID, FIELDID, FIELDCODE, FIELDNAME, DATAT
 (2, 19, '11', 'SERIAL_NO', 'AN', 8, 0, 0, 'R', ' ', '', '0'),
 (2, 20, '6', 'SD_TIME', 'AN', 14, 0, 0, 'R', ' ', '', '0'),
 (2, 21, '10', 'RESPONSE_CODE', 'AN', 4, 0, 0, 'R', ' ', '', '0');
+-- The actions that the pages write through clsCommon.fcnAudit and Audit.aspx filters on.
+INSERT INTO TBLACTION_LIST (ID, NAME_V, NAME_E) VALUES
+(1, 'Nhap', 'Input'), (2, 'Sua', 'Edit'), (3, 'Xac nhan', 'Check'), (4, 'Duyet', 'Approve'), (5, 'Xoa', 'Delete'),
+(6, 'Tra lai', 'Return'), (7, 'Tu choi', 'Reject'), (9, 'Tra cuu', 'Inquiry'), (10, 'Duyet lenh den', 'Approve incoming'),
+(11, 'Chuyen doi sang gia tri cao', 'Convert to high value'), (16, 'Kiem soat vien xoa', 'Deleted by approver');
+-- The signed content of an order (clsCommon.fcnMakeESIGN_CONTENT): its fields in FIELD_INDEX order,
+-- N ones padded with 0 on the left, the others with blanks on the right, sizes as in the order's message.
+INSERT INTO TBLESIGN_CONTENT_FORMAT (TRX_TYPE, FIELD_CODE, FIELD_INDEX, FIELD_LEN, FIELD_TYPE, TABLE_NAME)
+SELECT S.TRX_TYPE, F.FIELD_CODE, F.FIELD_INDEX, F.FIELD_LEN, F.FIELD_TYPE, 'TBLTRANSACTIONMSG_ORG'
+FROM TBLSERVICE_LIST S, (
+  SELECT 'TRX_DATE' FIELD_CODE, 1 FIELD_INDEX, 8 FIELD_LEN, 'AN' FIELD_TYPE FROM DUAL
+  UNION ALL SELECT 'SERIAL_NO', 2, 8, 'AN' FROM DUAL
+  UNION ALL SELECT 'O_CI_ID', 3, 8, 'N' FROM DUAL
+  UNION ALL SELECT 'R_CI_ID', 4, 8, 'N' FROM DUAL
+  UNION ALL SELECT 'CURRENCY', 5, 3, 'AN' FROM DUAL
+  UNION ALL SELECT 'AMOUNT', 6, 22, 'N' FROM DUAL
+  UNION ALL SELECT 'SD_ACCNT', 7, 25, 'AN' FROM DUAL
+  UNION ALL SELECT 'RV_ACCNT', 8, 25, 'AN' FROM DUAL) F
+WHERE S.SERV_CODE IN ('LF', 'HF', 'PA', 'HP');

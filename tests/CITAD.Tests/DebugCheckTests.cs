@@ -21,11 +21,9 @@ namespace CITAD.Tests
             string url = Start();
             string sign = new string('S', 171) + "=";
             Clean();
-            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, SERIAL_NO, TRX_DATE, O_CI_ID, AMOUNT, E_SIGN) VALUES (@k, 'DBG00001', '20260101', 1202001, '150000', @s)",
-                "@k", MsgKey, "@s", sign + "20260101120000" + CertSerial);
+            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, CURRENCY, AMOUNT, SD_ACCNT, RV_ACCNT, E_SIGN)"
+                + " VALUES (@k, 'DBG00001', '20260101', 1202001, 1301001, 'VND', '150000', '1234567', '7654321', @s)", "@k", MsgKey, "@s", sign + "20260101120000" + CertSerial);
             Exec(CitadDb, "INSERT INTO TBLCERT_INFO (SERIAL_NUMBER, APPROVER_ID, CONTENTS) VALUES (@c, 'admin', 'CERT-CONTENT')", "@c", CertSerial);
-            Exec(CitadDb, "INSERT INTO TBLESIGN_CONTENT_FORMAT (TRX_TYPE, FIELD_CODE, FIELD_INDEX, FIELD_LEN, FIELD_TYPE, TABLE_NAME) VALUES"
-                + " ('101001', 'SERIAL_NO', 1, 10, 'C', @t), ('101001', 'AMOUNT', 2, 12, 'N', @t)", "@t", "TBLTRANSACTIONMSG_ORG");
             try
             {
                 SiteClient web = new SiteClient(url);
@@ -33,7 +31,9 @@ namespace CITAD.Tests
                 string answer = web.Send("Check.aspx", Form(page, "txtSERIAL_NO=DBG00001", "txtTRX_DATE=20260101", "txtO_CI_CODE=01202001", "btnCheck=Kiểm tra"));
 
                 Assert.Equal(sign, Field(answer, "txtE_SIGN"));
-                Assert.Equal("DBG00001  000015000000", Field(answer, "txtESIGN_MESSAGE"));
+                // The fields of the seeded TBLESIGN_CONTENT_FORMAT of 101001 (LF).
+                Assert.Equal("20260101DBG000010120200101301001VND0000000000000015000000" + "1234567".PadRight(25) + "7654321".PadRight(25),
+                    Field(answer, "txtESIGN_MESSAGE"));
                 Assert.Equal(CertSerial, Field(answer, "txtSERIAL_NUMBER"));
                 Assert.Equal("CERT-CONTENT", Field(answer, "txtCERT_CONTENT"));
             }
@@ -47,7 +47,6 @@ namespace CITAD.Tests
         {
             Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = @k", "@k", MsgKey);
             Exec(CitadDb, "DELETE FROM TBLCERT_INFO WHERE SERIAL_NUMBER = @c", "@c", CertSerial);
-            Exec(CitadDb, "DELETE FROM TBLESIGN_CONTENT_FORMAT WHERE TRX_TYPE = '101001' AND TABLE_NAME = @t", "@t", "TBLTRANSACTIONMSG_ORG");
         }
 
         /// <summary>The text of a text box or text area of the page, as the browser gets it.</summary>
