@@ -43,4 +43,4 @@
 <asp:HiddenField ID="hidModalPopup" runat="server" />
 <ajaxToolkit:ModalPopupExtender ID="ModalPopupExtender1" DynamicServicePath=""
     runat="server" TargetControlID="hidModalPopup" PopupControlID="Panel1" BackgroundCssClass="modalBackground"
-    DropShadow="False" CancelControlID="MBoxOK" />
+    DropShadow="False" OkControlID="MBoxOK" />

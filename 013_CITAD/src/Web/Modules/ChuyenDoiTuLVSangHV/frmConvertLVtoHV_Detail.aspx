@@ -2,18 +2,6 @@
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
-    <script type="text/javascript">
-        // The bank code boxes (their key and blur handlers are set by the page) look the bank up
-        // on the server when they change.
-        function fcnShowCIList(i_objText) { return true; }
-        function fcnShowCIListOnChange(i_objText) { return true; }
-        // The OK of the message box puts the focus on the field the page named.
-        function onMBoxOK_Click() {
-            var strID = document.getElementById('<%= hidFocusControlName.ClientID %>').value;
-            var objControl = strID ? document.getElementById(strID) : null;
-            if (objControl && objControl.focus) objControl.focus();
-        }
-    </script>
     <asp:UpdatePanel ID="UpdatePanel5" runat="server">
         <ContentTemplate>
             <table>

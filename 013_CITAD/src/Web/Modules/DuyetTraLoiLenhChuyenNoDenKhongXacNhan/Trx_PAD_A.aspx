@@ -4,8 +4,6 @@
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
     <script type="text/javascript">
         function row_ChangeBackColor(row, over) { row.style.backgroundColor = over ? '#FFE7A1' : ''; return true; }
-        // The bank-code box calls the bank list popup, which is not part of this page.
-        function fcnShowCIList(i_strID) { return true; }
     </script>
     <asp:UpdatePanel ID="UpdatePanel1" runat="server">
         <ContentTemplate>

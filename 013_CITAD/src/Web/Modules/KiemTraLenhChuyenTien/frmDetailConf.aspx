@@ -2,6 +2,15 @@
 <%@ Register Src="~/Controls/MessageBox.ascx" TagName="MessageBox" TagPrefix="uc1" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <ajaxToolkit:ToolkitScriptManager ID="ScriptManager1" runat="server"></ajaxToolkit:ToolkitScriptManager>
+    <script type="text/javascript">
+        // Return and reject need a reason; the server reads it from hidMsg_Reason.
+        function fcnGetReason() {
+            var strReason = prompt('Lý do từ chối', '');
+            if (strReason == null || strReason == '') return false;
+            document.getElementById('<%= hidMsg_Reason.ClientID %>').value = strReason;
+            return true;
+        }
+    </script>
     <asp:UpdatePanel ID="UpdatePanel5" runat="server">
         <ContentTemplate>
             <br />
@@ -217,8 +226,8 @@
                 <asp:TextBox ID="txtReject_Reason" runat="server"></asp:TextBox>
             </fieldset>
             <asp:Button ID="btnConfirm" runat="server" Text="Kiểm tra" OnClick="btnConfirm_Click" />
-            <asp:Button ID="btnReturn" runat="server" CausesValidation="false" Text="Trả lại" OnClick="btnReturn_Click" />
-            <asp:Button ID="btnReject" runat="server" CausesValidation="false" Text="Từ chối" OnClick="btnReject_Click" />
+            <asp:Button ID="btnReturn" runat="server" CausesValidation="false" Text="Trả lại" OnClientClick="return fcnGetReason();" OnClick="btnReturn_Click" />
+            <asp:Button ID="btnReject" runat="server" CausesValidation="false" Text="Từ chối" OnClientClick="return fcnGetReason();" OnClick="btnReject_Click" />
             <asp:Button ID="btnPrevios" runat="server" CausesValidation="false" Text="Trước" OnClick="btnPrevios_Click" />
             <asp:Button ID="btnNext" runat="server" CausesValidation="false" Text="Sau" OnClick="btnNext_Click" />
             <asp:Button ID="btnClose" runat="server" CausesValidation="false" Text="Đóng" OnClick="btnClose_Click" />
