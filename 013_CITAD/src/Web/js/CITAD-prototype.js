@@ -281,3 +281,9 @@ function onMBoxOK_Click() {
 function onBtnConfirm_Click() {
     return fcnSign();
 }
+
+// The rows of the lists light up under the mouse.
+function row_ChangeBackColor(row, over) {
+    row.style.backgroundColor = over ? '#FFE7A1' : '';
+    return true;
+}

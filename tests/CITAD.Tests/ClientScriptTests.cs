@@ -1,0 +1,86 @@
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Text.RegularExpressions;
+using Xunit;
+using static CITAD.Tests.SiteClient;
+
+namespace CITAD.Tests
+{
+    /// <summary>
+    /// The site's client side as Internet Explorer gets it from scripts/start-web.sh: every function
+    /// that the pages' code-behind attaches to their fields and buttons is defined by the page or by
+    /// the script that CITAD.Master includes (js/CITAD-prototype.js); and the check page's return
+    /// stores the reason that its prompt puts into hidMsg_Reason.
+    /// </summary>
+    public class ClientScriptTests
+    {
+        private const string C_strOrder = "Modules/TaoLenhChuyenTien/frmDetailOrg.aspx";
+        private readonly SiteClient m_objSite = new SiteClient();
+
+        [Fact]
+        public void EveryFunctionThePagesAttachIsDefined()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strOrder = m_objSite.Send(C_strOrder, null);
+            string strScript = m_objSite.Send(Regex.Match(strOrder, "<script[^>]*src=\"/([^\"]*CITAD-prototype\\.js)\"").Groups[1].Value, null);
+            // The order form with its interbank and its state treasury boxes shown, then the other pages that call them.
+            List<string> lstPages = new List<string> { strOrder,
+                m_objSite.Send(C_strOrder, Form(strOrder, "__EVENTTARGET=" + Field + "chkInterbankMarket", Field + "chkInterbankMarket=on")),
+                m_objSite.Send(C_strOrder, Form(strOrder, "__EVENTTARGET=" + Field + "chkKBNN", Field + "chkKBNN=on")) };
+            foreach (string strPath in new[] { "KiemTraLenhChuyenTien/frmDetailConf", "KiemSoatLenhChuyenTien/frmDetailApprove",
+                "ChuyenDoiTuLVSangHV/frmConvertLVtoHV_Detail", "TaoTraLoiTraSoatDen/DanhSachLenhTraSoatDen", "TaoTraLoiLenhChuyenNoDenKhongXacNhan/frmTrx_PAD_C",
+                "DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A", "TraCuuDuLieu/frmLookUp_Trx", "TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C",
+                "DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A", "TaoLenhHoanChuyen/frmFundReturnCreate_List", "TaoLenhTraSoat/frmLetterMsgCreate",
+                "TaoTraLoiYeuCauHoanChuyenDen/frmFR_Create", "DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_Approve", "KiemSoatLenhHoanChuyen/frmFundReturnApprove" })
+            {
+                lstPages.Add(m_objSite.Send("Modules/" + strPath + ".aspx", null));
+            }
+            List<string> lstMissing = new List<string>();
+            foreach (string strPage in lstPages)
+            {
+                string strTitle = Regex.Match(strPage, "<form[^>]*action=\"([^\"]*)\"").Groups[1].Value;
+                Assert.True(strPage.Contains("CITAD-prototype.js"), strTitle);
+                foreach (Match m in Regex.Matches(strPage, "\\son(?:click|change|blur|keydown|keyup|mouseover|dblclick)=\"([^\"]*)\""))
+                {
+                    foreach (Match f in Regex.Matches(WebUtility.HtmlDecode(m.Groups[1].Value), "(?<![\\w.$'\"])([A-Za-z_$][\\w$]*)\\s*\\("))
+                    {
+                        string strName = f.Groups[1].Value;
+                        if (Regex.IsMatch(strName, "^(confirm|setTimeout|if|return|__doPostBack|WebForm_\\w*|Menu_\\w*)$")) continue;
+                        if (!Regex.IsMatch(strPage + strScript, "function\\s+" + Regex.Escape(strName) + "\\s*\\(")) lstMissing.Add(strTitle + ": " + strName);
+                    }
+                }
+            }
+            Assert.Empty(lstMissing);
+            Assert.Contains("onMBoxOK_Click()", strOrder);
+        }
+
+        /// <summary>
+        /// An order typed and saved on the order form, opened from the check list
+        /// (Modules/KiemTraLenhChuyenTien/frmConf.aspx), is returned with a reason: Return asks for it
+        /// (a prompt that fills hidMsg_Reason), and the reason posted lands in MSG_REASON.
+        /// </summary>
+        [Fact]
+        public void ReturnOnTheCheckPageStoresTheTypedReason()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strRelationNo = (DateTime.Now.Ticks % 1000000000).ToString();
+            string strPage = m_objSite.Send(C_strOrder, null);
+            m_objSite.Send(C_strOrder, Form(strPage, Field + "btnSave=x",
+                Field + "txtRelation_No=" + strRelationNo, Field + "cboServ_Code=101001",
+                Field + "txtRCI_Code=01301001", Field + "txtR_Indirect_Code=01301001", Field + "txtAmount=1234500",
+                Field + "txtSD_Name=NGUYEN VAN A", Field + "txtSD_ACCNT=1234567", Field + "txtSD_ADDR=HA NOI",
+                Field + "txtRV_Name=TRAN VAN B", Field + "txtRV_ACCNT=7654321", Field + "txtContent=THANH TOAN"));
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", null);
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0",
+                Field + "txtRelation_No=" + strRelationNo, Field + "chkTimChinhXac=on"));
+            Match r = Regex.Match(strPage, "__doPostBack\\(&#39;([^&]*grvListTrx)&#39;,&#39;(Select\\$\\d+)&#39;\\)\">" + strRelationNo + "<");
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", Form(strPage, "__EVENTTARGET=" + r.Groups[1].Value, "__EVENTARGUMENT=" + r.Groups[2].Value));
+            string strAsk = Regex.Match(strPage, "<input[^>]*id=\"ctl00_ContentPlaceHolder1_btnReturn\"[^>]*>").Value;
+            string strFunction = Regex.Match(WebUtility.HtmlDecode(Attr(strAsk, "onclick") ?? ""), "return (\\w+)\\(\\)").Groups[1].Value;
+            Assert.Matches("function " + strFunction + "\\(\\) \\{[^}]*prompt\\([^}]*'ctl00_ContentPlaceHolder1_hidMsg_Reason'", strPage);
+            m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmDetailConf.aspx", Form(strPage, Field + "btnReturn=x", Field + "hidMsg_Reason=SAI TEN NGUOI NHAN"));
+            Assert.Equal("SAI TEN NGUOI NHAN", Scalar(CitadDb, "SELECT MSG_REASON FROM TBLTRANSACTIONMSG_ORG WHERE RELATION_NO = @r", "@r", strRelationNo));
+        }
+    }
+}
