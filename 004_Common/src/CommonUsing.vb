@@ -563,8 +563,16 @@ Public Module CommonUsing
         End If
     End Sub
 
+    ''' <summary>
+    ''' Binds the grid to the table. Mono's binding opens an edit on the first row and keeps it
+    ''' open until another row is current, so that a value set there would not be sorted: it is
+    ''' closed at once.
+    ''' </summary>
     Public Sub subSetDataSource2DataGridViewCallback(ByVal dgv As DataGridView, ByVal dt As DataTable)
-        subOnUI(dgv, Sub() dgv.DataSource = dt)
+        subOnUI(dgv, Sub()
+                         dgv.DataSource = dt
+                         If dt IsNot Nothing AndAlso dgv.BindingContext IsNot Nothing Then dgv.BindingContext(dt).EndCurrentEdit()
+                     End Sub)
     End Sub
 
     Public Sub subSetSortDataGridViewCallback(ByVal dgv As DataGridView, ByVal sColumn As String)

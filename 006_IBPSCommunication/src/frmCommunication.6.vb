@@ -524,12 +524,14 @@ Partial Public Class frmCommunication
             iOtherRow = dgvMsgQueue.SelectedRows(0).Index - 1
             iCurrentRow = dgvMsgQueue.SelectedRows(0).Index
             ' The two rows swap NO values and the grid is re-sorted, so only these two change
-            ' places. Example: NO 7 and 6 become 6 and 7.
+            ' places. Example: NO 7 and 6 become 6 and 7. The other row is held by its data item,
+            ' since the bound rows re-sort as soon as the first value is set.
             iTemp = dgvMsgQueue.Rows(iCurrentRow).Cells("NO").Value
+            Dim drvOther As DataRowView = dgvMsgQueue.Rows(iOtherRow).DataBoundItem
 
             'Move row up
-            dgvMsgQueue.Rows(iCurrentRow).Cells("NO").Value = dgvMsgQueue.Rows(iOtherRow).Cells("NO").Value
-            dgvMsgQueue.Rows(iOtherRow).Cells("NO").Value = iTemp
+            dgvMsgQueue.Rows(iCurrentRow).Cells("NO").Value = drvOther("NO")
+            drvOther("NO") = iTemp
             dgvMsgQueue.Sort(dgvMsgQueue.Columns("NO"), System.ComponentModel.ListSortDirection.Ascending)
 
             'Focus on current row
@@ -556,10 +558,11 @@ Partial Public Class frmCommunication
             iOtherRow = dgvMsgQueue.SelectedRows(0).Index + 1
             ' Same swap as moving up, done with the row below.
             iTemp = dgvMsgQueue.SelectedRows(0).Cells("NO").Value
+            Dim drvOther As DataRowView = dgvMsgQueue.Rows(iOtherRow).DataBoundItem
 
             'Move row below to up
-            dgvMsgQueue.SelectedRows(0).Cells("NO").Value = dgvMsgQueue.Rows(iOtherRow).Cells("NO").Value
-            dgvMsgQueue.Rows(iOtherRow).Cells("NO").Value = iTemp
+            dgvMsgQueue.SelectedRows(0).Cells("NO").Value = drvOther("NO")
+            drvOther("NO") = iTemp
             dgvMsgQueue.Sort(dgvMsgQueue.Columns("NO"), System.ComponentModel.ListSortDirection.Ascending)
             'Focus on current row
             subFocusGridRow(iOtherRow)

@@ -41,5 +41,10 @@ namespace Oracle.DataAccess.Client
 
         internal override MySqlConnection InnerConnection { get { return _connection == null ? null : _connection.Inner; } }
         internal override MySqlTransaction InnerTransaction { get { return _transaction == null ? null : _transaction.Inner; } }
+
+        internal override StandInDataReader Reader(MySqlDataReader inner)
+        {
+            return new OracleDataReader(inner, CommandText);
+        }
     }
 }

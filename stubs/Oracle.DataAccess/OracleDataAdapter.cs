@@ -1,6 +1,9 @@
 // Stands in for Oracle.DataAccess.Client.OracleDataAdapter and OracleDataReader (ODP.NET). The
-// adapter fills through its select command (an OracleCommand); readers come from MySqlConnector.
+// adapter fills through its select command (an OracleCommand), whose reader gives the columns as
+// ODP.NET does (see StandInDataReader).
 using System.Data.Common;
+using MySqlConnector;
+using OracleStandIn;
 
 namespace Oracle.DataAccess.Client
 {
@@ -12,8 +15,12 @@ namespace Oracle.DataAccess.Client
     }
 
     /// <summary>NHibernate's Oracle driver looks this type and its property up when it starts.</summary>
-    public abstract class OracleDataReader : DbDataReader
+    public sealed class OracleDataReader : StandInDataReader
     {
+        internal OracleDataReader(MySqlDataReader inner, string sql) : base(inner, sql)
+        {
+        }
+
         public bool SuppressGetDecimalInvalidCastException { get; set; }
     }
 }

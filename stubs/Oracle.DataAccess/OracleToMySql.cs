@@ -294,6 +294,12 @@ namespace OracleStandIn
         {
         }
 
+        /// <summary>The reader that gives the command's columns as Oracle's clients do.</summary>
+        internal virtual StandInDataReader Reader(MySqlDataReader inner)
+        {
+            return new StandInDataReader(inner, CommandText);
+        }
+
         private MySqlCommand Build()
         {
             MySqlCommand command = new MySqlCommand(OracleToMySql.Sql(CommandText), InnerConnection);
@@ -326,7 +332,7 @@ namespace OracleStandIn
             {
                 try
                 {
-                    return command.ExecuteScalar();
+                    return StandInDataReader.Value(command.ExecuteScalar());
                 }
                 catch (MySqlException ex)
                 {
@@ -339,7 +345,7 @@ namespace OracleStandIn
         {
             try
             {
-                return Build().ExecuteReader(behavior);
+                return Reader(Build().ExecuteReader(behavior));
             }
             catch (MySqlException ex)
             {
