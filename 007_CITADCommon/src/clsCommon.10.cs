@@ -272,9 +272,11 @@ namespace CITAD.Common
 
         #region Dinh dang
         /// <summary>
-        /// Amount for display with thousands separators: 1234567 gives "1,234,567". The pages read
-        /// it back by removing "," and ".", so only whole units are shown. Null or empty gives "";
-        /// text that is no number is returned as it is.
+        /// Amount for display with the thousands separator of the request's culture: 1234567 gives
+        /// "1,234,567" in English, "1.234.567" in Vietnamese, which a number column of a table
+        /// made in that culture takes back. The pages read it back by removing "," and ".", so
+        /// only whole units are shown. Null or empty gives ""; text that is no number is returned
+        /// as it is.
         /// </summary>
         public static string fcnFomatAmount(object i_objAmount)
         {
@@ -288,7 +290,7 @@ namespace CITAD.Common
             {
                 return strAmount;
             }
-            return decAmount.ToString("#,##0", CultureInfo.InvariantCulture);
+            return decAmount.ToString("#,##0");
         }
 
         /// <summary>
