@@ -113,17 +113,62 @@ INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_
 ('104002', 'OI', 'Overall limit inquiry', 'Van tin han muc tong the', 'OI', '1', 'TBLINQ_OVERALL_LIMIT', '2'),
 ('204001', 'BI', 'Settlement balance inquiry', 'Van tin so du tai khoan quyet toan', 'BI', '2', 'TBLINQ_BALANCE', '2'),
 ('909090', 'RC', 'Data recovery request from RPC', 'Yeu cau khoi phuc du lieu tu RPC', 'RC', '2', 'TBLRECOVERY', '2');
+-- The services that reach the bank only in the central server's files, as 006 reads them
+-- (objCom.14 numbers the warnings 202002 and 104003; objCom.6 loads catalogue files by the service
+-- of their TBLFILE_INFO row), and the citizen-budget message 501001 that the gateway queues itself
+-- (mdlCommon.fcnGetTable_Name3 looks it up as HL; its queue row is its only record).
+INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
+('202002', 'WN', 'Settlement balance warning', 'Canh bao so du tai khoan quyet toan', 'WN', '2', 'TBLWARNING_BALANCE', '2'),
+('104003', 'OW', 'Overall limit warning', 'Canh bao han muc tong the', 'OW', '1', 'TBLWARNING_OVERALL_LIMIT', '2'),
+('501001', 'HL', 'Citizen budget routing', 'Dinh tuyen ngan sach', 'HL', '2', 'TBLMESSAGE_QUEUE', '2'),
+('809001', 'SY', 'Catalogue', 'Danh muc', NULL, '3', 'TBLPROVINCE_LIST', NULL),
+('809002', 'MA', 'Bank list', 'Danh sach ngan hang', NULL, '3', 'TBLCI_LIST', NULL);
 INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS) VALUES
-('RHV120', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV120', 'High value data file RHV120', ''),
-('RLV120', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV120', 'Low value data file RLV120', ''),
-('RHV520', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV520', 'High value data file RHV520', ''),
-('RLV520', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV520', 'Low value data file RLV520', ''),
-('RHV620', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV620', 'High value data file RHV620', ''),
-('RLV620', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV620', 'Low value data file RLV620', ''),
-('RHV920', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV920', 'High value data file RHV920', ''),
-('RLV920', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV920', 'Low value data file RLV920', ''),
-('RHV126', '201001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV126', 'High value data file RHV126', ''),
-('RLV126', '101001', 'R', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV126', 'Low value data file RLV126', '');
+('RHV120', '201001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV120', 'High value data file RHV120', ''),
+('RLV120', '101001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV120', 'Low value data file RLV120', ''),
+('RHV520', '201001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV520', 'High value data file RHV520', ''),
+('RLV520', '101001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV520', 'Low value data file RLV520', ''),
+('RHV620', '201001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV620', 'High value data file RHV620', ''),
+('RLV620', '101001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV620', 'Low value data file RLV620', ''),
+('RHV920', '201001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV920', 'High value data file RHV920', ''),
+('RLV920', '101001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV920', 'Low value data file RLV920', ''),
+('RHV126', '201001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri cao RHV126', 'High value data file RHV126', ''),
+('RLV126', '101001', '07', 'TBLTRANSACTIONMSG_ORG', 'R', 'Tep du lieu gia tri thap RLV126', 'Low value data file RLV126', '');
+-- The kinds of the files the central server sends, as 006 objCom.fcnUpdateDataMsg handles them by
+-- FILE_TYPE (the row of the name's first six characters; each TRX_TYPE a file carries names the
+-- table of its lines): 07 the day's data files above, which RPC also sends again on a recovery
+-- request (orders and the letters, returns and replies about them, new rows keyed by their
+-- service); 01 the result files RHV101/RLV101 (the results of the bank's own messages); 05 the
+-- compare files (each line one transaction after a one-character mark), 04 and 06 their totals
+-- (RHL_CS, RHL_HS, fixed layout; the table follows the line's TRX_TYPE); 03 the warning files;
+-- 08 the catalogues (bank list, provinces).
+INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS)
+SELECT F.FILE_NAME, S.TRX_TYPE, F.FILE_TYPE, S.TABLE_NAME, 'R', F.DESCRIPTION_V, F.DESCRIPTION_E, ''
+FROM TBLFILE_INFO F, TBLSERVICE_LIST S
+WHERE F.TRX_TYPE IN ('101001', '201001') AND SUBSTR(S.TRX_TYPE, 1, 1) = SUBSTR(F.TRX_TYPE, 1, 1) AND S.TRX_TYPE <> F.TRX_TYPE
+  AND S.TABLE_NAME IN ('TBLTRANSACTIONMSG_ORG', 'TBLPRE_AUTH_DEBITX', 'TBLLETTER_MSG', 'TBLLETTER_MSGX', 'TBLFUND_RETURN', 'TBLFUND_RETURNX');
+INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS)
+SELECT F.FILE_NAME, S.TRX_TYPE, '01', S.TABLE_NAME, 'R', F.DESCRIPTION_V, F.DESCRIPTION_E, ''
+FROM (SELECT 'RHV101' FILE_NAME, '2' CAT_ID, 'Tep ket qua gia tri cao' DESCRIPTION_V, 'High value result file' DESCRIPTION_E FROM DUAL
+      UNION ALL SELECT 'RLV101', '1', 'Tep ket qua gia tri thap', 'Low value result file' FROM DUAL) F, TBLSERVICE_LIST S
+WHERE S.CAT_ID = F.CAT_ID AND S.TABLE_NAME IN ('TBLTRANSACTIONMSG_ORG', 'TBLCANCEL_TRX', 'TBLPRE_AUTH_DEBITX', 'TBLLETTER_MSG', 'TBLLETTER_MSGX', 'TBLFUND_RETURN', 'TBLFUND_RETURNX');
+INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRIPTION_V, DESCRIPTION_E, COMMENTS) VALUES
+('RHV_CR', '201001', '05', 'TBLHV_COMPARE', 'R', 'Tep doi chieu gia tri cao', 'High value compare file', ''),
+('RHV_CR', '205001', '05', 'TBLHV_COMPARE', 'R', 'Tep doi chieu gia tri cao', 'High value compare file', ''),
+('RLV_CR', '101001', '05', 'TBLLV_COMPARE', 'R', 'Tep doi chieu gia tri thap', 'Low value compare file', ''),
+('RLV_CR', '105001', '05', 'TBLLV_COMPARE', 'R', 'Tep doi chieu gia tri thap', 'Low value compare file', ''),
+('RHV_HR', '201001', '05', 'TBLHHV_COMPARE', 'R', 'Tep doi chieu gia tri cao hoi so', 'Head office high value compare file', ''),
+('RHV_HR', '205001', '05', 'TBLHHV_COMPARE', 'R', 'Tep doi chieu gia tri cao hoi so', 'Head office high value compare file', ''),
+('RLV_HR', '101001', '05', 'TBLHLV_COMPARE', 'R', 'Tep doi chieu gia tri thap hoi so', 'Head office low value compare file', ''),
+('RLV_HR', '105001', '05', 'TBLHLV_COMPARE', 'R', 'Tep doi chieu gia tri thap hoi so', 'Head office low value compare file', ''),
+('RHL_CS', '101001', '04', 'TBLLV_COMPARE_COLLECT', 'R', 'Tep tong doi chieu', 'Compare totals file', ''),
+('RHL_CS', '201001', '04', 'TBLHV_COMPARE_COLLECT', 'R', 'Tep tong doi chieu', 'Compare totals file', ''),
+('RHL_HS', '101001', '06', 'TBLHLV_COMPARE_COLLECT', 'R', 'Tep tong doi chieu hoi so', 'Head office compare totals file', ''),
+('RHL_HS', '201001', '06', 'TBLHHV_COMPARE_COLLECT', 'R', 'Tep tong doi chieu hoi so', 'Head office compare totals file', ''),
+('RHV_WN', '202002', '03', 'TBLWARNING_BALANCE', 'R', 'Tep canh bao so du', 'Balance warning file', ''),
+('RLV_OW', '104003', '03', 'TBLWARNING_OVERALL_LIMIT', 'R', 'Tep canh bao han muc tong the', 'Overall limit warning file', ''),
+('RCMA12', '809002', '08', 'TBLCI_LIST', 'R', 'Danh sach ngan hang', 'Bank list', ''),
+('RPRO12', '809001', '08', 'TBLPROVINCE_LIST', 'R', 'Danh muc tinh', 'Province list', '');
 
 -- The message layout of the orders (column LF, HF, PA, HP: the field's place in the message). The
 -- head is the one every message starts with, as 004's objMESSAGE lays it out (system, message
@@ -146,6 +191,95 @@ INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD
 ('SD_IDENTIFY', 31, 'AN', 25, 'F', 31, 31, 31, 31), ('RV_IDENTIFY', 32, 'AN', 25, 'F', 32, 32, 32, 32), ('FEE_FLAG', 33, 'AN', 1, 'F', 33, 33, 33, 33),
 ('REFERENCE', 34, 'AN', 100, 'F', 34, 34, 34, 34), ('TAX_CODE', 35, 'AN', 25, 'F', 35, 35, 35, 35), ('SD_CODE', 36, 'AN', 20, 'F', 36, 36, 36, 36),
 ('RV_CODE', 37, 'AN', 20, 'F', 37, 37, 37, 37);
+-- The layouts of the other services, built as those of the orders: the common head (FIELD_NO 1 to
+-- 14), then the fields of the service's own row as the site's and the gateway's fcnGetDataTrx
+-- select it (the receiving bank, the message it refers to, its reason or content), with the sizes
+-- of 006's gateway maps (reasons and contents 210, amounts 22 in minor units). The orders carry the
+-- receiving bank's id last, which a received order needs (incoming approval and reconciliation
+-- filter on R_CI_ID). The replies to the inquiries come back in the request's layout, read by
+-- position (objCom: OI limits from 111, BI balances from 111, the original's result at 158 for LI
+-- and 172 for HI, after HI's process time at 111, and HI's queue reason at 216); the warnings and
+-- catalogues are the layouts of the lines of their files; HL is the citizen-budget message of
+-- fcnMakeMessageMLNS (receiver, RPC, then its content from 130).
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET LC = FIELD_NO, HC = FIELD_NO, LA = FIELD_NO, LU = FIELD_NO, HA = FIELD_NO, HU = FIELD_NO,
+  LM = FIELD_NO, HM = FIELD_NO, LS = FIELD_NO, HS = FIELD_NO, LR = FIELD_NO, HR = FIELD_NO, LE = FIELD_NO, HE = FIELD_NO, LT = FIELD_NO, HT = FIELD_NO,
+  WR = FIELD_NO, WN = FIELD_NO, OI = FIELD_NO, OW = FIELD_NO, BI = FIELD_NO, LI = FIELD_NO, HI = FIELD_NO, RC = FIELD_NO, HL = FIELD_NO
+WHERE FIELD_NO BETWEEN 1 AND 14;
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET LC = 15, HC = 15, LA = 15, LU = 15, HA = 15, HU = 15, LM = 15, HM = 15, LS = 15, HS = 15,
+  LR = 15, HR = 15, LE = 15, HE = 15, LT = 15, HT = 15, LI = 21, HI = 22 WHERE FIELD_CODE = 'R_CI_CODE';
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET LI = 22, HI = 23 WHERE FIELD_CODE = 'O_INDIRECT_CODE';
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET LI = 23, HI = 24 WHERE FIELD_CODE = 'R_INDIRECT_CODE';
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LF, HF, PA, HP, LC, HC, LA, LU, HA, HU, LM, HM, LS, HS, LR, HR, LE, HE, LT, HT, WN, OW, HL) VALUES
+('R_CI_ID', 38, 'AN', 8, 'F', 38, 38, 38, 38, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 16, 15, 15, 16);
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LC, HC, LA, LU, HA, HU, LM, HM, LR, HR, LE, HE, LT, HT, LI, HI, HL) VALUES
+('TRX_TYPE_ORG', 39, 'AN', 6, 'F', 17, 17, 17, 17, 17, 17, 17, 17, 17, 17, NULL, NULL, NULL, NULL, 15, 16, 15),
+('TRX_DATE_ORG', 40, 'AN', 8, 'F', 18, 18, 18, 18, 18, 18, 18, 18, 18, 18, NULL, NULL, NULL, NULL, 16, 17, NULL),
+('O_CI_ID_ORG', 41, 'AN', 8, 'F', 19, 19, 19, 19, 19, 19, 19, 19, 19, 19, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('SERIAL_NO_ORG', 42, 'AN', 8, 'F', 20, 20, 20, 20, 20, 20, 20, 20, 20, 20, NULL, NULL, NULL, NULL, 17, 18, NULL),
+('CURRENCY_CODE_ORG', 51, 'AN', 3, 'F', 21, 21, 21, 21, 21, 21, NULL, NULL, 21, 21, 21, 21, 21, 21, 18, 19, NULL),
+('AMOUNT_ORG', 52, 'N', 22, 'T', 22, 22, 22, 22, 22, 22, NULL, NULL, 22, 22, 22, 22, 22, 22, 19, 20, NULL);
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LS, HS, LE, HE, LT, HT) VALUES
+('LET_TRX_TYPE', 43, 'AN', 6, 'F', 17, 17, NULL, NULL, NULL, NULL), ('LET_TRX_DATE', 44, 'AN', 8, 'F', 18, 18, NULL, NULL, NULL, NULL),
+('LET_O_CI_ID', 45, 'AN', 8, 'F', 19, 19, NULL, NULL, NULL, NULL), ('LET_SERIAL_NO', 46, 'AN', 8, 'F', 20, 20, NULL, NULL, NULL, NULL),
+('RET_TRX_TYPE', 47, 'AN', 6, 'F', NULL, NULL, 17, 17, 17, 17), ('RET_TRX_DATE', 48, 'AN', 8, 'F', NULL, NULL, 18, 18, 18, 18),
+('RET_O_CI_ID', 49, 'AN', 8, 'F', NULL, NULL, 19, 19, 19, 19), ('RET_SERIAL_NO', 50, 'AN', 8, 'F', NULL, NULL, 20, 20, 20, 20);
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LC, HC, LA, LU, HA, HU, LR, HR, LE, HE, LT, HT, LM, HM, LS, HS) VALUES
+('CANCEL_REASON', 53, 'AN', 210, 'F', 23, 23, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('REJECT_REASON', 54, 'AN', 210, 'F', NULL, NULL, 23, 23, 23, 23, NULL, NULL, 23, 23, 23, 23, NULL, NULL, NULL, NULL),
+('RETURN_REASON', 55, 'AN', 210, 'F', NULL, NULL, NULL, NULL, NULL, NULL, 23, 23, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('LETTER_CONTENT', 56, 'AN', 210, 'F', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, 21, 21, 21, 21);
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, WR, BI, OI, WN, OW, LI, HI, RC, HL) VALUES
+('WARN_AMT_1', 57, 'N', 22, 'T', 15, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('WARN_AMT_2', 58, 'N', 22, 'T', 16, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('WARN_AMT_3', 59, 'N', 22, 'T', 17, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('FINISH_RESG_TIME', 60, 'AN', 14, 'F', 18, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('BALANCE_AMT', 61, 'N', 22, 'T', NULL, 15, NULL, 16, NULL, NULL, NULL, NULL, NULL),
+('OVERDRAF_AMT', 62, 'N', 22, 'T', NULL, 16, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('DR_SUM', 63, 'N', 22, 'T', NULL, 17, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('CR_SUM', 64, 'N', 22, 'T', NULL, 18, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('WAIT_DR_SUM', 65, 'N', 22, 'T', NULL, 19, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('WAIT_CR_SUM', 66, 'N', 22, 'T', NULL, 20, NULL, NULL, NULL, NULL, NULL, NULL, NULL),
+('OVERALL_LIMIT', 67, 'N', 22, 'T', NULL, NULL, 15, NULL, 16, NULL, NULL, NULL, NULL),
+('CURRENT_LIMIT', 68, 'N', 22, 'T', NULL, NULL, 16, NULL, 17, NULL, NULL, NULL, NULL),
+('WARNING_TIME', 69, 'AN', 14, 'F', NULL, NULL, NULL, 17, 18, NULL, NULL, NULL, NULL),
+('WARNING_AMT', 70, 'N', 22, 'T', NULL, NULL, NULL, 18, NULL, NULL, NULL, NULL, NULL),
+('WARNING_LEVEL', 71, 'AN', 1, 'F', NULL, NULL, NULL, 19, NULL, NULL, NULL, NULL, NULL),
+('CURRENT_WARN_LEVEL', 72, 'AN', 3, 'F', NULL, NULL, NULL, NULL, 19, NULL, NULL, NULL, NULL),
+('WARNING_COUNT', 73, 'N', 4, 'F', NULL, NULL, NULL, NULL, 20, NULL, NULL, NULL, NULL),
+('BALANCE_TIME', 74, 'AN', 14, 'F', NULL, NULL, NULL, NULL, NULL, NULL, 15, NULL, NULL),
+('RESPONSE_CODE_ORG', 75, 'AN', 4, 'F', NULL, NULL, NULL, NULL, NULL, 20, 21, NULL, NULL),
+('RESULT_PROCESS', 76, 'AN', 4, 'F', NULL, NULL, NULL, NULL, NULL, 24, 25, NULL, NULL),
+('QUEUE_REASON', 77, 'AN', 1, 'F', NULL, NULL, NULL, NULL, NULL, 25, 26, NULL, NULL),
+('RESPOND_FILE', 78, 'AN', 10, 'F', NULL, NULL, NULL, NULL, NULL, NULL, NULL, 15, NULL),
+('R_RPC_ID', 79, 'AN', 5, 'F', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, 17),
+('CONTENT_EX', 80, 'AN', 3000, 'F', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, 18);
+-- The catalogues: the lines of the bank list (MA) and of the province list (SY).
+INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, MA, TBLCI_LIST, SY, TBLPROVINCE_LIST) VALUES
+('CI_ID', 81, 'AN', 8, 'F', 1, 1, NULL, NULL), ('CI_CODE', 82, 'AN', 12, 'F', 2, 2, NULL, NULL),
+('CI_SYSTEM_ID', 83, 'AN', 3, 'F', 3, 3, NULL, NULL), ('SERVER_ID', 84, 'AN', 2, 'F', 4, 4, NULL, NULL),
+('PROVINCE_ID', 85, 'AN', 4, 'F', 5, 5, 1, 1), ('CI_TYPE', 86, 'AN', 1, 'F', 6, 6, NULL, NULL),
+('CI_CLASS', 87, 'AN', 1, 'F', 7, 7, NULL, NULL), ('DIRECT_TYPE', 88, 'AN', 1, 'F', 8, 8, NULL, NULL),
+('USED', 89, 'AN', 1, 'F', 9, 9, NULL, NULL), ('CI_NAME', 90, 'AN', 70, 'F', 10, 10, NULL, NULL),
+('BRANCH_NAME', 91, 'AN', 70, 'F', 11, 11, NULL, NULL), ('ADDRESS', 92, 'AN', 100, 'F', 12, 12, NULL, NULL),
+('PHONE_NUMBER', 93, 'AN', 20, 'F', 13, 13, NULL, NULL), ('PROVINCE_NAME', 94, 'AN', 50, 'F', NULL, NULL, 2, 2);
+-- The file kinds' tables (the table-named columns): which fields of a received line are stored
+-- in the table the line's TRX_TYPE names (any nonzero value).
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLTRANSACTIONMSG_ORG = FIELD_NO, TBLHV_COMPARE = FIELD_NO, TBLLV_COMPARE = FIELD_NO, TBLHHV_COMPARE = FIELD_NO, TBLHLV_COMPARE = FIELD_NO
+WHERE LF > 0 AND FIELD_CODE NOT IN ('SYSTEM_CODE', 'O_CI_CODE', 'O_RPC_ID', 'RESPOND_TIME', 'PROCESS_TIME', 'R_CI_CODE', 'O_INDIRECT_CODE', 'R_INDIRECT_CODE', 'FEE_CI_CODE');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLHV_COMPARE = NULL, TBLLV_COMPARE = NULL, TBLHHV_COMPARE = NULL, TBLHLV_COMPARE = NULL WHERE FIELD_CODE IN ('MSG_TYPE', 'SD_TIME');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLLETTER_MSG = FIELD_NO, TBLLETTER_MSGX = FIELD_NO, TBLFUND_RETURN = FIELD_NO, TBLFUND_RETURNX = FIELD_NO, TBLPRE_AUTH_DEBITX = FIELD_NO, TBLCANCEL_TRX = FIELD_NO
+WHERE FIELD_CODE IN ('MSG_TYPE', 'TRX_TYPE', 'ERR_STATUS', 'TRX_DATE', 'SD_TIME', 'O_CI_ID', 'RESPONSE_CODE', 'SERIAL_NO', 'R_CI_ID');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLCANCEL_TRX = NULL WHERE FIELD_CODE IN ('O_CI_ID', 'R_CI_ID');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLLETTER_MSG = FIELD_NO WHERE FIELD_CODE IN ('TRX_TYPE_ORG', 'TRX_DATE_ORG', 'O_CI_ID_ORG', 'SERIAL_NO_ORG', 'LETTER_CONTENT');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLLETTER_MSGX = FIELD_NO WHERE FIELD_CODE IN ('LET_TRX_TYPE', 'LET_TRX_DATE', 'LET_O_CI_ID', 'LET_SERIAL_NO', 'LETTER_CONTENT');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLFUND_RETURN = FIELD_NO WHERE FIELD_CODE IN ('TRX_TYPE_ORG', 'TRX_DATE_ORG', 'O_CI_ID_ORG', 'SERIAL_NO_ORG', 'AMOUNT_ORG', 'RETURN_REASON');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLFUND_RETURNX = FIELD_NO WHERE FIELD_CODE IN ('RET_TRX_TYPE', 'RET_TRX_DATE', 'RET_O_CI_ID', 'RET_SERIAL_NO', 'REJECT_REASON');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLPRE_AUTH_DEBITX = FIELD_NO WHERE FIELD_CODE IN ('TRX_DATE_ORG', 'O_CI_ID_ORG', 'SERIAL_NO_ORG', 'REJECT_REASON');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLCANCEL_TRX = FIELD_NO WHERE FIELD_CODE IN ('SERIAL_NO_ORG', 'CANCEL_REASON');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLWARNING_BALANCE = FIELD_NO
+WHERE FIELD_CODE IN ('MSG_TYPE', 'TRX_TYPE', 'ERR_STATUS', 'TRX_DATE', 'RESPONSE_CODE', 'SERIAL_NO', 'R_CI_ID', 'BALANCE_AMT', 'WARNING_TIME', 'WARNING_AMT', 'WARNING_LEVEL');
+UPDATE TBLTRANSACTIONMESSAGEFORMAT SET TBLWARNING_OVERALL_LIMIT = FIELD_NO
+WHERE FIELD_CODE IN ('MSG_TYPE', 'TRX_TYPE', 'ERR_STATUS', 'TRX_DATE', 'RESPONSE_CODE', 'SERIAL_NO', 'R_CI_ID', 'WARNING_TIME', 'OVERALL_LIMIT', 'CURRENT_LIMIT', 'CURRENT_WARN_LEVEL', 'WARNING_COUNT');
 
 INSERT INTO TBLACTION (ACTION_ID, NAME_V, NAME_E) VALUES
 ('NEW', 'Them', 'New'), ('EDIT', 'Sua', 'Edit'), ('DELETE', 'Xoa', 'Delete'), ('VIEW', 'Xem', 'View'),
@@ -287,3 +421,50 @@ INSERT INTO TBLFILES_DEFINE_DETAIL (FILEID, FIELDID, FIELDCODE, FIELDNAME, DATAT
 (2, 19, '11', 'SERIAL_NO', 'AN', 8, 0, 0, 'R', ' ', '', '0'),
 (2, 20, '6', 'SD_TIME', 'AN', 14, 0, 0, 'R', ' ', '', '0'),
 (2, 21, '10', 'RESPONSE_CODE', 'AN', 4, 0, 0, 'R', ' ', '', '0');
+-- The gateway program's backup kinds (frmBackup lists the codes starting with 9; the two
+-- characters after the first two name the file, and 97AUDIT goes with every backup; 4User becomes
+-- 98User only for the banks frmBackup names) and the tables each saves: KEY_LIST the columns a
+-- restore matches an existing row on, IS_MSG_KEY what a new row gets (1 a new MSG_KEY, 0 a new ID,
+-- 2 its own key columns).
+INSERT INTO TBLBACKUP_DEFINE (BACKUP_DEF_CODE, NAME_V, NAME_E) VALUES
+('90TRXOUT', 'Du lieu giao dich di', 'Outgoing transactions'),
+('91TRXIN', 'Du lieu giao dich den', 'Incoming transactions'),
+('92MRCD', 'Du lieu tra soat, hoan chuyen, huy, tra loi', 'Letters, fund returns, cancels and replies'),
+('93CCIOUT', 'Du lieu doi chieu giao dich di cua chi nhanh', 'Branch outgoing compare data'),
+('94CCIIN', 'Du lieu doi chieu giao dich den cua chi nhanh', 'Branch incoming compare data'),
+('95CHOOUT', 'Du lieu doi chieu giao dich di cua hoi so', 'Head office outgoing compare data'),
+('96CHOIN', 'Du lieu doi chieu giao dich den cua hoi so', 'Head office incoming compare data'),
+('97AUDIT', 'Du lieu thao tac chuong trinh', 'Program audit data'),
+('4User', 'Du lieu quan tri nguoi su dung', 'User administration data');
+INSERT INTO TBLBACKUP_DEFINE_DETAIL (BACKUP_DEF_CODE, TABLE_NAME, DATE_FIELD, IS_MSG_KEY, KEY_LIST) VALUES
+('90TRXOUT', 'TBLTRANSACTIONMSG_ORG', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('91TRXIN', 'TBLTRANSACTIONMSG_ORG', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('92MRCD', 'TBLCANCEL_TRX', 'TRX_DATE', '1', 'TRX_DATE,SERIAL_NO'),
+('92MRCD', 'TBLPRE_AUTH_DEBITX', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('92MRCD', 'TBLLETTER_MSG', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('92MRCD', 'TBLLETTER_MSGX', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('92MRCD', 'TBLFUND_RETURN', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('92MRCD', 'TBLFUND_RETURNX', 'TRX_DATE', '1', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('93CCIOUT', 'TBLHV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('93CCIOUT', 'TBLLV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('93CCIOUT', 'TBLHV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,SD_RV'),
+('93CCIOUT', 'TBLLV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,SD_RV'),
+('94CCIIN', 'TBLHV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('94CCIIN', 'TBLLV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('94CCIIN', 'TBLHV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,SD_RV'),
+('94CCIIN', 'TBLLV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,SD_RV'),
+('95CHOOUT', 'TBLHHV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('95CHOOUT', 'TBLHLV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('95CHOOUT', 'TBLHHV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,CI_ID,SD_RV'),
+('95CHOOUT', 'TBLHLV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,CI_ID,SD_RV'),
+('96CHOIN', 'TBLHHV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('96CHOIN', 'TBLHLV_COMPARE', 'TRX_DATE', '2', 'TRX_DATE,O_CI_ID,SERIAL_NO'),
+('96CHOIN', 'TBLHHV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,CI_ID,SD_RV'),
+('96CHOIN', 'TBLHLV_COMPARE_COLLECT', 'TRX_DATE', '2', 'TRX_DATE,TRX_TYPE,CI_ID,SD_RV'),
+('97AUDIT', 'TBLTRANSACTIONMSG_AUDIT', 'TRX_DATE', '0', 'ID'),
+('4User', 'TBLUSER', NULL, '2', 'USER_ID'),
+('4User', 'TBLGROUP', NULL, '2', 'GROUP_ID'),
+('4User', 'TBLUSER_GROUP', NULL, '2', 'USER_ID,GROUP_ID'),
+('4User', 'TBLGROUP_RIGHT', NULL, '2', 'RIGHT_ID,GROUP_ID'),
+('4User', 'TBLMENU_GROUP', NULL, '2', 'MENU_ID,GROUP_ID'),
+('4User', 'TBLUSER_LOG', 'ACTION_TIME', '0', 'ID');

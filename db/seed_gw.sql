@@ -43,3 +43,19 @@ INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('12', '01', 'Kieu moi', 'New style'),
 ('12', '02', 'Kieu cu', 'Old style'),
 ('12', '03', 'Khac', 'Other');
+-- The names of the gateway's file statuses (type 01: TBLFILES_GTW.FILE_STATUS as clsGWCITAD writes
+-- it) and of the checks of its orders (type 03: TBLTRANSACTIONMSG_GTW.CHECK_CODE), which the
+-- site's CIGATEWAY monitoring pages show.
+INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
+('01', '01', 'Loi tep', 'File error'),
+('01', '02', 'Da tao tep', 'File created'),
+('01', '03', 'Xu ly thanh cong', 'Processed'),
+('01', '04', 'Co ban ghi loi', 'Processed with errors'),
+('03', '00', 'Cho kiem tra', 'Waiting for check'),
+('03', '01', 'Kiem tra loi', 'Check failed'),
+('03', '02', 'Da chuyen CITAD', 'Passed to CITAD'),
+('03', '03', 'Thanh cong', 'Succeeded'),
+('03', '04', 'Khong thanh cong', 'Failed'),
+('03', '05', 'Lenh den cho xuat', 'Incoming, waiting for export'),
+('03', '06', 'Da xuat', 'Exported'),
+('03', '07', 'Loi xuat', 'Export error');

@@ -1,0 +1,118 @@
+Imports System.Data.OracleClient
+Imports System.IO
+Imports System.Text
+Imports Xunit
+Imports IBPSCommunication
+
+''' <summary>
+''' The seeded message layouts and file kinds (TBLTRANSACTIONMESSAGEFORMAT, TBLFILE_INFO) as the
+''' gateway program's jobs read them: a letter is sent with its content, and the files the central
+''' server offers (a day's data file, a compare file with its totals, a warning file) end as rows.
+''' </summary>
+Partial Public Class GatewayProgramTests
+
+    ''' <summary>One line of a received file: the values laid out by the layout column given.</summary>
+    Private Function Line(ByVal sColumn As String, ByVal values As Dictionary(Of String, String)) As String
+        Dim sb As New StringBuilder()
+        Using cmd As New OracleCommand("SELECT FIELD_CODE, FIELD_SIZE, FIELD_TYPE FROM TBLTRANSACTIONMESSAGEFORMAT WHERE " & sColumn & " > 0 ORDER BY " & sColumn, m_db)
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    Dim v As String = If(values.ContainsKey(r.GetString(0)), values(r.GetString(0)), "")
+                    sb.Append(If(r.GetString(2) = "N", v.PadLeft(r.GetInt32(1), "0"c), v.PadRight(r.GetInt32(1))))
+                End While
+            End Using
+        End Using
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>Offers the file (header, lines, trailer as the server writes them) and receives it as the Receive tab does.</summary>
+    Private Function Receive(ByVal sPrefix As String, ByVal lines() As String) As String
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sName As String = sPrefix & sDate & Now.ToString("HHmmssfff")
+        Dim sHead As String = "01" & "00000001" & Space(12) & "01202001" & sName.PadRight(25) & sDate & lines.Length.ToString("D8")
+        m_server.PutFile(sName, sHead, lines, "09" & sHead.Substring(2), "KEY" & sName)
+        Connect()
+        m_frm.subShowFileCanRecvFromRPC()
+        m_frm.subSelectAllFile()
+        m_frm.subDownloadFile()
+        m_frm.subProcessFile()
+        Assert.Equal("01", Sql("SELECT FILE_STATUS FROM TBLFILE_LIST WHERE TRX_FILE_NAME = :p0", sName))
+        Return sName
+    End Function
+
+    Private Sub Forget(ByVal sName As String, ByVal ParamArray tables() As String)
+        For Each t As String In tables.Concat(New String() {"TBLFILE_LIST", "TBLHEADERFILE", "TBLTRAILERFILE"})
+            Sql("DELETE FROM " & t & " WHERE TRX_FILE_NAME = :p0", sName)
+        Next
+    End Sub
+
+    ''' <summary>An incoming high-value order from another bank to this one.</summary>
+    Private Function Order(ByVal sSerial As String) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {
+            {"MSG_TYPE", "0200"}, {"TRX_TYPE", "201001"}, {"TRX_DATE", CStr(Field("gTRX_DATE"))}, {"O_CI_CODE", "01301001"},
+            {"O_CI_ID", "1301001"}, {"RESPONSE_CODE", "1000"}, {"SERIAL_NO", sSerial}, {"R_CI_CODE", "01202001"}, {"R_CI_ID", "1202001"},
+            {"CURRENCY", "VND"}, {"AMOUNT", "250000000"}, {"SD_NAME", "Nguyen Van C"}, {"RV_NAME", "Le Thi D"}, {"CONTENT", "Tra tien hang"}}
+    End Function
+
+    <Fact>
+    Public Sub LetterIsSentWithItsContent()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sKey As String = "LMO6" & sSerial
+        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS) VALUES (:p0, '101001', :p1, :p2, 1202001, 1101014, '000000000000000', '8')", "LFO4" & sSerial, sDate, sSerial)
+        Sql("INSERT INTO TBLLETTER_MSG (MSG_KEY, MSG_TYPE, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_TYPE_ORG, TRX_DATE_ORG, SERIAL_NO_ORG, O_CI_ID_ORG, LETTER_CONTENT, TRX_STATUS, PROCESS) " &
+            "VALUES (:p0, '0200', '106001', :p1, :p2, 1202001, 1101014, '101001', :p1, :p2, 1202001, :p3, '110100000000100', 5)", sKey, sDate, sSerial, "Kiem tra lenh " & sSerial)
+        Sql("INSERT INTO TBLMESSAGE_QUEUE (MSG_KEY, TRX_TYPE, SERIAL_NO, TRX_DATE, MSG_CONTENT, PROCESS, PRIORITY, SQ, R_CI_ID) VALUES (:p0, '106001', :p1, :p2, :p3, 'F', 2, :p4, 1101014)",
+            sKey, sSerial, sDate, objCom.fcnMakeMessage(sKey, CType(Field("clsDAL"), DBTools.DAL)), sDate & "000000")
+        Try
+            Connect()
+            m_frm.subViewMsgInQueue()
+            m_frm.subSendMultiMsg()
+            Dim sSent As String = String.Join("", Directory.GetFiles(Path.Combine(m_server.Dir, "received"), "*_LM.call").Select(Function(f) File.ReadAllText(f)))
+            Assert.Contains("101001" & sDate & "1202001 " & sSerial & "Kiem tra lenh " & sSerial, sSent)
+            Assert.Equal("0000", Sql("SELECT RESPONSE_CODE FROM TBLLETTER_MSG WHERE MSG_KEY = :p0", sKey))
+        Finally
+            Sql("DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0", sKey)
+            Sql("DELETE FROM TBLLETTER_MSG WHERE MSG_KEY = :p0", sKey)
+            Sql("DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", "LFO4" & sSerial)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataFileOrderWaitsForIncomingApproval()
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sName As String = Receive("RHV120", New String() {Line("HF", Order(sSerial))})
+        Try
+            Assert.Equal("201001/1202001/2500000/Le Thi D/000000000000000/8", Sql("SELECT TRX_TYPE || '/' || R_CI_ID || '/' || AMOUNT || '/' || RV_NAME || '/' || TRX_STATUS || '/' || PROCESS FROM TBLTRANSACTIONMSG_ORG WHERE TRX_FILE_NAME = :p0", sName))
+        Finally
+            Forget(sName, "TBLTRANSACTIONMSG_ORG")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CompareFileAndItsTotalsFillTheCompareTables()
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sName As String = Receive("RHV_CR", New String() {"1" & Line("HF", Order(sSerial))})
+        Dim sTotals As String = Receive("RHL_CS", New String() {"01202001" & "201001" & "00000001" & "250000000".PadLeft(30, "0"c) & "R"})
+        Try
+            Assert.Equal("1202001/2500000/1000", Sql("SELECT R_CI_ID || '/' || AMOUNT || '/' || RESPONSE_CODE FROM TBLHV_COMPARE WHERE TRX_FILE_NAME = :p0", sName))
+            Assert.Equal("1/2500000", Sql("SELECT TRX_COUNT || '/' || AMOUNT FROM TBLHV_COMPARE_COLLECT WHERE TRX_FILE_NAME = :p0", sTotals))
+        Finally
+            Forget(sName, "TBLHV_COMPARE")
+            Forget(sTotals, "TBLHV_COMPARE_COLLECT")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WarningFileIsStored()
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sName As String = Receive("RHV_WN", New String() {Line("WN", New Dictionary(Of String, String) From {
+            {"MSG_TYPE", "0200"}, {"TRX_TYPE", "202002"}, {"TRX_DATE", CStr(Field("gTRX_DATE"))}, {"SERIAL_NO", sSerial}, {"R_CI_ID", "1202001"},
+            {"BALANCE_AMT", "90000000"}, {"WARNING_TIME", CStr(Field("gTRX_DATE")) & "103000"}, {"WARNING_AMT", "100000000"}, {"WARNING_LEVEL", "1"}})})
+        Try
+            Assert.Equal("900000/1000000/1", Sql("SELECT BALANCE_AMT || '/' || WARNING_AMT || '/' || WARNING_LEVEL FROM TBLWARNING_BALANCE WHERE TRX_FILE_NAME = :p0", sName))
+        Finally
+            Forget(sName, "TBLWARNING_BALANCE")
+        End Try
+    End Sub
+End Class
