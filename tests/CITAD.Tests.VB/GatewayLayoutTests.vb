@@ -6,8 +6,9 @@ Imports IBPSCommunication
 
 ''' <summary>
 ''' The seeded message layouts and file kinds (TBLTRANSACTIONMESSAGEFORMAT, TBLFILE_INFO) as the
-''' gateway program's jobs read them: a letter is sent with its content, and the files the central
-''' server offers (a day's data file, a compare file with its totals, a warning file) end as rows.
+''' gateway program's jobs read them: a letter is sent with its content, the files the central
+''' server offers (a day's data file, a compare file with its totals, a warning file) end as rows,
+''' "Tạo lệnh" makes a citizen-budget message, and the Backup dialog backs up the kinds it lists.
 ''' </summary>
 Partial Public Class GatewayProgramTests
 
@@ -114,5 +115,44 @@ Partial Public Class GatewayProgramTests
         Finally
             Forget(sName, "TBLWARNING_BALANCE")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CreateButtonQueuesTheCitizenBudgetMessage()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sKey As String = "HFO4" & sSerial
+        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, CONTENT_EX) VALUES (:p0, '0200', '201001', :p1, :p2, 1202001, 1301001, 'MA NSNN 1234')", sKey, sDate, sSerial)
+        Try
+            For Each p As String() In New String()() {New String() {"txtMSG_KEY", sKey}, New String() {"txtSerialNo", sSerial}, New String() {"txtR_CI_ID", "1301001"}}
+                CType(GetType(frmCommunication).GetProperty(p(0), ANY).GetValue(m_frm), System.Windows.Forms.TextBox).Text = p(1)
+            Next
+            GetType(frmCommunication).GetMethod("Button1_Click", ANY).Invoke(m_frm, New Object() {Nothing, EventArgs.Empty})
+            ' The budget service, then from 111 the original's type, the receiver, its RPC and from 130 the content.
+            Dim sMsg As String = CStr(Sql("SELECT MSG_CONTENT FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0 AND TRX_TYPE = '501001'", sKey))
+            Assert.Equal("IBPS0200501001", sMsg.Substring(0, 14))
+            Assert.Equal("2010011301001 " & Space(5) & "MA NSNN 1234", sMsg.Substring(110, 31))
+        Finally
+            Sql("DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0", sKey)
+            Sql("DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", sKey)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackupDialogBacksUpAListedKind()
+        Dim sDir As String = Path.Combine(m_sDir, "BACKUP")
+        Directory.CreateDirectory(sDir)
+        Global.Common.CommonUsing.gBACKUP_DIR = sDir
+        Using frm As New frmBackup
+            GetType(frmBackup).GetMethod("subLoadBackUp", ANY).Invoke(frm, Nothing)
+            Dim kinds As DataTable = CType(CType(GetType(frmBackup).GetProperty("grbBackup", ANY).GetValue(frm), System.Windows.Forms.DataGridView).DataSource, DataTable)
+            Assert.Equal("90TRXOUT", kinds.Rows(0)("BACKUP_DEF_CODE"))
+            Dim req As New DataTable
+            req.Columns.Add("IS_DEL") : req.Rows.Add("0")
+            GetType(frmBackup).GetField("listFILE_NAME", ANY).SetValue(frm, New List(Of String))
+            frm.createFileByType("90TRXOUT", req, CStr(Field("gTRX_DATE")), CType(Field("clsDAL"), DBTools.DAL))
+        End Using
+        Dim sFile As String = Directory.GetFiles(sDir, "*.TRXOUT.citad").Single()
+        Assert.Contains("[TBL]TBLTRANSACTIONMSG_ORG#@#", File.ReadAllText(sFile, Encoding.Unicode))
     End Sub
 End Class
