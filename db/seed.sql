@@ -176,7 +176,7 @@ INSERT INTO TBLFILE_INFO (FILE_NAME, TRX_TYPE, FILE_TYPE, TABLE_NAME, SR, DESCRI
 -- serial number, process time, TAD), filled by the message builders of 006 and 007 (SYSTEM_CODE,
 -- O_RPC_ID, RESPOND_TIME, PROCESS_TIME and TAD_ID are theirs); then the fields of an order as 006's
 -- gateway map carries them, with its sizes. MAC and signatures are made over the message and stay
--- out of it. The code defines no layout for the other services: their rows are not here.
+-- out of it.
 INSERT INTO TBLTRANSACTIONMESSAGEFORMAT (FIELD_CODE, FIELD_NO, FIELD_TYPE, FIELD_SIZE, MONEYFIELD, LF, HF, PA, HP) VALUES
 ('SYSTEM_CODE', 1, 'AN', 4, 'F', 1, 1, 1, 1), ('MSG_TYPE', 2, 'AN', 4, 'F', 2, 2, 2, 2), ('TRX_TYPE', 3, 'AN', 6, 'F', 3, 3, 3, 3),
 ('ERR_STATUS', 4, 'AN', 4, 'F', 4, 4, 4, 4), ('TRX_DATE', 5, 'AN', 8, 'F', 5, 5, 5, 5), ('SD_TIME', 6, 'AN', 14, 'F', 6, 6, 6, 6),
