@@ -313,6 +313,9 @@ Partial Public Class frmCommunication
         subBackGroundViewMessageInResult()
         subDangNhap()
         subGetBankInfo()
+        ' Mono lays the tool strip out before the form is shown as if the date box had no width,
+        ' and the text box inside keeps that width: it gets the box's size back here.
+        txtTRX_DATE.TextBox.Size = txtTRX_DATE.Size
         ' Shown as day/month/year with a four-digit year.
         txtTRX_DATE.Text = fcnGetDate(gTRX_DATE).ToString("dd/MM/yyyy")
 

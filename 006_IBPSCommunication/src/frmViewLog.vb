@@ -4,41 +4,51 @@ Imports Common.CommonUsing
 Public Class frmViewLog
     Dim strFileName As String = ""
     ''' <summary>
-    ''' Filled by loadTreeView and read on selection; rows need Year, Month and FileName columns.
+    ''' Filled by subForm_Load and read on selection; rows need Year, Month and FileName columns.
     ''' </summary>
     Dim dtResult As New DataTable
     Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
     End Sub
     Public Sub subForm_Load()
-        Dim dir As New DirectoryInfo(Application.StartupPath & "LOG")
+        ' The log folder as CommonUsing.subWriteLog writes it: LOG under the program's folder.
+        Dim dir As New DirectoryInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LOG"))
+        txtPath.Text = dir.FullName
         Dim dtTemp As New DataTable
         Dim dcTemp As DataColumn
         dcTemp = New DataColumn("Year", GetType(System.String))
         dtTemp.Columns.Add(dcTemp)
         dcTemp = New DataColumn("Month", GetType(System.String))
         dtTemp.Columns.Add(dcTemp)
-        dcTemp = New DataColumn("Day", GetType(System.String))
+        dcTemp = New DataColumn("FileName", GetType(System.String))
         dtTemp.Columns.Add(dcTemp)
         Dim alYear As New ArrayList
         Dim alMonth As New ArrayList
+        ' Years, months and days in order, whatever order the file system lists the files in.
+        TreeView1.Sorted = True
         For Each F As FileInfo In dir.GetFiles("*.log")
             Dim fYear As String = Mid(F.Name, 1, 4)
-            Dim fMonth As String = Mid(F.Name, 5, 7)
+            Dim fMonth As String = Mid(F.Name, 5, 2)
             Dim nRow1 As DataRow = dtTemp.NewRow
             nRow1.Item(0) = fYear
             nRow1.Item(1) = fMonth
             nRow1.Item(2) = F.Name
             dtTemp.Rows.Add(nRow1)
-            ' There is one root node per distinct four-character prefix, added in the order
-            ' GetFiles returns the files.
+            ' There is one root node per distinct four-character prefix.
             If Not alYear.Contains(fYear) Then
                 alYear.Add(fYear)
                 Dim nod As New TreeNode
                 nod.Text = fYear
                 nod.Tag = fYear
+                nod.Name = fYear
                 TreeView1.Nodes.Add(nod)
             End If
+            ' Under its year, one node per month; selecting it lists that month's days.
+            If Not alMonth.Contains(fYear & fMonth) Then
+                alMonth.Add(fYear & fMonth)
+                TreeView1.Nodes(fYear).Nodes.Add(fMonth)
+            End If
         Next
+        dtResult = dtTemp
     End Sub
     Public Sub subViewLog(ByVal sFile As String)
         Dim alData As New ArrayList
@@ -77,9 +87,16 @@ Public Class frmViewLog
         Try
             Dim strYear As String = ""
             Dim strMonth As String = ""
-            ' Only nodes with a parent (month nodes) list files; selecting a year node does
-            ' nothing.
-            If e.Node.Parent IsNot Nothing Then
+            ' A day node (under a month) shows that day's log; a month node lists its days;
+            ' selecting a year node does nothing.
+            If e.Node.Level = 2 Then
+                RichTextBox1.Clear()
+                subViewLog(Path.Combine(txtPath.Text, e.Node.Text))
+                ' The view starts at the newest lines, which come first (Mono's AppendText leaves it
+                ' at the end).
+                RichTextBox1.Select(0, 0)
+                RichTextBox1.ScrollToCaret()
+            ElseIf e.Node.Parent IsNot Nothing Then
                 ' Children are cleared first so that selecting the same month again does not add
                 ' its files twice.
                 e.Node.Nodes.Clear()

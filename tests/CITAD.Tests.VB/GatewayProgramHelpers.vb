@@ -1,6 +1,7 @@
 Imports System.Data.OracleClient
 Imports System.IO
 Imports System.Reflection
+Imports Xunit
 Imports IBPSCommunication
 
 ''' <summary>
@@ -51,3 +52,75 @@ Friend Module GatewayProgramHelpers
         End Using
     End Function
 End Module
+
+''' <summary>
+''' The gateway program (006) in its working folder as scripts/start-ibps.sh makes it
+''' (scripts/gateway-ini.sh, here over a temporary folder that holds the site root CITAD and the
+''' program's folder COMMUNICATION of a version run), with its main window and its gateway jobs
+''' (clsGWCITAD) set up as the program does when USE_GATEWAY is on.
+''' </summary>
+Public MustInherit Class GatewayWorkingFolder
+    Implements IClassFixture(Of DisplayFixture), IDisposable
+
+    Protected ReadOnly m_sDir As String = Path.Combine(Path.GetTempPath(), "citad_gw_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_sCwd As String = Environment.CurrentDirectory
+    Private ReadOnly m_sRoot As String = Path.GetDirectoryName(GetType(GatewayWorkingFolder).Assembly.Location)
+    Protected ReadOnly m_frm As frmCommunication
+    Protected ReadOnly m_db As OracleConnection
+    Protected ReadOnly m_dbGW As OracleConnection
+
+    Protected Sub New()
+        m_db = OpenDatabase("CITAD")
+        m_dbGW = OpenDatabase("CITADGW")
+        Do Until File.Exists(Path.Combine(m_sRoot, "scripts", "gateway-ini.sh"))
+            m_sRoot = Path.GetDirectoryName(m_sRoot)
+        Loop
+        Directory.CreateDirectory(Path.Combine(m_sDir, "CITAD"))
+        Directory.CreateDirectory(Path.Combine(m_sDir, "COMMUNICATION"))
+        Assert.Equal(0, Script("scripts/gateway-ini.sh"))
+        Environment.CurrentDirectory = m_sDir
+        m_frm = New frmCommunication()
+        Assert.True(m_frm.fcnConnectDB())
+        Run("subReadConfigInfo")
+        Assert.Equal("1", Field("gUseGateway"))
+        Assert.True(m_frm.fcnConnectGatewayDB())
+        Dim gw As New clsGWCITAD("", "")
+        Assert.True(gw.subInitGW())
+        gw.subSetGWParam()
+        tModule.GetField("objGWCITAD", ANY).SetValue(Nothing, gw)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        tModule.GetField("objGWCITAD", ANY).SetValue(Nothing, Nothing)
+        Environment.CurrentDirectory = m_sCwd
+        m_frm.Dispose()
+        m_db.Dispose()
+        m_dbGW.Dispose()
+        Directory.Delete(m_sDir, True)
+    End Sub
+
+    ''' <summary>
+    ''' Drops a core-system file in GTW/OUTGOING: one high-value credit order of the 01CIOCS layout.
+    ''' </summary>
+    Protected Sub DropCoreFile(ByVal sName As String, ByVal sDate As String, ByVal sRel As String)
+        File.WriteAllText(Path.Combine(m_sDir, "GTW", "OUTGOING", sName), "|003201001|012" & sDate & "|110" & sRel & "|02101202001|02201301001|00701202001|01901301001" &
+                          "|026VND|027150000|028Nguyen Van A|0301234567|031Tran Van B|0337654321|034Thanh toan hang|03630|037100|" & vbCrLf)
+    End Sub
+
+    ''' <summary>Deletes what the import of such a file wrote to both databases.</summary>
+    Protected Sub DeleteCoreOrder(ByVal sName As String, ByVal sRel As String)
+        Sql(m_db, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE RELATION_NO = :p0", sRel)
+        Sql(m_dbGW, "DELETE FROM TBLTRANSACTIONMSG_GTW WHERE RELATION_NO = :p0", sRel)
+        Sql(m_dbGW, "DELETE FROM TBLFILES_GTW WHERE FILE_NAME = :p0", sName)
+    End Sub
+
+    ''' <summary>Runs a script of the checkout on this working folder; returns its exit code.</summary>
+    Protected Function Script(ByVal sArgs As String) As Integer
+        Dim psi As New ProcessStartInfo("bash", sArgs) With {.WorkingDirectory = m_sRoot, .UseShellExecute = False}
+        psi.EnvironmentVariables("CITAD_GATEWAY_RUN") = m_sDir
+        Using p As Process = Process.Start(psi)
+            Assert.True(p.WaitForExit(180000))
+            Return p.ExitCode
+        End Using
+    End Function
+End Class
