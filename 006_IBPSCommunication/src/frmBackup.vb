@@ -622,7 +622,7 @@ Public Class frmBackup
     End Sub
     Public Sub createFileBackUp(ByVal i_strPathFile As String)
         Try
-            Dim strDir As String = gBACKUP_DIR & "\" & gTRX_DATE
+            Dim strDir As String = (gBACKUP_DIR & "\" & gTRX_DATE).Replace("\"c, Path.DirectorySeparatorChar)
             If Not Directory.Exists(strDir) Then
                 Directory.CreateDirectory(strDir)
             End If
@@ -659,8 +659,8 @@ Public Class frmBackup
         Dim index As Integer = 0
         Try
             Dim sTypeName As String = type.Substring(2)
-            Dim sFILE_TEMP As String = gBACKUP_DIR & "\" & [date] + DateTime.Now.ToString("HHmmss") + "." + sTypeName + ".tmp"
-            Dim sFILE_PATH As String = gBACKUP_DIR & "\" & [date] + DateTime.Now.ToString("HHmmss") + "." + sTypeName + EXTENSION_FILE
+            Dim sFILE_TEMP As String = (gBACKUP_DIR & "\" & [date] + DateTime.Now.ToString("HHmmss") + "." + sTypeName + ".tmp").Replace("\"c, Path.DirectorySeparatorChar)
+            Dim sFILE_PATH As String = (gBACKUP_DIR & "\" & [date] + DateTime.Now.ToString("HHmmss") + "." + sTypeName + EXTENSION_FILE).Replace("\"c, Path.DirectorySeparatorChar)
             subCreateFileBackUp(sFILE_TEMP)
             Dim strSQL_def As String = "select * from TBLBACKUP_DEFINE_DETAIL where BACKUP_DEF_CODE = '" + type + "'"
             Dim dt_def As DataTable = m_objDAL.ExecQuery(strSQL_def, "tbl")
@@ -1632,7 +1632,7 @@ Public Class frmBackup
 
             'kt zip
             sfileZip = dtrsID.Rows(0)("PATH").ToString + EXTENSION_FILE_ZIP
-            Dim sFolderName As String = Path.GetDirectoryName(sfileZip) + "\" + System.IO.Path.GetFileNameWithoutExtension(sfileZip)
+            Dim sFolderName As String = (Path.GetDirectoryName(sfileZip) + "\" + System.IO.Path.GetFileNameWithoutExtension(sfileZip)).Replace("\"c, Path.DirectorySeparatorChar)
             If CICompress.CitadCompress.isZipFormat(sfileZip) Then
                 UnZipFiles(sfileZip, sFolderName, sPassZip, False)
             End If
@@ -1735,7 +1735,7 @@ Public Class frmBackup
                 ' Doc thong tin luu trong FILE HEADER
                 Dim strGroupID As String = ""
                 Dim strBankID As String = sFILE_HEAD.Substring(7, 2)
-                Dim strTypeReceive_Send As Object = sFILE_HEAD.Substring(27, 2)
+                Dim strTypeReceive_Send As Object = Split(sFILE_HEAD, v_strSeparator)(2).Substring(0, 2)
                 If strTypeReceive_Send = "90" Then
                     strGroupID = "O"
                 ElseIf strTypeReceive_Send = "91" Then
@@ -2070,7 +2070,7 @@ Public Class frmBackup
                     If isZipFormat(sRestore) Then
                         Dim sPATHRES As String = sRestore.Replace(EXTENSION_FILE_ZIP, "")
                         sQuery = "Insert Into tblRESTORE(RST_ID,USER_ID,RST_TIME,FILE_NAME,PATH,STATUS,ERROR_DES) Values('" & sRST_ID & "','" & gUserName & "','" & sTrxDate & "','" & fcnFomatString(file_name) & "','" & fcnFomatString(sPATHRES) & "','" & sSTATUS & "','" & sFILE_STATUS & "')"
-                        Dim sFolderName As String = Path.GetDirectoryName(sRestore) + "\" + System.IO.Path.GetFileNameWithoutExtension(sRestore)
+                        Dim sFolderName As String = (Path.GetDirectoryName(sRestore) + "\" + System.IO.Path.GetFileNameWithoutExtension(sRestore)).Replace("\"c, Path.DirectorySeparatorChar)
                         UnZipFiles(sRestore, sFolderName, sPassZip, False)
                         Dim arrFiles As String() = IO.Directory.GetFiles(sFolderName)
                         ' lay cac tap tin

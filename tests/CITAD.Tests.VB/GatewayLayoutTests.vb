@@ -8,7 +8,7 @@ Imports IBPSCommunication
 ''' The seeded message layouts and file kinds (TBLTRANSACTIONMESSAGEFORMAT, TBLFILE_INFO) as the
 ''' gateway program's jobs read them: a letter is sent with its content, the files the central
 ''' server offers (a day's data file, a compare file with its totals, a warning file) end as rows,
-''' "Tạo lệnh" makes a citizen-budget message, and the Backup dialog backs up the kinds it lists.
+''' "Tạo lệnh" makes a citizen-budget message, and the Backup dialog backs up the kinds it lists and restores them.
 ''' </summary>
 Partial Public Class GatewayProgramTests
 
@@ -139,20 +139,32 @@ Partial Public Class GatewayProgramTests
     End Sub
 
     <Fact>
-    Public Sub BackupDialogBacksUpAListedKind()
+    Public Sub BackupDialogBacksUpAListedKindAndRestoresIt()
         Dim sDir As String = Path.Combine(m_sDir, "BACKUP")
         Directory.CreateDirectory(sDir)
-        Global.Common.CommonUsing.gBACKUP_DIR = sDir
-        Using frm As New frmBackup
-            GetType(frmBackup).GetMethod("subLoadBackUp", ANY).Invoke(frm, Nothing)
-            Dim kinds As DataTable = CType(CType(GetType(frmBackup).GetProperty("grbBackup", ANY).GetValue(frm), System.Windows.Forms.DataGridView).DataSource, DataTable)
-            Assert.Equal("90TRXOUT", kinds.Rows(0)("BACKUP_DEF_CODE"))
-            Dim req As New DataTable
-            req.Columns.Add("IS_DEL") : req.Rows.Add("0")
-            GetType(frmBackup).GetField("listFILE_NAME", ANY).SetValue(frm, New List(Of String))
-            frm.createFileByType("90TRXOUT", req, CStr(Field("gTRX_DATE")), CType(Field("clsDAL"), DBTools.DAL))
-        End Using
-        Dim sFile As String = Directory.GetFiles(sDir, "*.TRXOUT.citad").Single()
-        Assert.Contains("[TBL]TBLTRANSACTIONMSG_ORG#@#", File.ReadAllText(sFile, Encoding.Unicode))
+        Global.Common.CommonUsing.gBACKUP_DIR = "BACKUP"
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS) VALUES (:p0, '101001', :p1, :p2, :p3, 1101014, '000000000000000', '8')",
+            "LFO4" & sSerial, CStr(Field("gTRX_DATE")), sSerial, Field("gBANK_ID"))
+        Dim sCwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = m_sDir
+        Try
+            Using frm As New frmBackup
+                GetType(frmBackup).GetMethod("subLoadBackUp", ANY).Invoke(frm, Nothing)
+                Dim kinds As DataTable = CType(CType(GetType(frmBackup).GetProperty("grbBackup", ANY).GetValue(frm), System.Windows.Forms.DataGridView).DataSource, DataTable)
+                Assert.Equal("90TRXOUT", kinds.Rows(0)("BACKUP_DEF_CODE"))
+                Dim req As New DataTable
+                req.Columns.Add("IS_DEL") : req.Rows.Add("0")
+                GetType(frmBackup).GetField("listFILE_NAME", ANY).SetValue(frm, New List(Of String))
+                frm.createFileByType("90TRXOUT", req, CStr(Field("gTRX_DATE")), CType(Field("clsDAL"), DBTools.DAL))
+                Dim sFile As String = Directory.GetFiles(sDir).Single()
+                Assert.Contains("[TBL]TBLTRANSACTIONMSG_ORG#@#", File.ReadAllText(sFile, Encoding.Unicode))
+                Sql("DELETE FROM TBLTRANSACTIONMSG_ORG WHERE SERIAL_NO = :p0", sSerial)
+                Assert.Equal(0, frm.restoreFile(sFile, CType(Field("clsDAL"), DBTools.DAL)))
+            End Using
+        Finally
+            Environment.CurrentDirectory = sCwd
+        End Try
+        Assert.Equal("101001", Sql("SELECT TRX_TYPE FROM TBLTRANSACTIONMSG_ORG WHERE SERIAL_NO = :p0", sSerial))
     End Sub
 End Class
