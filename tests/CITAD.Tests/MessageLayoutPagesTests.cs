@@ -31,6 +31,8 @@ namespace CITAD.Tests
             // currency, amount in minor units) and the reason.
             string strContent = Scalar(CitadDb, "SELECT Q.MSG_CONTENT FROM TBLMESSAGE_QUEUE Q, TBLCANCEL_TRX C WHERE Q.MSG_KEY = C.MSG_KEY AND C.SERIAL_NO_ORG = @s", "@s", strSerial);
             Assert.StartsWith("IBPS0200101006", strContent);
+            // Sent by no gateway here: it leaves the queue, so that the gateway's tests find only their own.
+            Exec(CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY IN (SELECT MSG_KEY FROM TBLCANCEL_TRX WHERE SERIAL_NO_ORG = @s)", "@s", strSerial);
             Assert.Contains("01301001    1301001 101001" + GlobalDate() + "1202001 " + strSerial + "VND" + "150000000".PadLeft(22, '0') + "HUY " + strSerial, strContent);
         }
 
@@ -38,7 +40,7 @@ namespace CITAD.Tests
         public void GatewayMonitoringNamesTheFileStatus()
         {
             Exec(GatewayDb, "DELETE FROM TBLFILES_GTW WHERE FILE_NAME = 'CIOCS_NAMES'");
-            Exec(GatewayDb, "INSERT INTO TBLFILES_GTW (FILE_NAME, FILE_TYPE, FILE_STATUS, TRX_DATE, TRX_CNT, SUCC_CNT, ERR_CNT) VALUES ('CIOCS_NAMES', '01', '04', @d, 2, 1, 1)", "@d", GlobalDate());
+            Exec(GatewayDb, "INSERT INTO TBLFILES_GTW (FILE_NAME, FILE_TYPE, FILE_STATUS, TRX_DATE, TRX_CNT, SUCC_CNT, ERR_CNT, ProcessingTime) VALUES ('CIOCS_NAMES', '01', '04', @d, 2, 1, 1, @d || '080000')", "@d", GlobalDate());
             try
             {
                 m_objSite.LogIn("admin", "citad123");

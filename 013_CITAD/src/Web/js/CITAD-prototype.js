@@ -287,3 +287,15 @@ function row_ChangeBackColor(row, over) {
     row.style.backgroundColor = over ? '#FFE7A1' : '';
     return true;
 }
+
+// A double-click on a row of a list opens it, as the row's select link ("Xem") does.
+function row_ondblclick(row) {
+    var arrLinks = row.getElementsByTagName('a');
+    for (var i = 0; i < arrLinks.length; i++) {
+        if (arrLinks[i].href.indexOf('Select$') >= 0) {
+            window.location.href = arrLinks[i].href;
+            return false;
+        }
+    }
+    return true;
+}

@@ -391,7 +391,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     string strSelectedFILE_NAME = dgvOutgoingFile.SelectedDataKey["FILE_NAME"].ToString();
                     Session["strOutSelectedFILE_NAME"] = strSelectedFILE_NAME;
                     Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFile.SelectedIndex;
-                    Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
                     subQueryTrans(strSelectedFILE_NAME, "", 0);
                 }
 

@@ -119,7 +119,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
                 if (dgvOutgoingFile.Rows.Count > 0)
                 {
-                    Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
                 }
 
                 string strKeyFileName = "";

@@ -111,8 +111,8 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFile.SelectedIndex;
                 Session["strFILE_NAME_EL"] = strSelected;
                 Session["strTRX_DATE_EL"] = DateToString(txtDate.Text);
-                Session["ProcessingTime_EL"] = dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
-                Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_EL"] = dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
+                Session["ProcessingTime_TRX"] = dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
                 subQueryTrans(strSelected, "", 0);
             }
         }

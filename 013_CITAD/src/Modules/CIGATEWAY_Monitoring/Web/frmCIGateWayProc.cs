@@ -554,7 +554,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFile.SelectedIndex;
                 Session["strFILE_NAME_EL"] = l_strSelectedFILE_NAME;
                 Session["strTRX_DATE_EL"] = DateToString(this.txtDate.Text);
-                Session["ProcessingTime_EL"] = dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_EL"] = dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
             }
 
             subLoadOutgoingFile(strWhereSQLOutgoingFile, e.NewPageIndex);

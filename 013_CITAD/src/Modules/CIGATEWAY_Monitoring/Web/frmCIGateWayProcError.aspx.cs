@@ -223,7 +223,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 }
                 if (dgvOutgoingFileError.Rows.Count > 0)
                 {
-                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["PROCESSINGTIME"].ToString();
                 }
                 string strFILE_NAME = "";
                 if (dgvOutgoingFileError.Rows.Count > 0)
@@ -1198,7 +1198,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFileError.SelectedIndex;
                 Session["strFILE_NAME_EL"] = strSelectedFILE_NAME;
                 Session["strTRX_DATE_EL"] = clsCommon.subDateToString(this.txtDate.Text);
-                Session["ProcessingTime_EL"] = dgvOutgoingFileError.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_EL"] = dgvOutgoingFileError.SelectedDataKey["PROCESSINGTIME"].ToString();
             }
 
             subLoadOutgoingFileError(cond, e.NewPageIndex);
@@ -1278,9 +1278,9 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     //*** Private Session
                     Session["strFILE_NAME_EL"] = strSelectedFILE_NAME;
                     Session["strTRX_DATE_EL"] = clsCommon.subDateToString(this.txtDate.Text);
-                    Session["ProcessingTime_EL"] = dgvOutgoingFileError.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_EL"] = dgvOutgoingFileError.SelectedDataKey["PROCESSINGTIME"].ToString();
 
-                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["PROCESSINGTIME"].ToString();
                     subQueryTrans(strSelectedFILE_NAME, "", 0);
                 }
             }
@@ -1373,7 +1373,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     string strFILE_NAME = dgvOutgoingFileError.SelectedDataKey["FILE_NAME"].ToString();
                     Session["strOutSelectedFILE_NAME"] = strFILE_NAME;
                     Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFileError.SelectedIndex;
-                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = dgvOutgoingFileError.SelectedDataKey["PROCESSINGTIME"].ToString();
                     subQueryTrans(strFILE_NAME, "", 0);
                 }
                 dgvOutgoingTransaction.Focus();

@@ -1179,7 +1179,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
                     Session["strOutSelectedFILE_NAME"] = i_strFileName;
                     Session["strOutSelectedFILE_INDEX"] = this.dgvOutgoingFile.SelectedIndex;
-                    Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
 
                     this.subQueryTrans(i_strFileName, "", 0);
                 }
@@ -1337,7 +1337,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 }
                 if (this.dgvOutgoingFile.Rows.Count > 0)
                 {
-                    Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                    Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
                 }
 
                 string strFileName = "";
@@ -1719,9 +1719,9 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFile.SelectedIndex;
                 Session["strFILE_NAME_EL"] = strSelectedFILE_NAME;
                 Session["strTRX_DATE_EL"] = DateToString(txtDate.Text);
-                Session["ProcessingTime_EL"] = this.dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_EL"] = this.dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
 
-                Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_TRX"] = this.dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
 
                 subQueryTrans(strSelectedFILE_NAME, "", 0);
             }
@@ -1813,7 +1813,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 Session["strOutSelectedFILE_INDEX"] = dgvOutgoingFile.SelectedIndex;
                 Session["strFILE_NAME_EL"] = strSelectedFILE_NAME;
                 Session["strTRX_DATE_EL"] = DateToString(txtDate.Text);
-                Session["ProcessingTime_EL"] = this.dgvOutgoingFile.SelectedDataKey["ProcessingTime"].ToString();
+                Session["ProcessingTime_EL"] = this.dgvOutgoingFile.SelectedDataKey["PROCESSINGTIME"].ToString();
             }
 
             subLoadOutgoingFile(strWhere, e.NewPageIndex);

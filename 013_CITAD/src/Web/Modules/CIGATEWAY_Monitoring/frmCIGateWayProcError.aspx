@@ -30,7 +30,7 @@
                             <asp:Label ID="lblTotalErr_Trx" runat="server"></asp:Label>
                             <asp:Label ID="Label1" runat="server" Text="Tổng số file:"></asp:Label>
                             <asp:Label ID="lblTotalOutFile" runat="server"></asp:Label>
-                            <asp:GridView ID="dgvOutgoingFileError" runat="server" AutoGenerateColumns="false" AllowPaging="true" DataKeyNames="FILE_NAME,ProcessingTime" Width="100%"
+                            <asp:GridView ID="dgvOutgoingFileError" runat="server" AutoGenerateColumns="false" AllowPaging="true" DataKeyNames="FILE_NAME,PROCESSINGTIME" Width="100%"
                                 OnRowDataBound="dgvOutgoingFileError_RowDataBound" OnPageIndexChanging="dgvOutgoingFileError_PageIndexChanging"
                                 OnSelectedIndexChanging="dgvOutgoingFileError_SelectedIndexChanging" OnSelectedIndexChanged="dgvOutgoingFileError_SelectedIndexChanged">
                                 <Columns>
