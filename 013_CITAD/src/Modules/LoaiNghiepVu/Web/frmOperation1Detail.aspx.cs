@@ -244,7 +244,12 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
        
         protected void btnSave_Click(object sender, EventArgs e)
         {
-            if(hidOperationID.Value.Length == 0)
+            ArrayList arrErr;
+            if (!fcnValidForm(out arrErr))
+            {
+                MessageBox1.Show(arrErr);
+            }
+            else if(hidOperationID.Value.Length == 0)
             {
                 fcnSave();
             }

@@ -254,9 +254,8 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
         {
             try
             {
-                // The stored ID list is removed, so the detail form opens with no carried-over
-                // selection.
-                Session.Remove(C_OperationID);
+                // The selected code is handed to the detail form, which opens it for editing.
+                Session[C_OperationID] = grvOperation.SelectedDataKey["ID"].ToString();
                 Response.Redirect(_strDetailForm, false);
             }
             catch (Exception ex)
@@ -281,12 +280,35 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
                 case "mnuQuery":
                     subLoadOperation1List(0);
                     break;
+
+                case "mnuNew":
+                    Session.Remove(C_OperationID);
+                    Response.Redirect(_strDetailForm, false);
+                    break;
+
+                //Edit: the checked code opens as its link does
+                case "mnuOpen":
+                    foreach (GridViewRow rowItem in grvOperation.Rows)
+                    {
+                        if (((HtmlInputCheckBox)rowItem.FindControl("chkOne")).Checked)
+                        {
+                            grvOperation.SelectedIndex = rowItem.RowIndex;
+                            grvOperation_SelectedIndexChanged(sender, e);
+                            return;
+                        }
+                    }
+                    subCheckStatus();
+                    break;
+
+                case "mnuDelete":
+                    subCheckStatus();
+                    break;
             }
         }
 
         protected void btnOKDelete_Click(object sender, EventArgs e)
         {
-
+            subDelete();
         }
 
         private void subDelete()

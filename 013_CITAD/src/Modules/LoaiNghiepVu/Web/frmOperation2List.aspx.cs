@@ -318,7 +318,7 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
             try
             {
               
-                Session.Remove(C_OperationID);
+                Session[C_OperationID] = grvOperation.SelectedDataKey["ID"].ToString();
                 Response.Redirect(_strDetailForm,false);
             }
             catch (Exception ex)
@@ -351,6 +351,26 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
                 case "mnuExport":
                  
                     break;
+                case "mnuNew":
+                    Session.Remove(C_OperationID);
+                    Response.Redirect(_strDetailForm, false);
+                    break;
+                //SUA: DONG DUOC TICH CHON MO NHU LINK CUA NO
+                case "mnuOpen":
+                    foreach (GridViewRow grdRow in this.grvOperation.Rows)
+                    {
+                        if (((HtmlInputCheckBox)grdRow.FindControl("chkOne")).Checked)
+                        {
+                            this.grvOperation.SelectedIndex = grdRow.RowIndex;
+                            grvOperation_SelectedIndexChanged(sender, e);
+                            return;
+                        }
+                    }
+                    subCheckStatus();
+                    break;
+                case "mnuDelete":
+                    subCheckStatus();
+                    break;
 
             }
         }
@@ -361,6 +381,7 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
         /// <param name="e"></param>
         protected void btnOKDelete_Click(object sender, EventArgs e)
         {
+            subDelete();
         }
         /// <summary>
         /// SU KIEN KHOI TAO COMBO CULTURE

@@ -39,10 +39,13 @@
                     <asp:BoundField HeaderText="Tên loại nghiệp vụ" DataField="NAME" />
                 </Columns>
             </asp:GridView>
-            <asp:Panel ID="pnlConfirmDelete" runat="server" style="display: none">
+            <asp:Button ID="btnDelete" runat="server" Text="Xóa các dòng đã chọn" CausesValidation="false" />
+            <asp:Panel ID="pnlConfirmDelete" runat="server" BackColor="White" BorderStyle="Solid" BorderWidth="1px">
                 <asp:Label ID="lblConfirmDelete" runat="server" Text="Xóa các dòng đã chọn?"></asp:Label>
                 <asp:Button ID="btnOKDelete" runat="server" Text="Đồng ý" CausesValidation="false" OnClick="btnOKDelete_Click" />
+                <asp:Button ID="btnCancelDelete" runat="server" Text="Hủy" CausesValidation="false" />
             </asp:Panel>
+            <ajaxToolkit:ModalPopupExtender ID="mpeConfirmDelete" runat="server" TargetControlID="btnDelete" PopupControlID="pnlConfirmDelete" CancelControlID="btnCancelDelete" />
             <uc1:MessageBox ID="MessageBox1" runat="server" />
         </ContentTemplate>
     </asp:UpdatePanel>
