@@ -284,7 +284,8 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 string strMAC = "";
                 string strMsg_key = "";
                 string strSERIAL_NO = "";
-                string strVALID_ESIGN = "";
+                // Without e-signing a row is approved, as the detail page frmApprove_ORG does.
+                string strVALID_ESIGN = "1";
                 string strESIGN_MESS = "";
                 foreach (GridViewRow grvrow in grvListTrx.Rows)
                 {
@@ -300,15 +301,15 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                         {
                             strVALID_ESIGN = ((HiddenField)grvrow.FindControl("hidRESULT_VALID_ESIGN")).Value;
                             strESIGN_MESS = ((HiddenField)grvrow.FindControl("hidESIGN_MESSAGE")).Value;
+                        }
 
-                            if (!clsTRX.fcnApproveINCOME(strMsg_key, strMAC, strSERIAL_NO, Session["gstrLoginID"].ToString(), strVALID_ESIGN, out strError, strESIGN_MESS))
-                            {
-                                arrErrorList.Add(strError);
-                            }
-                            else if (strError != "")
-                            {
-                                arrErrorList.Add(strError);
-                            }
+                        if (!clsTRX.fcnApproveINCOME(strMsg_key, strMAC, strSERIAL_NO, Session["gstrLoginID"].ToString(), strVALID_ESIGN, out strError, strESIGN_MESS))
+                        {
+                            arrErrorList.Add(strError);
+                        }
+                        else if (strError != "")
+                        {
+                            arrErrorList.Add(strError);
                         }
 
                     }
