@@ -573,7 +573,12 @@ namespace CITAD.Common
                 objLog.HDD_ID = i_lngHDD_ID;
                 objLog.ACTION_TIME = DateTime.Now.ToString(CitadDateFormat);
                 objLog.MENU_ID = i_lngMenuID;
-                new TBLUSER_LOGModule().Save(objLog);
+                // Committed here: the request's shared transaction (which an earlier read may have
+                // begun) is rolled back at the end of the request.
+                TBLUSER_LOGModule objModule = new TBLUSER_LOGModule();
+                objModule.BeginTransaction();
+                objModule.Save(objLog);
+                objModule.Commit();
             }
             catch (Exception ex)
             {
