@@ -195,7 +195,17 @@ namespace CITAD.Web
         }
         protected void Application_EndRequest(Object sender, EventArgs e)
         {
-            NHibernate.ISession session = global::CITAD.Data.NHibernateSessionManager.Instance.GetSession();
+            NHibernate.ISession session;
+            try
+            {
+                session = global::CITAD.Data.NHibernateSessionManager.Instance.GetSession();
+            }
+            catch (TypeInitializationException)
+            {
+                // NHibernate could not start (no database: a start that sends every page to
+                // Config.aspx; InitSessionFactory logged why), so there is no session to end.
+                return;
+            }
             if(session != null)
             {
                 // A transaction still open at the end of a request is rolled back, not committed.

@@ -113,6 +113,9 @@ namespace CITAD.Web.Modules.Config
                     try
                     {
                         oConfig.Save();
+                        // The site restarts on the saved settings, as IIS does when Web.Config
+                        // changes (Mono does not for a change the site saves itself).
+                        HttpRuntime.UnloadAppDomain();
                         Application["ciConnected"] = "1";
                     }
                     catch (Exception _ex)
@@ -222,7 +225,7 @@ namespace CITAD.Web.Modules.Config
 
             if ((string)(Application["ciConnected"]) == "1")
             {
-                right = clsCommon.fcnGetActionRight(Session["gstrLoginID"].ToString(), MODID);
+                right = clsCommon.fcnGetActionRight(Convert.ToString(Session["gstrLoginID"]), MODID);
                 if (right.IndexOf("SAVE") < 0)   //Không có quyền
                     btnSave.Enabled = false;
                 else
@@ -240,6 +243,7 @@ namespace CITAD.Web.Modules.Config
 
                 fcnInitForm();
                 prcShowAppSetting();
+                subLoadButtons();
             }
         }
 
