@@ -373,6 +373,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
             //Send Infomation to Display Report
             Session["TenBaoCao"] = "rptCIGATEWAY_Monitoring.rpt";
+            Session["Data"] = null;
             Session["TenPara"] = strNamePara;
             Session["GiaTriPara"] = strValuePara;
             Session["BACKURL"] = Request.Url.AbsoluteUri;
