@@ -1,0 +1,191 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Text.RegularExpressions;
+using System.Threading;
+using CITAD.Common;
+using CITAD.Core.Domain;
+using CITAD.Data;
+using Xunit;
+using static CITAD.Tests.SiteClient;
+
+namespace CITAD.Tests
+{
+    /// <summary>
+    /// Jobs of the site that used to stop in the code, driven as Internet Explorer on the site of
+    /// scripts/start-web.sh: operation types kept through their list, incoming orders approved in
+    /// bulk, page visits logged, the connection settings page, the gateway monitoring print.
+    /// </summary>
+    public class SiteJobsTests
+    {
+        private readonly SiteClient m_objSite = new SiteClient();
+
+        /// <summary>Posts the page back as the item (by index, as Mono posts them) of its menu, with the fields given.</summary>
+        private string Menu(string i_strPath, string i_strPage, string i_strMenu, int i_intItem, params string[] i_arrFields)
+        {
+            List<string> lstFields = new List<string>(i_arrFields) { "__EVENTTARGET=" + Field + i_strMenu, "__EVENTARGUMENT=" + i_intItem };
+            return m_objSite.Send(i_strPath, Form(i_strPage, lstFields.ToArray()));
+        }
+
+        [Fact]
+        public void OperationTypeIsAddedEditedAndDeletedThroughItsList()
+        {
+            const string C_strList = "Modules/LoaiNghiepVu/frmOperation1List.aspx", C_strDetail = "Modules/LoaiNghiepVu/frmOperation1Detail.aspx";
+            Exec(CitadDb, "DELETE FROM TBLOPERATION1 WHERE OPERT1 = '97'");
+            string strCount = Scalar(CitadDb, "SELECT COUNT(*) FROM TBLOPERATION1");
+            m_objSite.LogIn("admin", "citad123");
+
+            // New (item 1) opens an empty detail: an empty form is refused, a filled one saved.
+            string strPage = Menu(C_strList, m_objSite.Send(C_strList, null), "Menu1", 1);
+            strPage = m_objSite.Send(C_strDetail, Form(strPage, Field + "btnSave=x"));
+            Assert.Equal(strCount, Scalar(CitadDb, "SELECT COUNT(*) FROM TBLOPERATION1"));
+            m_objSite.Send(C_strDetail, Form(strPage, Field + "btnSave=x", Field + "txtEIS_OP1=97", Field + "txtName=THU 97"));
+            Assert.Equal("THU 97", Scalar(CitadDb, "SELECT NAME FROM TBLOPERATION1 WHERE OPERT1 = '97'"));
+
+            // The code's link opens it for editing.
+            strPage = m_objSite.Send(C_strList, null);
+            Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*&#39;(Select\\$\\d+)&#39;\\)\">97<", RegexOptions.Singleline);
+            Assert.True(m.Success, "the code is listed");
+            strPage = m_objSite.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "grvOperation", "__EVENTARGUMENT=" + m.Groups[2].Value));
+            m_objSite.Send(C_strDetail, Form(strPage, Field + "btnSave=x", Field + "txtName=THU 97 SUA"));
+            Assert.Equal("THU 97 SUA", Scalar(CitadDb, "SELECT NAME FROM TBLOPERATION1 WHERE OPERT1 = '97'"));
+
+            // Ticked and confirmed, it is deleted.
+            m_objSite.Send(C_strList, Form(m_objSite.Send(C_strList, null), m.Groups[1].Value + "=on", Field + "btnOKDelete=x"));
+            Assert.Equal(strCount, Scalar(CitadDb, "SELECT COUNT(*) FROM TBLOPERATION1"));
+        }
+
+        [Fact]
+        public void TickedIncomingOrdersAreApprovedTogether()
+        {
+            const string C_strList = "Modules/KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx";
+            Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY LIKE 'LFI8800%'");
+            try
+            {
+                foreach (string strSerial in new[] { "88000001", "88000002" })
+                {
+                    Environment.SetEnvironmentVariable("INCOMING_TEST", strSerial + "|" + GlobalDate());
+                    DatabaseTests.Run(SaveIncoming);
+                }
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = Menu(C_strList, m_objSite.Send(C_strList, null), "Menu1", 0);
+                MatchCollection mc = Regex.Matches(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>8800000[12]<", RegexOptions.Singleline);
+                Assert.Equal(2, mc.Count);
+
+                Menu(C_strList, strPage, "Menu1", 1, mc[0].Groups[1].Value + "=on", mc[1].Groups[1].Value + "=on");
+                Assert.Equal("2", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY LIKE 'LFI8800%' AND TRX_STATUS = '000001000000000' AND APPR_IN_ID = 'admin'"));
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY LIKE 'LFI8800%'");
+            }
+        }
+
+        /// <summary>An incoming credit order (serial|date of INCOMING_TEST) from bank 01301001 to this bank, not approved, with its MAC.</summary>
+        private static void SaveIncoming()
+        {
+            string[] arrValue = Environment.GetEnvironmentVariable("INCOMING_TEST").Split('|');
+            TBLTRANSACTIONMSG_ORG objOrg = new TBLTRANSACTIONMSG_ORG("LFI" + arrValue[0]);
+            objOrg.MSG_TYPE = "0200"; objOrg.TRX_TYPE = "101001"; objOrg.SERIAL_NO = arrValue[0]; objOrg.TRX_DATE = arrValue[1];
+            objOrg.RELATION_NO = "IN" + arrValue[0]; objOrg.O_CI_ID = 1301001; objOrg.R_CI_ID = 1202001; objOrg.O_INDIRECT_ID = 1301001;
+            objOrg.R_INDIRECT_ID = 1202001; objOrg.AMOUNT = "2500000"; objOrg.CURRENCY = "VND"; objOrg.SD_NAME = "NGUOI CHUYEN"; objOrg.RV_NAME = "NGUOI NHAN";
+            objOrg.SD_TIME = arrValue[1] + "100000"; objOrg.TRX_STATUS = "000000000000000"; objOrg.PROCESS = 6;
+            objOrg.MAC = clsCommon.fcnCreateMAC(clsCommon.fcnMakeMessage(objOrg), objOrg.TRX_STATUS, 6, null, null);
+            TBLTRANSACTIONMSG_ORGModule objModule = new TBLTRANSACTIONMSG_ORGModule();
+            objModule.BeginTransaction();
+            objModule.Save(objOrg);
+            objModule.Commit();
+        }
+
+        [Fact]
+        public void VisitOfAMenuPageIsLogged()
+        {
+            const string C_strSQL = "SELECT COUNT(*) FROM TBLUSER_LOG WHERE MENU_ID = 9";
+            m_objSite.LogIn("admin", "citad123");
+            int intBefore = int.Parse(Scalar(CitadDb, C_strSQL));
+            m_objSite.Send("Modules/LoaiNghiepVu/frmOperation2List.aspx", null);
+            Assert.Equal(intBefore + 1, int.Parse(Scalar(CitadDb, C_strSQL)));
+        }
+
+        [Fact]
+        public void ConnectionSettingsAreSavedOnlyWithTheSaveRight()
+        {
+            const string C_strSave = "name=\"" + Field + "btnSave\"";
+            m_objSite.LogIn("admin", "citad123");
+            Assert.DoesNotContain("disabled", Regex.Match(m_objSite.Send("Modules/Config/Config.aspx", null), "<input[^>]*" + Regex.Escape(C_strSave) + "[^>]*>").Value);
+            string strRight = Scalar(CitadDb, "SELECT ACTION_RIGHT FROM TBLMENU_GROUP WHERE MENU_ID = 80");
+            Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = '' WHERE MENU_ID = 80");
+            try
+            {
+                Assert.Contains("disabled", Regex.Match(m_objSite.Send("Modules/Config/Config.aspx", null), "<input[^>]*" + Regex.Escape(C_strSave) + "[^>]*>").Value);
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r WHERE MENU_ID = 80", "@r", strRight);
+            }
+        }
+
+        /// <summary>
+        /// Web.Config pointed at a port where no database listens: the site restarts on it, every
+        /// page leads to Config.aspx, and once the working settings are saved there the site
+        /// restarts and runs on them. Web.Config is then written back as it was.
+        /// </summary>
+        [Fact]
+        public void StartWithoutDatabaseLeadsToTheSettingsWhoseSaveBringsTheSiteBack()
+        {
+            string strConfig = Path.Combine(Root, "013_CITAD", "src", "Web", "Web.Config");
+            string strOriginal = File.ReadAllText(strConfig);
+            try
+            {
+                File.WriteAllText(strConfig, strOriginal.Replace("127.0.0.1:3307/CITAD\"", "127.0.0.1:3399/CITAD\""));
+                WaitFor(() =>
+                {
+                    SiteClient objSite = new SiteClient();
+                    string strPage;
+                    if (!objSite.Send("", null, out strPage).EndsWith("Config/Config.aspx") || !strPage.Contains("127.0.0.1:3399/CITAD")) return null;
+                    strPage = objSite.Send("Modules/Config/Config.aspx", Form(strPage, Field + "txtDataBase=127.0.0.1:3307/CITAD", Field + "txtPassword=citad", Field + "btnSave=x"));
+                    return strPage.Contains("MORG96") ? strPage : null;
+                });
+                WaitFor(() => m_objSite.LogIn("admin", "citad123").Contains("Giao dịch đi") ? "" : null);
+            }
+            finally
+            {
+                // The site restarts on it: the session of before is gone, then a log-in works.
+                File.WriteAllText(strConfig, strOriginal);
+                WaitFor(() => { string p; return m_objSite.Send("Default.aspx", null, out p).EndsWith(LoginPath) ? p : null; });
+                WaitFor(() => new SiteClient().LogIn("admin", "citad123").Contains("Giao dịch đi") ? "" : null);
+            }
+        }
+
+        /// <summary>Asks, a second apart, until the answer is not null (at most two minutes); returns it.</summary>
+        private static string WaitFor(Func<string> i_fcnAsk)
+        {
+            for (int i = 0; i < 120; i++)
+            {
+                Thread.Sleep(1000);
+                try
+                {
+                    string strAnswer = i_fcnAsk();
+                    if (strAnswer != null) return strAnswer;
+                }
+                catch (Exception) { }
+            }
+            throw new TimeoutException("the site did not come to the expected state");
+        }
+
+        [Fact]
+        public void GatewayMonitoringPrintShowsNoRowsOfTheReportBefore()
+        {
+            const string C_strUserLog = "Modules/ThongKeTruyCapUngDung/frmUserLog.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = Menu(C_strUserLog, m_objSite.Send(C_strUserLog, null), "mnToolBar", 2, Field + "txtDateTo=" + DateTime.Now.ToString("dd/MM/yyyy"));
+            Assert.Contains("ACTION_TIME", strPage);
+
+            // The viewer is left by the menu: the monitoring page prints its statistics alone.
+            const string C_strMonitoring = "Modules/CIGATEWAY_Monitoring/frmCIGateWayProc.aspx";
+            strPage = Menu(C_strMonitoring, m_objSite.Send(C_strMonitoring, null), "Menu1", 2);
+            Assert.Contains("rptCIGATEWAY_Monitoring", strPage);
+            Assert.DoesNotContain("ACTION_TIME", strPage);
+        }
+    }
+}
