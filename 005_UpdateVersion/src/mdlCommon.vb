@@ -28,7 +28,7 @@ Module mdlCommon
 
             sSQL(0) = "SELECT VALUE,DESCRIPTION FROM tblENV_CONTROL WHERE TYPE='CITAD_DIR'"
             sSQL(1) = "SELECT VALUE FROM tblENV_CONTROL WHERE TYPE='COMMUNICATION_DIR'"
-            sSQL(2) = "SELECT VALUE FROM tblENV_CONTROL WHERE TYPE='CI_VERSION'"
+            sSQL(2) = "SELECT VALUE,DESCRIPTION FROM tblENV_CONTROL WHERE TYPE='CI_VERSION'"
             sSQL(3) = "SELECT VALUE,DESCRIPTION FROM tblENV_CONTROL WHERE TYPE='NEW_VERSION'"
             sSQL(4) = "SELECT VALUE FROM tblENV_CONTROL WHERE TYPE='VERSION_DIR'"
             sSQL(5) = "SELECT VALUE FROM tblENV_CONTROL WHERE TYPE='VERSION_UPDATE_INFO'"
@@ -39,7 +39,7 @@ Module mdlCommon
             End If
             ds = clsDAL.ExecQueries(sSQL)
             gCITAD_DIR = ds.Tables(0).Rows(0)("VALUE").ToString
-            gDATE_CI_VERSION = ds.Tables(0).Rows(0)("DESCRIPTION").ToString
+            gDATE_CI_VERSION = ds.Tables(2).Rows(0)("DESCRIPTION").ToString
             gIBPSCommunication_DIR = ds.Tables(1).Rows(0)(0).ToString
             gCI_VERSION = ds.Tables(2).Rows(0)(0).ToString
             gNEW_VERSION = ds.Tables(3).Rows(0)("VALUE").ToString

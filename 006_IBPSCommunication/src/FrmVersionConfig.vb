@@ -104,7 +104,7 @@ Public Class FrmVersionConfig
             txtCITAD_DIR.Focus()
             Return False
         Else
-            If Not System.IO.File.Exists(txtCITAD_DIR.Text & "\CITAD.Master") Then
+            If Not System.IO.File.Exists((txtCITAD_DIR.Text & "\CITAD.Master").Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
                 If (CommonUsing.gLang = "VN") Then
                     MsgBox("Kiểm tra lại thông tin CIWEB!", MsgBoxStyle.Exclamation, Me.Text)
                 Else
@@ -124,7 +124,7 @@ Public Class FrmVersionConfig
             Return False
         Else
             ' A communication folder must hold IBPSCommunication.exe, not just exist.
-            If Not System.IO.File.Exists(txtCommmunication_Dir.Text & "\IBPSCommunication.exe") Then
+            If Not System.IO.File.Exists((txtCommmunication_Dir.Text & "\IBPSCommunication.exe").Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
                 If (CommonUsing.gLang = "VN") Then
                     MsgBox("Kiểm tra lại thông tin Truyền thông!", MsgBoxStyle.Exclamation, Me.Text)
                 Else
@@ -145,7 +145,7 @@ Public Class FrmVersionConfig
             Return False
         Else
             ' An updater folder must hold UpdateVersion.exe.
-            If Not System.IO.File.Exists(txtUpdater.Text & "\UpdateVersion.exe") Then
+            If Not System.IO.File.Exists((txtUpdater.Text & "\UpdateVersion.exe").Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
                 If (CommonUsing.gLang = "VN") Then
                     MsgBox("Kiểm tra lại thông tin UPDATER!", MsgBoxStyle.Exclamation, Me.Text)
                 Else

@@ -63,6 +63,13 @@ Public Class GatewayWorkingFolderTests
             Assert.True(Directory.Exists(Ctl(Of TextBox)(frm, "txtFolderBackup").Text))
             Assert.True(frm.fcnCheckExistDir())
         End Using
+        ' The version folders: each program folder holds its program.
+        File.WriteAllText(Path.Combine(m_sDir, "CITAD", "CITAD.Master"), "")
+        File.WriteAllText(Path.Combine(m_sDir, "COMMUNICATION", "IBPSCommunication.exe"), "")
+        Using frm As New FrmVersionConfig
+            frm.Show()
+            Assert.True(frm.fcnCheckExistDir())
+        End Using
     End Sub
 
     <Fact>
