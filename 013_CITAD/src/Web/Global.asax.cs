@@ -175,6 +175,9 @@ namespace CITAD.Web
         {
             try
             {
+                // The page's encoding (Web.Config's responseEncoding) named in its Content-Type, as IIS
+                // does; Mono names it only once it has been read.
+                Response.Charset = Response.ContentEncoding.WebName;
                 // Some handlers run without session state, so Session is checked before it is
                 // read.
                 if (System.Web.HttpContext.Current.Session != null)
