@@ -85,7 +85,7 @@ namespace CITAD.Tests
             objModule.Commit();
         }
 
-        /// <summary>"Van tin" on the detail of an order left without response creates its inquiry (LI) and queues it.</summary>
+        /// <summary>"Van tin" on the detail of an order left without response creates its inquiry (LI) and queues it with its content.</summary>
         [Fact]
         public void InquiryAboutAnOrderWithoutResponseIsCreatedAndQueued()
         {
@@ -103,7 +103,7 @@ namespace CITAD.Tests
                 strPage = m_objSite.Send("Modules/LenhChuyenTienDiChoXuLy/frmNoResponseDetail.aspx", Form(strPage, Field + "btnInquiry=x"));
 
                 Assert.Contains("Tạo vấn tin thành công", strPage);
-                Assert.Equal("101002|F", Scalar(CitadDb, "SELECT I.TRX_TYPE || '|' || Q.PROCESS FROM TBLINQ_TRX I INNER JOIN TBLMESSAGE_QUEUE Q ON Q.MSG_KEY = I.MSG_KEY"
+                Assert.Equal("101002|F|IBPS0200101002", Scalar(CitadDb, "SELECT I.TRX_TYPE || '|' || Q.PROCESS || '|' || SUBSTR(Q.MSG_CONTENT, 1, 14) FROM TBLINQ_TRX I INNER JOIN TBLMESSAGE_QUEUE Q ON Q.MSG_KEY = I.MSG_KEY"
                     + " WHERE I.SERIAL_NO_ORG = @s", "@s", strSerial));
             }
             finally
