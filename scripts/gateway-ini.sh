@@ -20,7 +20,7 @@ ini() { # $1 file, $2 schema
 ini DBConfig.ini "${CITAD_DB_NAME:-CITAD}"
 ini DBConfigGW.ini "${CITAD_DB_GW_NAME:-CITADGW}"
 [ -f "$RUN/Language.ini" ] || printf '[LANGUAGE]\nLanguage=VN\nAutoType=00\nOrderType=00\n' > "$RUN/Language.ini"
-link() { [ -e "$RUN/$2" ] || ln -s "$1" "$RUN/$2"; }
+link() { [ -e "$RUN/$2" ] || ln -sfn "$1" "$RUN/$2"; }
 link "$ROOT/013_CITAD/src/Web" CITAD
 link "$ROOT/006_IBPSCommunication/src/bin/Debug" COMMUNICATION
 link "$ROOT/005_UpdateVersion/src/bin/Debug" UPDATER

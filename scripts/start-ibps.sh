@@ -1,8 +1,8 @@
 #!/usr/bin/env bash
 # Starts the gateway program (006 IBPSCommunication) under Mono and Xvfb:
-#   builds it and the central-server stand-in, starts the database stand-in (scripts/db.sh),
-#   makes the program's working folder .run/gateway with its DBConfig.ini, DBConfigGW.ini,
-#   Language.ini and the folders that the seed names (scripts/gateway-ini.sh), starts the
+#   builds it, the updater that it starts and the central-server stand-in, starts the database
+#   stand-in (scripts/db.sh), makes the program's working folder .run/gateway with its DBConfig.ini,
+#   DBConfigGW.ini, Language.ini and the folders that the seed names (scripts/gateway-ini.sh), starts the
 #   central-server stand-in (stubs/CentralServer) on its folder and then the program in that
 #   working folder. The stand-in server stops when the program ends.
 # Settings (environment, defaults below): CITAD_CENTRAL_DIR (the central server's folder),
@@ -16,8 +16,9 @@ export CITAD_CENTRAL_DIR=${CITAD_CENTRAL_DIR:-$ROOT/.run/central}
 BIN=$ROOT/006_IBPSCommunication/src/bin/Debug
 SRV=$ROOT/stubs/CentralServer/bin/Debug/CentralServer.exe
 
-dotnet build 006_IBPSCommunication/src/IBPSCommunication.vbproj -nologo -v:q -clp:ErrorsOnly
-dotnet build stubs/CentralServer/CentralServer.vbproj -nologo -v:q -clp:ErrorsOnly
+for proj in 006_IBPSCommunication/src/IBPSCommunication.vbproj 005_UpdateVersion/src/UpdateVersion.vbproj stubs/CentralServer/CentralServer.vbproj; do
+  dotnet build "$proj" -nologo -v:q -clp:ErrorsOnly
+done
 bash scripts/db.sh start
 
 source scripts/gateway-ini.sh

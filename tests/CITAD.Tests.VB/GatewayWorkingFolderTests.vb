@@ -63,7 +63,13 @@ Public Class GatewayWorkingFolderTests
             Assert.True(Directory.Exists(Ctl(Of TextBox)(frm, "txtFolderBackup").Text))
             Assert.True(frm.fcnCheckExistDir())
         End Using
-        ' The version folders: each program folder holds its program.
+        ' The version folders: each program folder holds its program. A second start of the script
+        ' holds, and points the link to the updater's folder again where it pointed nowhere.
+        Dim sUpdater As String = Path.Combine(m_sDir, "UPDATER")
+        File.Delete(sUpdater)
+        Process.Start("ln", "-s " & Path.Combine(m_sDir, "nowhere") & " " & sUpdater).WaitForExit()
+        Assert.Equal(0, Script("scripts/gateway-ini.sh"))
+        Assert.True(Directory.Exists(sUpdater))
         File.WriteAllText(Path.Combine(m_sDir, "CITAD", "CITAD.Master"), "")
         File.WriteAllText(Path.Combine(m_sDir, "COMMUNICATION", "IBPSCommunication.exe"), "")
         Using frm As New FrmVersionConfig
