@@ -10,7 +10,8 @@ namespace CITAD.Tests
     /// <summary>
     /// The site's client side as Internet Explorer gets it from scripts/start-web.sh: every function
     /// that the pages' code-behind attaches to their fields and buttons is defined by the page or by
-    /// the script that CITAD.Master includes (js/CITAD-prototype.js); and the check page's return
+    /// the script that CITAD.Master includes (js/CITAD-prototype.js); F2 in the currency box opens
+    /// the list of currencies; and the check page's return
     /// stores the reason that its prompt puts into hidMsg_Reason.
     /// </summary>
     public class ClientScriptTests
@@ -53,6 +54,21 @@ namespace CITAD.Tests
             }
             Assert.Empty(lstMissing);
             Assert.Contains("onMBoxOK_Click()", strOrder);
+        }
+
+        /// <summary>
+        /// F2 in the order form's currency box opens Popup/frmCurrency.aspx, which lists the seeded currencies.
+        /// </summary>
+        [Fact]
+        public void CurrencyBoxOpensTheListOfCurrencies()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strOrder = m_objSite.Send(C_strOrder, null);
+            string strScript = m_objSite.Send(Regex.Match(strOrder, "<script[^>]*src=\"/([^\"]*CITAD-prototype\\.js)\"").Groups[1].Value, null);
+            Assert.Matches("function fcnShowCurrencyList\\(i_objText\\) \\{\\s*return fcnShowList\\(i_objText, 'Popup/frmCurrency\\.aspx'", strScript);
+            string strList = m_objSite.Send("Popup/frmCurrency.aspx", null);
+            Assert.Matches("<option[^>]*value=\"VND\">VND - Dong Viet Nam</option>", strList);
+            Assert.Matches("<option[^>]*value=\"USD\">USD - Do la My</option>", strList);
         }
 
         /// <summary>

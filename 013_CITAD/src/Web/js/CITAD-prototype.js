@@ -161,9 +161,8 @@ function fcnShowTrxType() {
     fcnShowName('txtTrxType', 'fcnGetTrxType', 'lblTrxType', 'hidlblTrxType');
 }
 
-// The site holds no list of currencies: the typed code is looked up when the box is left.
 function fcnShowCurrencyList(i_objText) {
-    return true;
+    return fcnShowList(i_objText, 'Popup/frmCurrency.aspx', fcnShowCurrency);
 }
 
 function fcnShowCurrency() {
