@@ -44,8 +44,9 @@ INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('12', '02', 'Kieu cu', 'Old style'),
 ('12', '03', 'Khac', 'Other');
 -- The names of the gateway's file statuses (type 01: TBLFILES_GTW.FILE_STATUS as clsGWCITAD writes
--- it) and of the checks of its orders (type 03: TBLTRANSACTIONMSG_GTW.CHECK_CODE), which the
--- site's CIGATEWAY monitoring pages show.
+-- it), of the checks of its orders (type 03: TBLTRANSACTIONMSG_GTW.CHECK_CODE) and of the checks
+-- of its letters (type 13: TBLLETTERMSG_GTW / TBLLETTERMSGX_GTW.CHECK_CODE, in the same scheme),
+-- which the site's CIGATEWAY monitoring pages show.
 INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('01', '01', 'Loi tep', 'File error'),
 ('01', '02', 'Da tao tep', 'File created'),
@@ -58,4 +59,12 @@ INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('03', '04', 'Khong thanh cong', 'Failed'),
 ('03', '05', 'Lenh den cho xuat', 'Incoming, waiting for export'),
 ('03', '06', 'Da xuat', 'Exported'),
-('03', '07', 'Loi xuat', 'Export error');
+('03', '07', 'Loi xuat', 'Export error'),
+('13', '00', 'Cho kiem tra', 'Waiting for check'),
+('13', '01', 'Kiem tra loi', 'Check failed'),
+('13', '02', 'Da chuyen CITAD', 'Passed to CITAD'),
+('13', '03', 'Thanh cong', 'Succeeded'),
+('13', '04', 'Khong thanh cong', 'Failed'),
+('13', '05', 'Lenh den cho xuat', 'Incoming, waiting for export'),
+('13', '06', 'Da xuat', 'Exported'),
+('13', '07', 'Loi xuat', 'Export error');

@@ -7,7 +7,8 @@ namespace CITAD.Tests
     /// <summary>
     /// The gateway monitoring pages (Modules/CIGATEWAY_Monitoring) on the site that
     /// scripts/start-web.sh starts, driven as Internet Explorer with the seeded user: an incoming
-    /// transaction of the gateway database is chosen on frmExport.aspx and exported again.
+    /// transaction of the gateway database is chosen on frmExport.aspx and exported again; the
+    /// orders of an error file and the letters of a letter file show the names of their statuses.
     /// </summary>
     public class MonitoringPagesTests
     {
@@ -38,6 +39,39 @@ namespace CITAD.Tests
             finally
             {
                 Exec(GatewayDb, "DELETE FROM TBLTRANSACTIONMSG_GTW WHERE RELATION_NO = @r", "@r", C_strRelationNo);
+            }
+        }
+
+        [Fact]
+        public void SelectedFilesShowTheStatusNamesOfTheirOrdersAndLetters()
+        {
+            const string C_strRelation = "MONSTA01", C_strClean = "DELETE FROM TBLFILES_GTW WHERE FILE_NAME IN ('CIMONSTA', 'CILTMONSTA');"
+                + " DELETE FROM FILEERRORDETAIL WHERE FILE_NAME = 'CIMONSTA'; DELETE FROM TBLTRANSACTIONMSG_GTW WHERE FILE_NAME = 'CIMONSTA';"
+                + " DELETE FROM TBLLETTERMSG_GTW WHERE FILE_NAME = 'CILTMONSTA'";
+            string strDate = GlobalDate();
+            Exec(GatewayDb, C_strClean);
+            // An order file with one order that succeeded (CHECK_CODE 03) and one line in error; a letter file whose letter succeeded.
+            Exec(GatewayDb, "INSERT INTO TBLFILES_GTW (FILE_NAME, FILE_TYPE, FILE_STATUS, TRX_DATE, TRX_CNT, SUCC_CNT, ERR_CNT, ProcessingTime) VALUES ('CIMONSTA', '01', '04', @d, 2, 1, 1, @d || '080000');"
+                + " INSERT INTO FILEERRORDETAIL (TRX_DATE, FILE_NAME, LINEPOSITION, MSGCONTENT, ERRORMSG, CREATEDON, PROCESSINGTIME) VALUES (@d, 'CIMONSTA', 2, 'x', '1315 ', @d, @d || '080000');"
+                + " INSERT INTO TBLTRANSACTIONMSG_GTW (TRX_DATE, TRX_TYPE, SERIAL_NO, O_CI_CODE, R_CI_CODE, AMOUNT, RELATION_NO, CHECK_CODE, TYPE_FLAG, FILE_NAME, FILEPROCESSINGTIME, LINEPOSITION)"
+                + " VALUES (@d, '101001', '00009902', '01202001', '01101014', '150000', @r, '03', '0', 'CIMONSTA', @d || '080000', 1);"
+                + " INSERT INTO TBLFILES_GTW (FILE_NAME, FILE_TYPE, FILE_STATUS, TRX_DATE, TRX_CNT, SUCC_CNT, ERR_CNT, ProcessingTime) VALUES ('CILTMONSTA', '16', '03', @d, 1, 1, 0, @d || '081000');"
+                + " INSERT INTO TBLLETTERMSG_GTW (TRX_DATE, TRX_TYPE, SERIAL_NO, O_CI_CODE, R_CI_CODE, RELATION_NO_ORG, AMOUNT_ORG, CHECK_CODE, FILE_NAME, FILEPROCESSINGTIME, LINEPOSITION)"
+                + " VALUES (@d, '106001', '00009903', '01202001', '01101014', @r, '150000', '03', 'CILTMONSTA', @d || '081000', 1)", "@d", strDate, "@r", C_strRelation);
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                foreach (string strFile in new[] { "frmCIGateWayProcError.aspx CIMONSTA", "frmLetterGWMonitoring.aspx CILTMONSTA" })
+                {
+                    string strPath = "Modules/CIGATEWAY_Monitoring/" + strFile.Split(' ')[0], strPage = m_objSite.Send(strPath, null);
+                    string strLink = Regex.Match(strPage, "__doPostBack\\(&#39;([^&]*\\$lblFILE_NAME)&#39;[^>]*>" + strFile.Split(' ')[1] + "<").Groups[1].Value;
+                    strPage = m_objSite.Send(strPath, Form(strPage, "__EVENTTARGET=" + strLink, "__EVENTARGUMENT="));
+                    Assert.Matches(C_strRelation + "(?:(?!</tr>).)*Thanh cong", Regex.Replace(strPage, "\\s+", " "));
+                }
+            }
+            finally
+            {
+                Exec(GatewayDb, C_strClean);
             }
         }
     }

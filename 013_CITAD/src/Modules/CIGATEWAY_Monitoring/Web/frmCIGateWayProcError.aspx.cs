@@ -436,6 +436,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 foreach (GridViewRow grdRowTmp in grvOutgoingProcessByDBNotSuccess.Rows)
                 {
                     txtTRX_TYPE = (Label)grdRowTmp.Cells[2].FindControl("lblTRX_TYPE");
+                    txtStatus = (Label)grdRowTmp.Cells[6].FindControl("lblCHECK_CODE");
                     for (int j = 0; j < Service.Rows.Count; j++)
                     {
                         if (txtTRX_TYPE.Text == Service.Rows[j]["TRX_TYPE"].ToString())
@@ -993,6 +994,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 foreach (GridViewRow grdRowTmp in dgvOutgoingTransaction.Rows)
                 {
                     txtTRX_TYPE = (Label)grdRowTmp.Cells[2].FindControl("lblTRX_TYPE");
+                    txtStatus = (Label)grdRowTmp.Cells[6].FindControl("lblCHECK_CODE");
                     for (int j = 0; j < Service.Rows.Count; j++)
                     {
                         if (txtTRX_TYPE.Text == Service.Rows[j]["TRX_TYPE"].ToString())

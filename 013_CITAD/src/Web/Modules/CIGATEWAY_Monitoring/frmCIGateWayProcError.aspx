@@ -124,7 +124,7 @@
                                 </asp:TemplateField>
                                 <asp:TemplateField>
                                     <HeaderTemplate>Trạng thái<br /><asp:DropDownList ID="cboOutTrxStatus" runat="server"></asp:DropDownList></HeaderTemplate>
-                                    <ItemTemplate><%# Eval("STATUS") %></ItemTemplate>
+                                    <ItemTemplate><asp:Label ID="lblCHECK_CODE" runat="server" Text='<%# Eval("STATUS") %>'></asp:Label></ItemTemplate>
                                 </asp:TemplateField>
                             </Columns>
                         </asp:GridView>
