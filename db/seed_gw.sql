@@ -65,6 +65,6 @@ INSERT INTO STATUS_LIST (STATUS_TYPE, STATUS_CODE, DESC_VN, DESC_EN) VALUES
 ('13', '02', 'Da chuyen CITAD', 'Passed to CITAD'),
 ('13', '03', 'Thanh cong', 'Succeeded'),
 ('13', '04', 'Khong thanh cong', 'Failed'),
-('13', '05', 'Lenh den cho xuat', 'Incoming, waiting for export'),
+('13', '05', 'Thu den cho xuat', 'Incoming, waiting for export'),
 ('13', '06', 'Da xuat', 'Exported'),
 ('13', '07', 'Loi xuat', 'Export error');
