@@ -85,7 +85,7 @@ namespace CITAD.Common
                 DBType = objDAL.DataBaseType;
 
             string order = SortExpression;
-            if (order == "")
+            if (string.IsNullOrEmpty(order))
                 return "";
             // The pattern admits only word characters, dots, brackets, commas and spaces, so
             // quotes, parentheses, semicolons and dashes give no ordering at all.
@@ -158,8 +158,8 @@ namespace CITAD.Common
         /// <returns>true if it may be put into an order clause</returns>
         private static bool IsSafeSortExpression(string expression)
         {
-            // Null and empty both pass here; the callers turn away an empty expression before this
-            // check.
+            // Null and empty both pass here; the callers turn away a null or empty expression
+            // before this check.
             return string.IsNullOrEmpty(expression) || Regex.IsMatch(expression, @"^[\w.\[\], ]+$");
         }
 

@@ -19,6 +19,8 @@ namespace CITAD.Tests
             Assert.Equal(" TO_NUMBER(AMOUNT)  DESC", CitadSortGrid.OrderString(eDataBaseType.ORACLE, state));
             state["_SortExpression"] = "AMOUNT; DROP TABLE X";
             Assert.Equal("", CitadSortGrid.OrderString(eDataBaseType.ORACLE, state));
+            // A grid that was never sorted gives no ordering either.
+            Assert.Equal("", new CitadSortGrid { DBType = eDataBaseType.ORACLE, sortDirection = SortDirection.Descending }.OrderString(null));
         }
     }
 }
