@@ -701,9 +701,9 @@ namespace CITAD.Common
                 TBLGENKEY.DomainObjectID objDomainObjectID = new TBLGENKEY.DomainObjectID(i_strType, lngKeyID, i_strYear);
                 TBLGENKEY objTp = new TBLGENKEY(objDomainObjectID);
                 bool blnCapNhat = false;
-                // A failed Save or Flush, for example because another caller took the same number,
-                // clears the session and tries the next number. The loop ends only when a save
-                // succeeds.
+                // A failed Save or Flush clears the session. If another caller took the same
+                // number, the next number is tried; otherwise the failure is passed on. The loop
+                // ends when a save succeeds.
                 while (blnCapNhat == false)
                 {
                     try
@@ -715,6 +715,12 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenKeyModule.Clear();
+                        dsMaxID = objDAL.fcnExecQuery(strSql);
+                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
+                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        {
+                            throw;
+                        }
                         lngKeyID = lngKeyID + 1;
                         objDomainObjectID = new TBLGENKEY.DomainObjectID(i_strType, lngKeyID, i_strYear);
                         objTp = new TBLGENKEY(objDomainObjectID);
@@ -786,6 +792,12 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenKeyModule.Clear();
+                        dsMaxID = objDAL.fcnExecQuery(strSql);
+                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
+                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        {
+                            throw;
+                        }
                         lngKeyID = lngKeyID + 1;
                         objDomainObjectID = new TBLGENKEY_LETTER.DomainObjectID(i_strType, lngKeyID, i_strYear);
                         objTp = new TBLGENKEY_LETTER(objDomainObjectID);
@@ -851,6 +863,12 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenIDModule.Clear();
+                        dsMaxID = objDAL.fcnExecQuery(strSql);
+                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
+                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        {
+                            throw;
+                        }
                         lngKeyID = lngKeyID + 1;
                         objDomainObjectID = new TBLGENID.DomainObjectID(sTableName, lngKeyID);
                         objTp = new TBLGENID(objDomainObjectID);
@@ -916,6 +934,12 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenIDModule.Clear();
+                        dsMaxID = objDAL.fcnExecQuery(strSql);
+                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
+                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        {
+                            throw;
+                        }
                         lngKeyID = lngKeyID + 1;
                         objDomainObjectID = new TBLGENID.DomainObjectID(sTableName, lngKeyID);
                         objTp = new TBLGENID(objDomainObjectID);
