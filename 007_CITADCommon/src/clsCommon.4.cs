@@ -539,13 +539,13 @@ namespace CITAD.Common
             try
             {
                 TBLMESSAGE_QUEUEModule moduleQueue = new TBLMESSAGE_QUEUEModule();
-                // The existence check looks for the transaction's own TRX_TYPE, not "501001".
-                // Whether Save or Update runs below is therefore decided by a different key from
+                // The existence check looks for the fixed routing type "501001".
+                // Whether Save or Update runs below is therefore decided by the same key as
                 // the one being written.
-                bool isExist = IsExistTBLMESSAGE_QUEUE(i_trx.ID, i_trx.TRX_TYPE);
+                bool isExist = IsExistTBLMESSAGE_QUEUE(i_trx.ID, "501001");
                 // The queue key always uses the fixed transaction type "501001", the same value
                 // fcnMakeMessageMLNS writes into the TRX_TYPE field. The row built here therefore
-                // never has the TRX_TYPE that the existence check on the line above tested.
+                // has the TRX_TYPE that the existence check on the line above tested.
                 TBLMESSAGE_QUEUE.DomainObjectID myID =
                        new TBLMESSAGE_QUEUE.DomainObjectID(i_trx.ID, "501001");
                 TBLMESSAGE_QUEUE objNew = new TBLMESSAGE_QUEUE(myID);
