@@ -371,7 +371,7 @@ namespace CITAD.Common
                             getVein = objVein.CaptureVeinData();
                             if(getVein == 0) // Lấy mẫu vein từ thiết bị thành công
                             {
-                                PageMethods.fcnCheckVein(objVein.veinData, fcnCheckPalmVeinResult);
+                                PageMethods.fcnCheckVein(objVein.veinData, fcnCheckPalmVeinResult, null, sender);
                             }
                             else
                             {
@@ -542,7 +542,7 @@ namespace CITAD.Common
                 }
             }
 
-            function fcnCheckPalmVeinResult(Results)
+            function fcnCheckPalmVeinResult(Results, sender)
             {
                 switch(Results)
                 {
