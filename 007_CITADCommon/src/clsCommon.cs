@@ -461,7 +461,7 @@ namespace CITAD.Common
                                 case "HP":
                                 case "HN":
                                 case "PN":
-                                    sql = "SELECT TRX_STATUS,RESPONSE_CODE,PROCESS FROM TBLTRANSACTIONMSG_ORG ";
+                                    sql = "SELECT TRX_STATUS,RESPONSE_CODE,PROCESS,MSG_REASON FROM TBLTRANSACTIONMSG_ORG ";
                                     sql = sql + "WHERE MSG_KEY = '" + fcnEscapeSql(sMSG_KEY) + "'";
                                     break;
                             }
