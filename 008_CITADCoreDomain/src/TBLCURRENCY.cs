@@ -28,14 +28,13 @@ namespace CITAD.Core.Domain
         #endregion
         #region Public Properties
         /// <summary>
-        /// This ID is a separate data field that hides the base ID member inside this class.
-        /// Writing it does not change the key, and the base.ID in GetHashCode below is needed to
-        /// reach the real key.
+        /// This ID hides the base ID member inside this class and forwards to it.
+        /// Writing it changes the key, which the base.ID in GetHashCode below reads.
         /// </summary>
         public virtual string ID
         {
-            get { return _ID; }
-            set { _ID = value; }
+            get { return base.ID; }
+            set { base.ID = value; }
         }
         public virtual string CURRENCY
         {
