@@ -13,8 +13,8 @@ namespace CITAD.Core.Domain
 		
 		#region Private var
 		/// <summary>
-		/// This class declares its own ID property and field, which hide the ID inherited from
-		/// DomainObject; base.ID and this ID are separate values.
+		/// This class declares its own ID property, which reads and writes the ID inherited from
+		/// DomainObject; base.ID and this ID are the same value.
 		/// </summary>
 		private String _ID;
 		private String _NAME_V;
@@ -28,8 +28,7 @@ namespace CITAD.Core.Domain
         }
         public TBLTRX_TYPE(String id)
         {
-            // The constructor sets base.ID only, so the ID property on this class stays null until
-            // assigned.
+            // The constructor sets base.ID, which the ID property on this class also reads.
             base.ID = id;  
         }
 		#endregion
@@ -38,8 +37,8 @@ namespace CITAD.Core.Domain
 		
         public  virtual  String ID
         {
-            get { return _ID; }
-            set { _ID = value; }
+            get { return base.ID; }
+            set { base.ID = value; }
         }
 		
 		
@@ -68,7 +67,7 @@ namespace CITAD.Core.Domain
 		#region Public Method
         public override int GetHashCode()
         {
-			// Hashes the inherited key, not the ID declared here; a null base key throws here.
+			// Hashes the inherited key, which the ID property reads and writes; a null key throws here.
 			return base.ID.GetHashCode();
         }
 		
