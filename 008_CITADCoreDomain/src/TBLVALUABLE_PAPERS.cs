@@ -25,9 +25,9 @@ namespace CITAD.Core.Domain {
 		/// Creates an instance with the given id. 
 		/// </summary>		
 		public TBLVALUABLE_PAPERS(string id) {
-			// Sets base.ID, not the ID property below. The value given here drives hashing and
-			// equality, while this class's own ID stays null.
+			// Sets base.ID and the ID field below, so hashing, equality and the ID property agree.
 			base.ID = id;
+			_ID = id;
 		}
 
 		#endregion
@@ -35,12 +35,12 @@ namespace CITAD.Core.Domain {
 		#region Public Properties
 
 		/// <summary>
-		/// Hides DomainObject.ID instead of overriding it. It reads and writes _ID, which Equals,
-		/// IsTransient and GetHashCode never see.
+		/// Hides DomainObject.ID instead of overriding it. It reads _ID and writes both _ID and
+		/// base.ID, which Equals, IsTransient and GetHashCode use.
 		/// </summary>
 		public virtual string ID {
 			get { return _ID; }
-			set { _ID = value; }
+			set { _ID = value; base.ID = value; }
 		}
 		public virtual string NAME_V {
 			get { return _NAME_V; }
