@@ -301,7 +301,7 @@ namespace CITAD.Data
         public void Commit()
         {
             // Without an open transaction, Commit only flushes, and a flush error is logged
-            // instead of thrown.
+            // and rethrown.
             if (NHibernateSessionManager.Instance.HasOpenTransaction())
                 NHibernateSessionManager.Instance.Commit();
             else
@@ -313,6 +313,7 @@ namespace CITAD.Data
                 catch (Exception ex)
                 {
                     CommonLog.clsCommonLog.fcnWriteLogFile("BusinessObject.Commit", ex.Message);
+                    throw;
                 }
             }
         }
