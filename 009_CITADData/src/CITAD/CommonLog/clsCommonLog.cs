@@ -63,7 +63,7 @@ namespace CITAD.CommonLog
             }
             catch (Exception ex)
             {
-                clsCommonLog.fcnWriteLogFile("clsCommon.fcnGetAppPath", ex.Message);
+                System.Diagnostics.Trace.WriteLine("[clsCommon.fcnGetAppPath]" + ex.Message);
                 throw new Exception(ex.Message);
             }
         }
