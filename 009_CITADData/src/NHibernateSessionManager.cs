@@ -3,6 +3,7 @@
 using System;
 using System.Configuration;
 using System.Runtime.Remoting.Messaging;
+using System.Security;
 using System.Web;
 using System.Xml;
 using CITAD.CommonLog;
@@ -141,14 +142,14 @@ namespace CITAD.Data
                     </session-factory>
                   </hibernate-configuration>
                 </configuration>";
-                // Values are inserted as raw text, so they must not contain XML markup characters
-                // such as < or &.
+                // Configured values are XML-escaped before insertion, so characters such as < or &
+                // are kept as text.
                 strConFig = strConFig.Replace("<PROPERTY_NAME_DIALECT>", dialect).Replace(
                     "<PROPERTY_NAME_CONNECTION_PROVIDER>", connection_provider).Replace(
                     "<PROPERTY_NAME_CONNECTION_DRIVER_CLASS>", connection_driver_class).Replace(
-                    "<PROPERTY_NAME_CONNECTION_CONNECTION_STRING>", connection_string).Replace(
-                    "<PROPERTY_NAME_CONNECTION_ISOLATION>", isolation).Replace("<PROPERTY_NAME_DEFAULT_SCHEMA>",
-                                                                               defaultSchema);
+                    "<PROPERTY_NAME_CONNECTION_CONNECTION_STRING>", SecurityElement.Escape(connection_string)).Replace(
+                    "<PROPERTY_NAME_CONNECTION_ISOLATION>", SecurityElement.Escape(isolation)).Replace("<PROPERTY_NAME_DEFAULT_SCHEMA>",
+                                                                               SecurityElement.Escape(defaultSchema));
                 XmlDocument doc = new XmlDocument();
                 doc.XmlResolver = null;
                 // LoadXml throws on malformed XML before NHibernate configuration starts.
