@@ -332,7 +332,7 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
  TBLCI_LIST_2.CI_NAME AS TenNHGuiUQ, TBLCI_LIST_3.CI_CODE AS MaNHNhanUQ,  
  TBLCI_LIST_3.CI_NAME AS TenNHNhanUQ,  O.APPR_ID AS MaKS,   
  S." + DB_NAME_V + @" AS LoaiGD, 
- O.SERIAL_NO AS SoHieuGD,
+ O.SERIAL_NO AS SoHieuGD, O.MSG_KEY AS MSG_KEY_GD,
  O.RELATION_NO AS SoButoan,  
  O.SD_NAME AS TenNguoiGui, 
  O.SD_ADDR AS DiaChiNguoiGui,
@@ -640,7 +640,7 @@ SELECT O.TAX_CODE AS MSG_KEY,O.TRX_DATE,TBLCI_LIST.CI_NAME AS TenNHGui,
                         dr["ThoiGianIn"] = clsCommon.fcnShortDateExact(dr["ThoiGianIn"].ToString()).ToString("dd/MM/yyyy");
                     else
                         dr["ThoiGianIn"] = clsCommon.fcnShortDateExact(dr["TRX_DATE"].ToString()).ToString("dd/MM/yyyy");
-                    if (strMSG_KEY.Substring(0, 2) == "PA" || strMSG_KEY.Substring(0, 2) == "HP" || strMSG_KEY.ToString().Substring(0, 2) == "PN")
+                    if (dr["MSG_KEY_GD"].ToString().Substring(0, 2) == "PA" || dr["MSG_KEY_GD"].ToString().Substring(0, 2) == "HP" || dr["MSG_KEY_GD"].ToString().Substring(0, 2) == "PN")
                     {
 
                         dr["LenhChuyenCo"] = clsCommon.fcnGetMessage("XBCLenhChuyenNo");
