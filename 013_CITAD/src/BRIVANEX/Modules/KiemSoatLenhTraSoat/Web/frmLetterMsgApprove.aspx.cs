@@ -896,7 +896,8 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                     }
                     catch
                     {
-                        stran.Rollback();
+                        m_mdlTBLLETTER_MSG.Rollback();
+                        throw;
                     }
                 }
             }
@@ -978,7 +979,8 @@ namespace BRIVANEX.Modules.KiemSoatLenhTraSoat.Web
                     }
                     catch
                     {
-                        stran.Rollback();
+                        m_mdlTBLLETTER_MSG.Rollback();
+                        throw;
                     }
                 }
             }
