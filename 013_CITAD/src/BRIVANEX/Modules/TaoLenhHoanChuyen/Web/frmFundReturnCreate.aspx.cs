@@ -611,6 +611,8 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
                     catch (Exception ex)
                     {
                         objLenhHoanChuyenModul.Rollback();
+                        clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.prcAddOrUpdateFund_Return", ex.Message);
+                        MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
                     }
                 }
                 else
@@ -684,6 +686,8 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
                     catch (Exception ex)
                     {
                         objLenhHoanChuyenModul.Rollback();
+                        clsCommon.fcnWriteLogFile("TaoLenhHoanChuyen.frmFundReturnCreate.prcAddOrUpdateFund_Return", ex.Message);
+                        MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
                     }
                 }
             }
@@ -889,7 +893,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
                                 txtO_InDirect_CODE_Org.Text = ciList.CI_CODE;
                                 lblO_Indirect_Name.Text = ciList.CI_NAME;
                                 txtRV_Name_Org.Text = lcLenhChuyenTienGoc.RV_NAME;
-                                txtRV_Code_Org.Text = lcLenhChuyenTienGoc.SD_CODE;
+                                txtRV_Code_Org.Text = lcLenhChuyenTienGoc.RV_CODE;
                                 txtRV_ACCNT_Org.Text = lcLenhChuyenTienGoc.RV_ACCNT;
 
                                 ciList = null;
