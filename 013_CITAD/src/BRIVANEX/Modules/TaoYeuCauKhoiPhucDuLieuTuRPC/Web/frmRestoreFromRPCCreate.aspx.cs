@@ -600,6 +600,10 @@ namespace BRIVANEX.Modules.TaoYeuCauKhoiPhucDuLieuTuRPC.Web
                 objBRIVANEXSession.Remove(objTBLRECOVERY.ID);
                 if (objBRIVANEXSession.Count > 0)
                 {
+                    if (nexItem.Length == 0)
+                    {
+                        nexItem = objBRIVANEXSession.Item(0);
+                    }
                     subShowRecord(mdlTBLRECOVERY.GetById(nexItem));
                 }
                 else
