@@ -194,6 +194,15 @@ namespace BRIVANEX.Web.Modules.CIGATEWAY_Monitoring
         {
             try
             {
+                //Begin Kiểm tra dịch vụ
+                string sTraType = clsCommon.fcnGetServiceAccess(Session["gstrLoginID"].ToString());
+                if (!sTraType.Contains(i_objLetterMsg.TRX_TYPE))
+                {
+                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
+                    return;
+                }
+                //End Kiểm tra dịch vụ
+
                 clsDAL objDAL = new clsDAL();
                 TBLTRANSACTIONMSG_ORG objML = null;
 
@@ -365,14 +374,6 @@ namespace BRIVANEX.Web.Modules.CIGATEWAY_Monitoring
                         txtTrx_DateX.Text = clsCommon.fcnShortDateExact(ds.Tables[0].Rows[0]["TRX_DATE"].ToString()).ToString("dd/MM/yyyy");
                     }
                 }
-
-                //Begin Kiểm tra dịch vụ
-                string sTraType = clsCommon.fcnGetServiceAccess(Session["gstrLoginID"].ToString());
-                if (!sTraType.Contains(i_objLetterMsg.TRX_TYPE))
-                {
-                    MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
-                }
-                //End Kiểm tra dịch vụ
 
                 subShowTotal(iSessionIndex + 1, iTotalLetter);
             }
