@@ -191,6 +191,13 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat
 				string strSQL;
 				DataSet objDataSet = new DataSet();
 
+				string strFmtStatements = clsCommon.fcnGetServiceAccess(Session["gstrLoginID"].ToString());
+				if (!strFmtStatements.Contains(i_objLetterMsg.TRX_TYPE))
+				{
+					MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
+					return;
+				}
+
 				// Search TBLTRANSACTION
 				TBLTRANSACTIONMSG_ORG objTran = null;
 
@@ -381,12 +388,6 @@ namespace BRIVANEX.Web.Modules.HienThiNoiDungYeuCauTraSoat
 				{
 					btnNext.Enabled = false;
 					btnPrevious.Enabled = false;
-				}
-
-				string strFmtStatements = clsCommon.fcnGetServiceAccess(Session["gstrLoginID"].ToString());
-				if (!strFmtStatements.Contains(i_objLetterMsg.TRX_TYPE))
-				{
-					MessageBox1.Show("SRVACC1: " + clsCommon.fcnGetMessage("SRVACC1"), MessageBoxType.Error);
 				}
 
 				hidMAC.Value = i_objLetterMsg.MAC;
