@@ -1128,6 +1128,8 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             }
             lblSumDebit.Text = clsCommon.fcnFomatAmount(intSumDebit);
             lblSumCredit.Text = clsCommon.fcnFomatAmount(intSumCredit);
+            Session["TONG_NO"] = intSumDebit;
+            Session["TONG_CO"] = intSumCredit;
         }
         /// <summary>
         /// Load Song Bien of HO
@@ -1146,12 +1148,12 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 string strSqlDet = "";
                 if (Way)
                 {
-                    strSql = " SELECT R_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE ";
+                    strSql = " SELECT R_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE, TRX_DATE ";
                     strSqlDet = " WHERE TRX_DATE ='" + TrxDate + "' AND O_InDirect_ID = '" + BranchID + "' ";
                 }
                 else
                 {
-                    strSql = " SELECT O_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE ";
+                    strSql = " SELECT O_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE, TRX_DATE ";
                     strSqlDet = " WHERE TRX_DATE ='" + TrxDate + "' AND R_InDirect_ID = '" + BranchID + "' ";
                 }
 
@@ -1169,6 +1171,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 DataSet dtsHV = objDAL.fcnExecQuery(strSqlHV);
 
                 DataSet dtsSongBien = new DataSet();
+                dtsSongBien.Tables.Add(dtsLV.Tables[0].Clone());
 
                 int i;
                 DataRow dr;
