@@ -337,10 +337,10 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtrs = dts_Out.Tables[0].Select("CI_ID = " + CI_Item.ID);
                 foreach (DataRow row in dtrs)
                 {
-                    // Contains works on the comma-joined ID list, so it is a substring test: an ID
-                    // such as 1 also matches inside 12 or 21. For the OUT direction, ordinary
+                    // The ID is matched as a whole entry of the comma-joined list, so 1 does not
+                    // match inside 12 or 21. For the OUT direction, ordinary
                     // types count as debit (index 4/8) and the listed types count as credit (5/9).
-                    if (!strARR_TRX_TYPE.Contains(row["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[4] = Convert.ToDecimal(objItemArr[4]) + Convert.ToDecimal(row["TOTAL"]);
                         objItemArr[8] = Convert.ToInt64(objItemArr[8]) + Convert.ToInt64(row["TONG_SO"]);
@@ -357,7 +357,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 {
                     // The IN direction mirrors the OUT direction: ordinary types go to credit and
                     // the listed types go to debit, so the two sides swap roles here.
-                    if (!strARR_TRX_TYPE.Contains(row1["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row1["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[5] = Convert.ToDecimal(objItemArr[5]) + Convert.ToDecimal(row1["TOTAL"]);
                         objItemArr[9] = Convert.ToInt64(objItemArr[9]) + Convert.ToInt64(row1["TONG_SO"]);
@@ -600,7 +600,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtrs = dts_Out.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row in dtrs)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[4] = Convert.ToDecimal(objItemArr[4]) + Convert.ToDecimal(row["TOTAL"]);
                         objItemArr[8] = Convert.ToInt64(objItemArr[8]) + Convert.ToInt64(row["TONG_SO"]);
@@ -617,7 +617,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtr1 = dts_In.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row1 in dtr1)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row1["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row1["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[5] = Convert.ToDecimal(objItemArr[5]) + Convert.ToDecimal(row1["TOTAL"]);
                         objItemArr[9] = Convert.ToInt64(objItemArr[9]) + Convert.ToInt64(row1["TONG_SO"]);
@@ -673,7 +673,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtr1 = dts_In.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row1 in dtr1)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row1["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row1["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[5] = Convert.ToDecimal(objItemArr[5]) + Convert.ToDecimal(row1["TOTAL"]);
                         objItemArr[9] = Convert.ToInt64(objItemArr[9]) + Convert.ToInt64(row1["TONG_SO"]);
@@ -900,7 +900,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtrs = dts_Out.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row in dtrs)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[4] = Convert.ToDecimal(objItemArr[4]) + Convert.ToDecimal(row["TOTAL"]);
                         objItemArr[8] = Convert.ToInt64(objItemArr[8]) + Convert.ToInt64(row["TONG_SO"]);
@@ -918,7 +918,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtr1 = dts_In.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row1 in dtr1)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row1["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row1["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[5] = Convert.ToDecimal(objItemArr[5]) + Convert.ToDecimal(row1["TOTAL"]);
                         objItemArr[9] = Convert.ToInt64(objItemArr[9]) + Convert.ToInt64(row1["TONG_SO"]);
@@ -974,7 +974,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 dtr1 = dts_In.Tables[0].Select("CI_ID = " + strCI_ID);
                 foreach (DataRow row1 in dtr1)
                 {
-                    if (!strARR_TRX_TYPE.Contains(row1["TRX_TYPE"].ToString()))
+                    if (!("," + strARR_TRX_TYPE + ",").Contains("," + row1["TRX_TYPE"].ToString() + ","))
                     {
                         objItemArr[5] = Convert.ToDecimal(objItemArr[5]) + Convert.ToDecimal(row1["TOTAL"]);
                         objItemArr[9] = Convert.ToInt64(objItemArr[9]) + Convert.ToInt64(row1["TONG_SO"]);
@@ -1040,7 +1040,8 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
         /// </summary>
         private void fcnUpdateUI()
         {
-            Menu1.Items[1].Enabled = true;
+            Menu1.Items[1].Enabled = clsCommon.fcnGetActionRight(this.Session["gstrLoginID"].ToString(),
+                53, "PRINT");
         }
 
         private void subUpLoadList(int iPageIndex)
