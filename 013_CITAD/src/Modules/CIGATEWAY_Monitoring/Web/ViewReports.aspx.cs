@@ -7,11 +7,12 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 {
   public partial class ViewReports : System.Web.UI.Page
   {
+    private ReportDocument rpt;
     protected void Page_Load(object sender, EventArgs e)
     {
       if (!IsPostBack)
       {
-        ReportDocument rpt = new ReportDocument();
+        rpt = new ReportDocument();
         rpt.FileName = Server.MapPath("rptCIGATEWAY_Monitoring.rpt");
         //add parameter  
         int i = 0;
@@ -36,6 +37,16 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
           }
         }
         crvBaoCao.ReportSource = rpt;
+      }
+    }
+    protected override void OnUnload(EventArgs e)
+    {
+      base.OnUnload(e);
+      if (rpt != null)
+      {
+        rpt.Close();
+        rpt.Dispose();
+        rpt = null;
       }
     }
     protected void btnClose_Click(object sender, EventArgs e)
