@@ -423,7 +423,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
 
                                 // Saved index 0 adds no status filter. Index i maps to row i-1 of
                                 // the status list, so index 3 reads Rows[2].
-                                if (iFileStatus < dstFileStatus.Tables[0].Rows.Count && iFileStatus > 0)
+                                if (iFileStatus <= dstFileStatus.Tables[0].Rows.Count && iFileStatus > 0)
                                 {
                                     strFileStatusCode = dstFileStatus.Tables[0].Rows[iFileStatus - 1]["Status_Code"].ToString();
 
@@ -584,7 +584,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     }
 
                     //Get Selected FileName in Outgoing File
-                    if (dgvOutgoingFile.Rows.Count > 0)
+                    if (dgvOutgoingFile.Rows.Count > 0 && dgvOutgoingFile.SelectedRow != null)
                     {
                         if (dgvOutgoingFile.SelectedRow.Cells[1].FindControl("lblFILE_NAME") != null)
                         {
