@@ -216,8 +216,10 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 MessageBox1.Show("Chuyển đổi dữ liệu từ LV sang HV thành công.");
                 return true;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV.subConvertLV2HV", ex.Message);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
                 return false;
             }
 
@@ -322,8 +324,10 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                 MessageBox1.Show("Chuyển đổi dữ liệu từ LV sang HV thành công.");
                 return true;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                clsCommon.fcnWriteLogFile("ChuyenDoiTuLVSangHV.frmConvertLVtoHV.subConvertLVErr2HV", ex.Message);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Info);
                 return false;
             }
 
@@ -410,10 +414,10 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                         strSQL += " AND tbltrx.PROCESS IN (9,14) ";
                         break;
                     case "8":
-                        strSQL += " AND  SUBSTR(tbltrx.RESPONSE_CODE,2,3) IN ('307','209','202') ";
+                        strSQL += " AND  (tbltrx.RESPONSE_CODE LIKE '_307%' OR tbltrx.RESPONSE_CODE LIKE '_209%' OR tbltrx.RESPONSE_CODE LIKE '_202%') ";
                         break;
                     case "15":
-                        strSQL += " AND (tbltrx.PROCESS IN (2,3) or SUBSTR(tbltrx.RESPONSE_CODE,2,3) IN ('307','209','202'))  ";
+                        strSQL += " AND (tbltrx.PROCESS IN (2,3) or tbltrx.RESPONSE_CODE LIKE '_307%' or tbltrx.RESPONSE_CODE LIKE '_209%' or tbltrx.RESPONSE_CODE LIKE '_202%')  ";
                         break;
                 }
 
