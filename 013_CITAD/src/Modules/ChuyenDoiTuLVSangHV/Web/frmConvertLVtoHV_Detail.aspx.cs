@@ -877,7 +877,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             {
                 string strREINPUTITEMS = "";
                 string strENVValue = clsCommon.fcnGetENVControl("REINPUTITEMS");
-                if (strENVValue.Length > 5)
+                if (strENVValue.Length >= 5)
                 {
                     strREINPUTITEMS = strENVValue.Substring(0, 5);
                 }
