@@ -599,12 +599,15 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
                             subObjectToForm(strMsgKey);
                         }
                     }
-                    catch
+                    catch (Exception ex)
                     {
                         if (m_mdl_LMX.HaveTransaction())
                         {
                             m_mdl_LMX.Rollback();
                         }
+                        clsCommon.fcnWriteLogFile("CITAD.Modules.DuyetTraLoiTraSoatDen.frmLM_Approve.Reject", ex.Message);
+                        MessageBox1.Show(ex.Message, CITAD.Common.MessageBoxType.Error);
+                        subObjectToForm(strMsgKey);
                     }
                 }
 
