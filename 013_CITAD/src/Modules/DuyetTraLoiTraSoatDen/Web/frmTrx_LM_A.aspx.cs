@@ -661,10 +661,10 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
             }
             catch (System.Exception ex)
             {
-                // Exceptions are only logged. Rows that were not yet processed are not added to
-                // listRelation_No, so the caller may show the success message even though part of
-                // the batch was never approved.
+                // Exceptions are logged and reported in listRelation_No, so the caller shows the
+                // failure message when part of the batch was never approved.
                 clsCommon.fcnWriteLogFile("DuyetTraLoiTraSoatDen.subApprove", ex.Message);
+                listRelation_No.Add(clsCommon.fcnGetMessage("MORG42"));
             }
         }
 
