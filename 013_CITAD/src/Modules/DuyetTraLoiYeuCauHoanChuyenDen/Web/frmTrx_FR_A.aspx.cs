@@ -223,7 +223,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                         foreach (DataRow dr in dstFundReturn.Tables[0].Rows)
                         {
                             dr["No"] = nCount + 1;
-                            dr["LOAIGIAODICH"] = clsCommon.fcnGetMessage("HR".Contains(dr["MSG_KEY"].ToString()) ? "Trxmsg48" : "Trxmsg47");
+                            dr["LOAIGIAODICH"] = clsCommon.fcnGetMessage(dr["MSG_KEY"].ToString().Contains("HR") ? "Trxmsg48" : "Trxmsg47");
                             if (dr["MSG_KEY_X"] == DBNull.Value)
                                 dr["TINHTRANG"] = clsCommon.fcnGetStatus_S_Trx(dr["MSG_KEY"].ToString(), "TBLFUND_RETURN");
                             else
