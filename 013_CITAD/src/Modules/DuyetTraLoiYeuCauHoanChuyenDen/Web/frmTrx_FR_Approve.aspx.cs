@@ -207,6 +207,27 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
         }
         #endregion
 
+        private bool fcnCanReturn(TBLFUND_RETURN frInfo, TBLFUND_RETURNX frxInfo)
+        {
+            if (frInfo == null || frxInfo.RET_TRX_TYPE + "" != frInfo.TRX_TYPE + "" || frxInfo.RET_TRX_DATE + "" != frInfo.TRX_DATE + ""
+                || frxInfo.RET_O_CI_ID + "" != frInfo.O_CI_ID + "" || frxInfo.RET_SERIAL_NO + "" != frInfo.SERIAL_NO + "")
+            {
+                return false;
+            }
+            TBLSERVICE_LIST objService = new TBLSERVICE_LISTModule().GetByUniqueField("ID", frxInfo.TRX_TYPE);
+            if (objService == null || frInfo.ID == null || frInfo.ID.Length < 2)
+            {
+                return false;
+            }
+            string strServ = objService.SERV_CODE.ToUpper();
+            string strPrefix = frInfo.ID.Substring(0, 2);
+            if (!(((strServ == "HE" || strServ == "HT") && strPrefix == "HR") || ((strServ == "LE" || strServ == "LT") && strPrefix == "LR")))
+            {
+                return false;
+            }
+            return clsCommon.fcnGetSERV_CODE_Access(Session["gstrLoginID"].ToString(), 49, strServ);
+        }
+
         #region Nạp thông tin 1 bản ghi hoàn chuyển đến
         /// <summary>
         /// Nạp và hiển 1 lệnh hoàn chuyển đến.
@@ -724,7 +745,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 tblFund_RTurnInfo = tblFund_ReturnModule.GetById(hidFR_ID.Value, true);
 
                 string strERR;
-                bool bolIsAction = fcnIsAction(tblFund_RTurnXInfo, out strERR);
+                bool bolIsAction = fcnIsAction(tblFund_RTurnXInfo, out strERR) && fcnCanReturn(tblFund_RTurnInfo, tblFund_RTurnXInfo);
                 if (!bolIsAction)
                 {
                     tblFund_RTurnXModule.Commit();
@@ -761,7 +782,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 tblFund_RTurnXModule.SaveOrUpdate(tblFund_RTurnXInfo);
 
                 //Luu Log
-                if (clsCommon.fcnAudit(tblFund_RTurnXInfo.ID, (long)tblFund_RTurnInfo.O_CI_ID, hidUser_ID.Value, 6, Application["gstrCI_Date"].ToString(), tblFund_RTurnXInfo.TRX_STATUS, strMACX, strMessageX, string.Empty, "F", 6, tblFund_RTurnXInfo.SERIAL_NO, tblFund_RTurnXInfo.TRX_DATE, tblFund_RTurnXInfo.TRX_TYPE))
+                if (clsCommon.fcnAudit(tblFund_RTurnXInfo.ID, (long)tblFund_RTurnInfo.O_CI_ID, Session["gstrLoginID"].ToString(), 6, Application["gstrCI_Date"].ToString(), tblFund_RTurnXInfo.TRX_STATUS, strMACX, strMessageX, string.Empty, "F", 6, tblFund_RTurnXInfo.SERIAL_NO, tblFund_RTurnXInfo.TRX_DATE, tblFund_RTurnXInfo.TRX_TYPE))
                 {
                     tblFund_RTurnXModule.Commit();
 
@@ -770,6 +791,11 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
 
                     txtTrxStatus.Text = clsCommon.fcnGetStatus_S_Trx(tblFund_RTurnXInfo.ID, "TBLFUND_RETURNX");
                     txtUser_ID.Text = tblFund_RTurnXInfo.APPR_ID;
+                }
+                else
+                {
+                    tblFund_RTurnXModule.Rollback();
+                    return false;
                 }
                 hidMsg_Reason.Value = "";
                 return true;
@@ -816,6 +842,9 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 lblR_Indirect_Name.Text = "";
                 txtSerial_NO.Text = "";
                 txtTrx_DateX.Text = "";
+                txtSD_TIMEX.Text = "";
+                txtSendingTime.Text = "";
+                txtReject_Reason.Text = "";
                 txtTrx_Date.Text = "";
                 txtUser_ID.Text = "";
                 txtTrxStatus.Text = "";
