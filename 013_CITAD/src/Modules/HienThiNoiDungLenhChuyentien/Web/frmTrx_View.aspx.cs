@@ -648,7 +648,7 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                                 }
                             }
 
-                            if(!String.IsNullOrEmpty(consInf.KLN.ToString()))
+                            if(!String.IsNullOrEmpty(consInf.KLN))
                             {
                                 chkKiemToanNN.Checked = false;
                                 chkThanhTraTC.Checked = false;
@@ -1016,6 +1016,9 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
         protected void dgvMLNS_PageIndexChanging(object sender, GridViewPageEventArgs e)
         {
             dgvMLNS.PageIndex = e.NewPageIndex;
+            dgvMLNS.DataSource = this.ViewState["CurrentTable"];
+            dgvMLNS.DataBind();
+            CBOLTH_SelectedChanged();
         }
         
         /// <summary>
