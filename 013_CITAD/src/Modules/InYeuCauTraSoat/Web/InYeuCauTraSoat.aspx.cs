@@ -226,6 +226,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 				if (strStringToSign == "")
 				{
 					clsCommon.fcnWriteLogFileBankCode("InGiayBao.subUpdatePrinter", objTBLTRANSACTIONMSG_ORG.SERIAL_NO+"MakeMessage null");
+					objTBLTRANSACTIONMSG_ORGModule.Rollback();
 					return;
 				}
 
@@ -394,7 +395,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 			if (txtSoHieuGD.Text.Trim() != "") 
 				strWHERE += "AND tbl.SERIAL_NO like '%" + txtSoHieuGD.Text.Trim().Replace("'", "''") + "%'";
 			//Lọc số hiệu bút toán
-			if (txtSoButtoan.Text.Trim() != "") 
+			if (rdbTraSoatDi.Checked && txtSoButtoan.Text.Trim() != "") 
 				strWHERE += "AND tblTrans.RELATION_NO like '%" + txtSoButtoan.Text.Trim().Replace("'", "''") + "%'";
 
 			if (rdbTraSoatDi.Checked)
@@ -1163,8 +1164,8 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 					objTBLTRANSACTIONMSG_ORG = objTBLTRANSACTIONMSG_ORGModule.GetById(strMSGKEY_Year);
 
 					// The reply to this inquiry is looked up by the inquiry's serial number,
-					// sending bank, date and type. When none is found, objTBLLETTER_MSGX keeps its
-					// previous value.
+					// sending bank, date and type. When none is found, objTBLLETTER_MSGX and the
+					// reply fields are cleared.
 					strWHERE = " FROM TBLLETTER_MSGX WHERE ";
 					strWHERE += " LET_SERIAL_NO='" + fcnSqlText(objTBLLETTER_MSG.SERIAL_NO) + "'";
 					strWHERE += " AND LET_O_CI_ID='" + fcnSqlText(objTBLLETTER_MSG.O_CI_ID) + "'";
@@ -1174,6 +1175,11 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 					List<TBLLETTER_MSGX> lstTBLLETTER_MSGX = objTBLLETTER_MSGXModule.GetByQueryString(strWHERE);
 					if (lstTBLLETTER_MSGX.Count != 0)
 						objTBLLETTER_MSGX = lstTBLLETTER_MSGX[0];
+					else
+					{
+						objTBLLETTER_MSGX = null;
+						strTabledValue[29] = strTabledValue[30] = strTabledValue[31] = strTabledValue[32] = strTabledValue[34] = "";
+					}
 
 
 					drMsg["SERIAL_NO"] = objTBLLETTER_MSG.SERIAL_NO;
