@@ -182,9 +182,9 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
             TBLTRANSACTIONMSG_ORG objTBLTRANSACTIONMSG_ORG = new TBLTRANSACTIONMSG_ORG();
             // Tim den thong diep goc
             TBLTRANSACTIONMSG_ORGModule objTBLTRANSACTIONMSG_ORGModule = new TBLTRANSACTIONMSG_ORGModule();
-            if (!Convert.IsDBNull(objPRE_AUTH_DEBITX.O_CI_ID_ORG) &&
-                !Convert.IsDBNull(objPRE_AUTH_DEBITX.TRX_DATE_ORG) &&
-                !Convert.IsDBNull(objPRE_AUTH_DEBITX.SERIAL_NO_ORG)  )
+            if (objPRE_AUTH_DEBITX.O_CI_ID_ORG != null &&
+                objPRE_AUTH_DEBITX.TRX_DATE_ORG != null &&
+                objPRE_AUTH_DEBITX.SERIAL_NO_ORG != null  )
             {
                 string strSql = " FROM TBLTRANSACTIONMSG_ORG WHERE O_CI_ID= " + objPRE_AUTH_DEBITX.O_CI_ID_ORG + " ";
                 strSql = strSql + " AND TRX_DATE = " + objPRE_AUTH_DEBITX.TRX_DATE_ORG + " ";
