@@ -70,6 +70,10 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                     }
                 }
             }
+            else if (USE_ESIGN && m_objCITADSession.Count > 0 && Session["ESIGN_IS_APPROVE"] != null && (int)Session["ESIGN_IS_APPROVE"] == (int)CITAD.Common.ValidCertificate.VALID)
+            {
+                fcnInitESIGN_FUNCTION_INCOME();
+            }
         }
 
         protected void btnApprove_Click(object sender, EventArgs e)
