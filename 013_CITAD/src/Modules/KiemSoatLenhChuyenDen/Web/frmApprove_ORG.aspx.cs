@@ -561,7 +561,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 								rboTKThuHoi.Checked = true;
 							}
 						}
-						if (!String.IsNullOrEmpty(tmpIBPVST.KLN.ToString()))
+						if (!String.IsNullOrEmpty(tmpIBPVST.KLN))
 						{
 							chkKiemToanNN.Checked = false;
 							chkThanhTraTC.Checked = false;
