@@ -309,6 +309,16 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                 throw ex;
             }
         }
+        private bool fcnIsAllowedKey(string i_strMSG_KEY)
+        {
+            if (objCITADSession.IndexOf(i_strMSG_KEY) < 0)
+            {
+                return false;
+            }
+            IList<TBLTRANSACTIONMSG_ORG> lstMsg = mdlTBLTRANSACTIONMSG_ORG.GetByQueryString
+                ("FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY='" + i_strMSG_KEY.Replace("'", "''") + "' ");
+            return lstMsg.Count == 0 || fcnIsSERVICE_CODE(lstMsg[0].TRX_TYPE);
+        }
         private void CBOLTH_SelectedChanged()
         {
             bool blnIsPhi = string.Compare(this.cboLTH.SelectedValue, PHI_LEPHI_BO_NGANH) == 0;
@@ -990,7 +1000,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                             }
                         }
                         
-                        if (!string.IsNullOrEmpty(objVST.KLN.ToString()))
+                        if (!string.IsNullOrEmpty(objVST.KLN))
                         {
                             this.chkKiemToanNN.Checked = false;
                             this.chkThanhTraTC.Checked = false;
@@ -1420,7 +1430,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         /// </summary>
         protected void btnApprove_Click(object sender, EventArgs e)
         {
-            if (hidMsg_Key.Value.Trim().Length > 0)
+            if (hidMsg_Key.Value.Trim().Length > 0 && fcnIsAllowedKey(hidMsg_Key.Value.Trim()))
             {
                 try
                 {
@@ -1442,7 +1452,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         /// </summary>
         protected void btnReturn_Click(object sender, EventArgs e)
         {
-            if (hidMsg_Key.Value.Trim().Length > 0)
+            if (hidMsg_Key.Value.Trim().Length > 0 && fcnIsAllowedKey(hidMsg_Key.Value.Trim()))
             {
                 try
                 {
@@ -1464,7 +1474,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         /// </summary>
         protected void btnReject_Click(object sender, EventArgs e)
         {
-            if (hidMsg_Key.Value.Trim().Length > 0)
+            if (hidMsg_Key.Value.Trim().Length > 0 && fcnIsAllowedKey(hidMsg_Key.Value.Trim()))
             {
                 try
                 {
