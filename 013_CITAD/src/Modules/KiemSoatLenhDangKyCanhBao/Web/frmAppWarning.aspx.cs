@@ -481,9 +481,9 @@ namespace CITAD.Modules.KiemSoatLenhDangKyCanhBao.Web
             string strSQL = "";
             if (mydal.DataBaseType == eDataBaseType.ORACLE)
             {
-                // In Oracle, rownum is applied before ORDER BY. The row returned is therefore not
-                // surely the latest SD_TIME; only the SQL Server TOP 1 query sorts first.
-                strSQL = "SELECT * FROM TBLREG_WARNING_BALANCE where SUBSTR(RESPONSE_CODE,2,3)='000' and rownum <=1 ORDER BY SD_TIME DESC ";
+                // In Oracle, rownum is applied before ORDER BY, so the rows are sorted in an inner
+                // query and rownum then keeps the latest SD_TIME.
+                strSQL = "SELECT * FROM (SELECT * FROM TBLREG_WARNING_BALANCE where SUBSTR(RESPONSE_CODE,2,3)='000' ORDER BY SD_TIME DESC) where rownum <=1 ";
             }
             else
             {
@@ -699,23 +699,23 @@ namespace CITAD.Modules.KiemSoatLenhDangKyCanhBao.Web
 
             try
             {
-                // iActionID is taken from Session and removed right away. A second click, or
-                // btnOKRejectReason, without a fresh Return or Reject press returns here and does
-                // nothing.
+                // iActionID is taken from Session and removed once a reason is given. A second
+                // click, or btnOKRejectReason, without a fresh Return or Reject press returns here
+                // and does nothing.
                 if (Session["iActionID"] == null) { return; }
                 iActionID = int.Parse(Session["iActionID"].ToString());
 
-                #region Remove Key
-                Session.Remove("iActionID");
-                #endregion
-
-                // The reason check comes after iActionID has been removed. With an empty reason
-                // the user must press Return or Reject again before confirming.
+                // The reason check comes before iActionID is removed. With an empty reason the
+                // user can enter one and confirm without pressing Return or Reject again.
                 if (hidMsg_Reason.Value == "")
                 {
                     MessageBox1.Show(sRejectReasonRequireText);
                     return;
                 }
+
+                #region Remove Key
+                Session.Remove("iActionID");
+                #endregion
 
                 CurrentMSG_Key = Session["txtMsg_key"].ToString();
 
