@@ -73,7 +73,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                 arrId.Add(strId);
                 Session["arr_ID"] = arrId;
                 prcLoadFund_Return(0);
-                hidIndex.Value = "1";   
+                hidIndex.Value = "0";   
                 return;
             }
             ArrayList Arr_ID = new ArrayList();
@@ -84,7 +84,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
 
                 if (Arr_ID[i].ToString() == strId)
                 {
-                    index = i + 1;
+                    index = i;
                     prcLoadFund_Return(i);
                     hidIndex.Value = index.ToString();
                     flag = true;
@@ -96,7 +96,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                 Arr_ID.Add(strId);
                 Session["arr_ID"] = Arr_ID;
                 prcLoadFund_Return(Arr_ID.Count - 1);
-                hidIndex.Value = Arr_ID.Count.ToString();
+                hidIndex.Value = (Arr_ID.Count - 1).ToString();
             }
         }
 
@@ -785,6 +785,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                 {
                     if (o_arrErr.Count > 0) MessageBox1.Show(o_arrErr);
                     btnReject.Enabled = false;
+                    ReturnModule.Rollback();
                     return blnIsAction;
                 }
 
@@ -825,6 +826,11 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                     btnReject.Enabled = false;
                     btnApprove.Enabled = false;
                 }
+                else
+                {
+                    ReturnModule.Rollback();
+                    return false;
+                }
                 txtTrx_Status.Text = clsCommon.fcnGetStatus_S_Trx(objReturn.ID, "TBLFUND_RETURN");
                 txtUser_ID.Text = Session["gstrLoginID"].ToString();
                 hidMsg_Reason.Value = "";
@@ -863,6 +869,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                 {
                     if (o_arrErr.Count > 0) MessageBox1.Show(o_arrErr);
                     btnReturn.Enabled = false;
+                    ReturnModule.Rollback();
                     return blnIsAction;
                 }
 
@@ -890,6 +897,11 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
                     btnReject.Visible = false;
                     btnApprove.Enabled = false;
                     
+                }
+                else
+                {
+                    ReturnModule.Rollback();
+                    return false;
                 }
 
                 txtTrx_Status.Text = clsCommon.fcnGetStatus_S_Trx(objReturn.ID, "TBLFUND_RETURN");
