@@ -439,8 +439,8 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
 
         }
         /// <summary>
-        /// Exceptions are only logged, so items processed before an exception keep their result,
-        /// and the error list may be incomplete.
+        /// An exception is logged and adds Trxmsg4 to the error list; items processed before it
+        /// keep their result.
         /// </summary>
         private void subApprove(ArrayList arrMsgKey, ArrayList arrOldMac, ArrayList arrESIGN, out ArrayList listRelation_No)
         {
@@ -472,6 +472,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
             catch (Exception ex)
             {
                 clsCommon.fcnWriteLogFile("KiemSoatLenhTraSoat.frmLetterMsgApprove_List.subApprove", ex.Message);
+                listRelation_No.Add(clsCommon.fcnGetMessage("Trxmsg4"));
             }
         }
         private void subApprove()
@@ -716,10 +717,11 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
                 Menu1.Items[MENUITEM_APPROVE].Enabled = false;
                 return;
             }
-            // Each data row receives the content to be signed, built from its key.
+            // Each approvable data row receives the content to be signed, built from its key.
             foreach (GridViewRow gvr in grvTrxList.Rows)
             {
-                if (gvr.RowType == DataControlRowType.DataRow)
+                if (gvr.RowType == DataControlRowType.DataRow
+                    && fcnCheckApprove(m_mdlTBLLETTER_MSG.GetById(grvTrxList.DataKeys[gvr.RowIndex]["ID"].ToString())))
                 {
                     ((HiddenField)gvr.FindControl("hidESIGN_MESSAGE")).Value =
                         clsCommon.fcnMakeESIGN_CONTENT(grvTrxList.DataKeys[gvr.RowIndex]["ID"].ToString());
