@@ -412,7 +412,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                 if (tbltrx.RV_CODE != null)
                 {
                     var mdlTBLCI_LIST = new TBLCI_LISTModule();
-                    var rvs = mdlTBLCI_LIST.GetByQueryString($"FROM TBLCI_LIST WHERE CI_CODE = '{tbltrx.RV_CODE}'");
+                    var rvs = mdlTBLCI_LIST.GetByQueryString($"FROM TBLCI_LIST WHERE CI_CODE = '{tbltrx.RV_CODE.Replace("'", "''")}'");
                     if (rvs.Count > 0)
                     {
                         var rv = rvs[0];
@@ -655,7 +655,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                             }
                         }
 
-                        if (!string.IsNullOrEmpty(vstChiTiet.KLN.ToString()))
+                        if (!string.IsNullOrEmpty(vstChiTiet.KLN))
                         {
                             chkKiemToanNN.Checked = false;
                             chkThanhTraTC.Checked = false;
@@ -1090,7 +1090,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
             {
                 string strREINPUTITEMS = "";
                 string rst = clsCommon.fcnGetENVControl("REINPUTITEMS");
-                if (rst.Length > 5)
+                if (rst.Length >= 5)
                 {
                     strREINPUTITEMS = rst.Substring(0, 5);
                 }
@@ -1464,6 +1464,9 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
         protected void dgvMLNS_PageIndexChanging(object sender, GridViewPageEventArgs e)
         {
             dgvMLNS.PageIndex = e.NewPageIndex;
+            dgvMLNS.DataSource = (DataTable)ViewState["CurrentTable"];
+            dgvMLNS.DataBind();
+            CBOLTH_SelectedChanged();
         }
 
         #endregion
