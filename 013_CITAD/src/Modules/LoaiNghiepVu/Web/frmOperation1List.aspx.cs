@@ -195,6 +195,7 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
 
         protected void Page_Load(object sender, EventArgs e)
         {
+            subSetAction();
             if (!this.IsPostBack)
             {
                 subLoadOperation1List(0);
