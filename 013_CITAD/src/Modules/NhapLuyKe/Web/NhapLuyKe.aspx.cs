@@ -874,7 +874,14 @@ namespace CITAD.Modules.NhapLuyKe.Web
             }
             else
             {
-                subSave();
+                try
+                {
+                    subSave();
+                }
+                catch (FormatException)
+                {
+                    MessageBox1.Show(clsCommon.fcnGetMessage("MSG001"));
+                }
             }
         }
         protected void rdbYear_CheckedChanged(object sender, EventArgs e)
@@ -894,14 +901,14 @@ namespace CITAD.Modules.NhapLuyKe.Web
             subSetButtons();
             string issue_DateFrom = dtpDate.Text.Trim();
             DateTime result;
-            // An empty date skips the error but still reaches Substring, which throws on empty
-            // text.
+            // An empty date skips the error and the load, so Substring below only sees a parsed
+            // date.
             if (dtpDate.Text.Trim() != "" && !DateTime.TryParseExact(dtpDate.Text.Trim(), "dd/MM/yyyy", null, DateTimeStyles.None, out result))
             {
                 MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"),CITAD.Common.MessageBoxType.Error);
                 return;
             }
-            else
+            else if (dtpDate.Text.Trim() != "")
             {
                 string sDate = issue_DateFrom.Substring(6, 4) + issue_DateFrom.Substring(3, 2) + issue_DateFrom.Substring(0, 2);
                 fncLoadData(sDate);
