@@ -39,6 +39,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 {
                     objCITADSession.Remove(objTransMsgInfo.ID);
                     MessageBox1.Show("MORG100: " + CITAD.Common.clsCommon.fcnGetMessage("MORG100") + objTransMsgInfo.RELATION_NO, CITAD.Common.MessageBoxType.Warning);
+                    objTransMsgModule.Rollback();
                     return false;
                 }
                 CitadDBAction mintStatus = CitadDBAction.READONLY;
@@ -265,6 +266,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 {
                     objCITADSession.Remove(objTransMsgInfo.ID);
                     MessageBox1.Show("MORG100: " + CITAD.Common.clsCommon.fcnGetMessage("MORG100") + objTransMsgInfo.RELATION_NO, CITAD.Common.MessageBoxType.Warning);
+                    objTransMsgModule.Rollback();
                     return false;
                 }
                 CitadDBAction mintStatus = CitadDBAction.READONLY;
