@@ -116,7 +116,9 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 {
                     if (this.txtOCI_Code.Text + "" != "")
                     {
-                        hidO_CI_ID.Value = clsCommon.fcnGetCIName_ByCICode(this.txtOCI_Code.Text.Trim());
+                        IList<TBLCI_LIST> v_O_List = cCI_LISTModule.GetByQueryString("FROM TBLCI_LIST WHERE CI_CODE = '" + this.txtOCI_Code.Text.Trim().Replace("'", "''") + "'");
+                        if (v_O_List.Count > 0)
+                            hidO_CI_ID.Value = v_O_List[0].ID.ToString();
                     }
                     else
                         o_arrErr.Add(clsCommon.fcnGetMessage("MORG10"));
@@ -162,7 +164,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     {
                         TBLCI_LIST cLST_CINAPPRB = v_C_List[0];
                         if (cLST_CINAPPRB.DIRECT_TYPE != "1")   //1: Trực tiếp
-                            clsCommon.fcnGetMessage("MSG512");
+                            o_arrErr.Add(clsCommon.fcnGetMessage("MSG512"));
                         else
                         {
                             this.txtRCI_Code.Text = cLST_CINAPPRB.CI_CODE;
@@ -586,7 +588,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     string str2 = dtpTRX_Date.Text.TrimEnd(trim2);
                     string str4 = dtpTRX_Date.Text.Trim();
 
-                    if (str2 == null)
+                    if (str2.Length == 0)
                     {
                         if (Session["gstrLanguage"].ToString() == "en-US")
                         {
@@ -659,7 +661,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                         }
                         if (txtLaiSuat.Text.Length < 5)
                         {
-                            string[] sLaisuat = txtLaiSuat.Text.Split(',');
+                            string[] sLaisuat = (txtLaiSuat.Text + ",").Split(',');
 
                             if (sLaisuat[0].Length < 2)
                             {
@@ -891,7 +893,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     }
                 }
 
-                if (txtRCI_Code.Text.Substring(2, 3) == "701" || txtR_Indirect_Code.Text.Substring(2, 3) == "701")
+                if (txtRCI_Code.Text.PadRight(5).Substring(2, 3) == "701" || txtR_Indirect_Code.Text.PadRight(5).Substring(2, 3) == "701")
                 {
                     // Kiểm tra sử dụng ngày hiện tại làm mốc ngày hiệu lực
                     if (!chkKBNN.Checked && validDate <= openDate)
@@ -917,13 +919,14 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 if (chkKBNN.Checked)
                 {
                     decimal v_Count = 0;
-                    decimal v_Amount = decimal.Parse(txtAmount.Text.Trim().Replace(",", "").Replace(".", "").Replace("_", ""));
+                    decimal v_Amount = 0;
+                    decimal.TryParse(txtAmount.Text.Trim().Replace(",", "").Replace(".", "").Replace("_", ""), out v_Amount);
 
                     //Ngay giao dich
                     DateTime v_TRXDate = Convert.ToDateTime(txtDate.Text);
 
                     //Kiem tra tai khoan NH phoc vu thuoc hoac khong thuoc KBNN
-                    if (txtR_Indirect_Code.Text.Substring(2, 3) == "701" || txtRCI_Code.Text.Substring(2, 3) == "701")
+                    if (txtR_Indirect_Code.Text.PadRight(5).Substring(2, 3) == "701" || txtRCI_Code.Text.PadRight(5).Substring(2, 3) == "701")
                     {
                         if (clsCommon.fcnCheckTaiKhoanKBNN(txtRV_ACCNT.Text.Trim()) == false)
                         //Truong hop tai khoan NH phuc vu nguoi nhan khong thuoc KBNN
@@ -967,9 +970,13 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     }
                     else
                     {
-                        DateTime v_NNT = Convert.ToDateTime(txtNNT.Text);
+                        DateTime v_NNT;
 
-                        if (v_TRXDate < v_NNT)
+                        if (!DateTime.TryParse(txtNNT.Text, out v_NNT))
+                        {
+                            o_arrErr.Add(clsCommon.fcnGetMessage("Vmsg20"));
+                        }
+                        else if (v_TRXDate < v_NNT)
                         {
                             o_arrErr.Add("Ngày nộp thuế phải nhỏ hơn hoặc bằng ngày giao dịch !!!");
                         }
@@ -1019,7 +1026,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     else
                     {
                         #region Phục vụ việc thu phí bộ ngành
-                        if (txtRCI_Code.Text.Substring(2, 3) == "701" || txtR_Indirect_Code.Text.Substring(2, 3) == "701")
+                        if (txtRCI_Code.Text.PadRight(5).Substring(2, 3) == "701" || txtR_Indirect_Code.Text.PadRight(5).Substring(2, 3) == "701")
                         {
                             //TRUONG HOP PHOI HOP THU NSNN THI LAY MOT PHAN TEN CO QUAN THU VAO TEN NGUOI NHAN 
                             string v_str;
@@ -1163,10 +1170,11 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                             string v_strSTN = v_txtSTN.Text.Trim().Replace(",", "").Replace(".", "").Replace("_", "");
                             if (!string.IsNullOrEmpty(v_strSTN))
                             {
-                                decimal v_decSTN = decimal.Parse(v_strSTN);
+                                decimal v_decSTN = 0;
+                                decimal.TryParse(v_strSTN, out v_decSTN);
                                 if (v_decSTN <= 0 && string.IsNullOrEmpty(v_Arr_Error_MLNS[9]))
                                     v_Arr_Error_MLNS[9] = "Chi tiết số tiền phải lớn hơn 0";
-                                v_Count = v_Count + decimal.Parse(v_strSTN);
+                                v_Count = v_Count + v_decSTN;
 
                             }
                             else if (string.IsNullOrEmpty(v_Arr_Error_MLNS[10]))
