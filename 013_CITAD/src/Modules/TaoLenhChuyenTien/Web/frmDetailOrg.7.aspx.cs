@@ -793,31 +793,31 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 {
                     sXMLString = "<?xml" + " version=\"1.0\" ?>";
                     sXMLString += "<VST>";
-                    sXMLString += "<STC>" + objVst.STC + "</STC>";
-                    sXMLString += "<SCT>" + objVst.SCT + "</SCT>";
-                    sXMLString += "<KCT>" + objVst.KCT + "</KCT>";
-                    sXMLString += "<TNT>" + objVst.TNT + "</TNT>";
-                    sXMLString += "<DNT>" + objVst.DNT + "</DNT>";
-                    sXMLString += "<MST>" + objVst.MST + "</MST>";
-                    sXMLString += "<MDB>" + objVst.MDB + "</MDB>";
-                    sXMLString += "<CQT>" + objVst.CQT + "</CQT>";
-                    sXMLString += "<TCQ>" + objVst.TCQ + "</TCQ>";
-                    sXMLString += "<NNT>" + objVst.NNT + "</NNT>";
-                    sXMLString += "<LTH>" + objVst.LTH + "</LTH>";
-                    sXMLString += "<TKN>" + objVst.MDT + "</TKN>";
-                    sXMLString += "<KLN>" + objVst.KLN + "</KLN>";
+                    sXMLString += "<STC>" + fcnXmlEscape(objVst.STC) + "</STC>";
+                    sXMLString += "<SCT>" + fcnXmlEscape(objVst.SCT) + "</SCT>";
+                    sXMLString += "<KCT>" + fcnXmlEscape(objVst.KCT) + "</KCT>";
+                    sXMLString += "<TNT>" + fcnXmlEscape(objVst.TNT) + "</TNT>";
+                    sXMLString += "<DNT>" + fcnXmlEscape(objVst.DNT) + "</DNT>";
+                    sXMLString += "<MST>" + fcnXmlEscape(objVst.MST) + "</MST>";
+                    sXMLString += "<MDB>" + fcnXmlEscape(objVst.MDB) + "</MDB>";
+                    sXMLString += "<CQT>" + fcnXmlEscape(objVst.CQT) + "</CQT>";
+                    sXMLString += "<TCQ>" + fcnXmlEscape(objVst.TCQ) + "</TCQ>";
+                    sXMLString += "<NNT>" + fcnXmlEscape(objVst.NNT) + "</NNT>";
+                    sXMLString += "<LTH>" + fcnXmlEscape(objVst.LTH) + "</LTH>";
+                    sXMLString += "<TKN>" + fcnXmlEscape(objVst.MDT) + "</TKN>";
+                    sXMLString += "<KLN>" + fcnXmlEscape(objVst.KLN) + "</KLN>";
 
                     if (objVst.VSTDs != null && objVst.VSTDs.Count > 0)
                     {
                         foreach (CITAD.Common.VSTD objVstd in objVst.VSTDs)
                         {
                             sXMLString += "<VSTD>";
-                            sXMLString += "<STK>" + objVstd.STK + "</STK>";
-                            sXMLString += "<NTK>" + objVstd.NTK + "</NTK>";
-                            sXMLString += "<NDN>" + objVstd.NDN + "</NDN>";
-                            sXMLString += "<MCH>" + objVstd.MCH + "</MCH>";
-                            sXMLString += "<MND>" + objVstd.MND + "</MND>";
-                            sXMLString += "<STN>" + objVstd.STN + "</STN>";
+                            sXMLString += "<STK>" + fcnXmlEscape(objVstd.STK) + "</STK>";
+                            sXMLString += "<NTK>" + fcnXmlEscape(objVstd.NTK) + "</NTK>";
+                            sXMLString += "<NDN>" + fcnXmlEscape(objVstd.NDN) + "</NDN>";
+                            sXMLString += "<MCH>" + fcnXmlEscape(objVstd.MCH) + "</MCH>";
+                            sXMLString += "<MND>" + fcnXmlEscape(objVstd.MND) + "</MND>";
+                            sXMLString += "<STN>" + fcnXmlEscape(objVstd.STN) + "</STN>";
                             sXMLString += "</VSTD>";
                         }
                     }
@@ -830,6 +830,15 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                     clsCommon.fcnWriteLogFile("TaoLenhChuyenTien.frmDetailOrg.CreateXMLString", ex.Message);
                     return sXMLString;
                 }
+            }
+
+            private static string fcnXmlEscape(object oValue)
+            {
+                if (oValue == null)
+                {
+                    return "";
+                }
+                return System.Security.SecurityElement.Escape(oValue.ToString());
             }
 
             private bool fcnCheckPhoiHopThu(string sO_CI_CODE, string sO_INDIRECT_CODE)
