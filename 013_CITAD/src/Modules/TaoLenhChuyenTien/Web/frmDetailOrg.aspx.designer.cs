@@ -400,7 +400,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web {
                                 rboTKThuHoi.Checked = true;
                             }
                         }
-                        if (!string.IsNullOrEmpty(tTAX.KLN.ToString()))
+                        if (!string.IsNullOrEmpty(tTAX.KLN + ""))
                         {
                             if (tTAX.KLN.Equals("01"))
                             {
