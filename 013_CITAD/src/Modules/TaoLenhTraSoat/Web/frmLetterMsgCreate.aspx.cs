@@ -1088,16 +1088,22 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                             l_objMsg.MAC = clsCommon.fcnCreateMAC(l_strMessage, (String)l_objMsg.TRX_STATUS, (int)l_objMsg.PROCESS, "", "");
                             m_mdlTBLLETTER_MSG.SaveOrUpdate(l_objMsg);
 
-                            subSaveTransactionMsgAudit(l_objMsg, eFormStatus.Insert, l_strMessage);
+                            if (!subSaveTransactionMsgAudit(l_objMsg, eFormStatus.Insert, l_strMessage))
+                            {
+                                throw new Exception("TaoLenhTraSoat.SaveAudit");
+                            }
 
                             m_mdlTBLLETTER_MSG.Commit();
                             m_objCITADSession.Add(m_objLetterMsg.ID.ToString());
                             subObjectToForm(m_objLetterMsg);
                             hidMsg_Key.Value = m_objLetterMsg.ID;
                         }
-                        catch
+                        catch (Exception ex)
                         {
                             m_mdlTBLLETTER_MSG.Rollback();
+                            clsCommon.fcnWriteLogFile("TaoLenhTraSoat.Save", ex.Message);
+                            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
+                            return;
                         }
                     }
                     else
@@ -1124,7 +1130,10 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                                     m_objLetterMsg.MAC = l_MAC;
                                     m_objLetterMsg = m_mdlTBLLETTER_MSG.SaveOrUpdate(m_objLetterMsg);
                                     //Audit all action
-                                    subSaveTransactionMsgAudit(m_objLetterMsg, eFormStatus.Update, l_strMessage);
+                                    if (!subSaveTransactionMsgAudit(m_objLetterMsg, eFormStatus.Update, l_strMessage))
+                                    {
+                                        throw new Exception("TaoLenhTraSoat.SaveAudit");
+                                    }
 
                                     m_mdlTBLLETTER_MSG.Commit();
                                     subObjectToForm(m_objLetterMsg);
@@ -1136,13 +1145,17 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                                     hidMsg_Key.Value = m_objLetterMsg.ID;
                                     btnSave.Enabled = false;
                                     MessageBox1.Show("Trxmsg55: " + clsCommon.fcnGetMessage("Trxmsg55"), MessageBoxType.Warning);
+                                    m_mdlTBLLETTER_MSG.Rollback();
                                     return;
                                 }
                             }
                         }
-                        catch
+                        catch (Exception ex)
                         {
                             m_mdlTBLLETTER_MSG.Rollback();
+                            clsCommon.fcnWriteLogFile("TaoLenhTraSoat.Save", ex.Message);
+                            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
+                            return;
                         }
                     }
                     btnDelete.Enabled = true;
@@ -1191,7 +1204,10 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                             m_mdlTBLLETTER_MSG.Flush();
                             String l_strMessage = clsCommon.fcnMakeMessage(m_objLetterMsg.ID);
                             //Audit all action
-                            subSaveTransactionMsgAudit(m_objLetterMsg, eFormStatus.Delete, l_strMessage);
+                            if (!subSaveTransactionMsgAudit(m_objLetterMsg, eFormStatus.Delete, l_strMessage))
+                            {
+                                throw new Exception("TaoLenhTraSoat.SaveAudit");
+                            }
                             m_mdlTBLLETTER_MSG.Commit();
                             String l_strNextKey = m_objCITADSession.NextItem(l_strKey);
                             m_objCITADSession.Remove(l_strKey);
@@ -1226,9 +1242,11 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                         MessageBox1.Show("BMSG02: " + clsCommon.fcnGetMessage("bMsg02"), MessageBoxType.Error);
                     }
                 }
-                catch
+                catch (Exception ex)
                 {
                     m_mdlTBLLETTER_MSG.Rollback();
+                    clsCommon.fcnWriteLogFile("TaoLenhTraSoat.Delete", ex.Message);
+                    MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
                 }
             }
             catch (Exception ex)
