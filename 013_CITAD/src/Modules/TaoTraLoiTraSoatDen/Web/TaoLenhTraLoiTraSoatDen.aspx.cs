@@ -219,6 +219,8 @@ namespace CITAD.Modules.TaoTraLoiTraSoatDen.Web
                          {
                              btnReply.Enabled = false;
                              MessageBox1.Show("TRXMSG4: " + CITAD.Common.clsCommon.fcnGetMessage("Trxmsg4"), CITAD.Common.MessageBoxType.Warning);
+                             m_mdl_LMX.Rollback();
+                             return;
                          }
                         // Update lại nội dung thông điệp lỗi hủy trả lời
                          if (clsCommon.fcnCheckLength(txtLetter_ContentX.Text, 210))
