@@ -829,6 +829,11 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                                 lblR_CI_Name.Text = tblCList.CI_NAME;
                             }
                         }
+                        else
+                        {
+                            moduleFRX.Rollback();
+                            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
+                        }
                     }
                     catch (Exception ex)
                     {
@@ -993,6 +998,11 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                             txtTrxStatus.Text = clsCommon.fcnGetStatus_S_Trx(objFundRX.ID, "TBLFUND_RETURNX");
                             txtUser_ID.Text = objFundRX.ORIG_ID;
 
+                        }
+                        else
+                        {
+                            moduleFRX.Rollback();
+                            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
                         }
                     }
                     catch (Exception ex)
