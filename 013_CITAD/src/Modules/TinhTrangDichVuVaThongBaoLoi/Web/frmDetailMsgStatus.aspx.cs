@@ -74,9 +74,10 @@ namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
 				}
 				catch (Exception)
 				{
-					// On failure the changes are rolled back and the exception is dropped; the
-					// user is still redirected to the list with no error shown.
+					// On failure the changes are rolled back and the exception is passed on, so
+					// the user is not redirected to the list.
 					l_objTBLSTATUS_LISTModule.Rollback();
+					throw;
 				}
 			}
 			Response.Redirect("frmMsgStatus.aspx");
