@@ -100,6 +100,7 @@ namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
                 catch (Exception ex)
                 {
                     tlMdl.Rollback();
+                    throw;
                 }
             }
             Response.Redirect("frmService.aspx");
