@@ -62,7 +62,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                 {
                     sql += "  c.ci_code + '-' + c.ci_name as rci, ";
                     sql += " convert(decimal, t.amount) as amount, ";
-                    sql += " substring(t.reference, 10, 10) as reference, ";
+                    sql += " substring(t.reference, 11, 10) as reference, ";
                     sql += " (CASE WHEN t.PROCESS <> 9 THEN (SELECT NAME_V FROM TBLSTATUS_LIST WHERE ID = t.PROCESS) ELSE (SELECT RESPONSE_CODE + ':' + DESCRIPTION_V FROM tbllistresponsecode WHERE RESPONSE_CODE = t.RESPONSE_CODE) END) STATUS ";
                 }
                 sql += " from tbltransactionmsg_org t ";
@@ -127,7 +127,7 @@ namespace CITAD.Modules.ZENTARELGovBond.Web
                     sql += "  c.ci_code + '-' + c.ci_name as rci, ";
                     sql += "  c1.ci_code + '-' + c1.ci_name as oci, ";
                     sql += " convert(decimal, t.amount) as amount, ";
-                    sql += " substring(t.reference, 10, 10) as reference, ";
+                    sql += " substring(t.reference, 11, 10) as reference, ";
                     sql += " (CASE WHEN t.PROCESS <> 9 THEN (SELECT NAME_V FROM TBLSTATUS_LIST WHERE ID = t.PROCESS) ELSE (SELECT RESPONSE_CODE + ':' + DESCRIPTION_V FROM tbllistresponsecode WHERE RESPONSE_CODE = t.RESPONSE_CODE) END) STATUS ";
                 }
                 sql += " from tbltransactionmsg_org t ";
