@@ -335,15 +335,14 @@ namespace CITAD.Web
             // either end are trimmed.
             if (strSTEP == "2")
             {
-                // Plain text replace also strips "27" inside larger IDs, for example 127 becomes 1
-                // and 270 becomes 0.
-                strMenu = strMenu.Replace(C_lngMenuInitializing.ToString(), "");
+                // Only the exact ID is removed; larger IDs such as 127 or 270 are kept.
+                strMenu = String.Join(",", Array.FindAll(strMenu.Split(','), s => s.Trim() != C_lngMenuInitializing.ToString()));
                 strMenu = strMenu.Replace(",,", ",");
                 if (strMenu.Trim().IndexOf(",") == 0)
                 {
                     strMenu = strMenu.Trim().Substring(1);
                 }
-                if (strMenu.Trim().IndexOf(",") == (strMenu.Trim().Length - 1))
+                if (strMenu.Trim().EndsWith(","))
                 {
                     strMenu = strMenu.Trim().Substring(0, strMenu.Trim().Length - 1);
                 }
