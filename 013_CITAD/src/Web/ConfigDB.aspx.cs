@@ -175,7 +175,7 @@ namespace CITAD.Web
             TBLUSER_LOGModule mdlUserLog = new TBLUSER_LOGModule();
             try
             {
-                // With the database marked down, nothing is written and the session keys are kept.
+                // With the database marked down, nothing is written.
                 if (Application["isDBConnected"] != "0")
                 {
                     string loginUser = (string)Session["gstrLoginID"];
@@ -197,6 +197,10 @@ namespace CITAD.Web
                 if (mdlUserLog.HaveTransaction())
                     mdlUserLog.Rollback();
                 clsCommon.fcnWriteLogFile("Master.subLogoff", ex.Message);
+            }
+            finally
+            {
+                subRemoveSession();
             }
         }
     }
