@@ -348,6 +348,10 @@ namespace CITAD.Web.Modules.CIGATEWAY_Monitoring
             else
             {
                 _InputStringDate = _InputStringDate.Trim();
+                if (_InputStringDate.Length < 10)
+                {
+                    return "";
+                }
                 string returnDateString = "";
                 string _strDay = _InputStringDate.Substring(0, 2);
                 string _strMonth = _InputStringDate.Substring(3, 2);
