@@ -266,7 +266,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 TBLSERVICE_LISTModule m_mdlSV_LIST = new TBLSERVICE_LISTModule();
 
                 objSV_LIST = m_mdlSV_LIST.GetByUniqueField("ID", dtbrow["TRX_TYPE_ORG"]);
-                if (Session["gstrLanguage"].ToString().ToUpper() == "VI-VN")
+                if (Convert.ToString(Session["gstrLanguage"]).ToUpper() == "VI-VN")
                 {
                     lblSERV_NAME.Text = clsCommon.fcnGetServiceName(objSV_LIST.SERV_CODE, "vi-VN");
                 }
@@ -598,6 +598,8 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
 
             rdbAccept.Checked = false;
             rdbReject.Checked = false;
+            txtReject_Reason.Text = "";
+            txtReject_Reason.Enabled = true;
 
         }
         #endregion prcResetValueOfControl
