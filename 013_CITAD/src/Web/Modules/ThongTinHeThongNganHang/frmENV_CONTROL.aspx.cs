@@ -95,6 +95,10 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
                     objENV_CONTROLModule.Update(objENV_CONTROL);
                     objENV_CONTROLModule.Commit();
                 }
+                else
+                {
+                    objENV_CONTROLModule.Rollback();
+                }
             }
             catch (Exception ex)
             {
