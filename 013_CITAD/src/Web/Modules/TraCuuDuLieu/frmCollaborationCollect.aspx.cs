@@ -101,7 +101,10 @@ namespace CITAD.Web.Modules.TraCuuDuLieu
                     l_strCondition = l_strCondition + " USED <> 'U' ";
                 }
             }
-            l_strCondition = " WHERE " + l_strCondition;
+            if (l_strCondition.Trim() != "")
+            {
+                l_strCondition = " WHERE " + l_strCondition;
+            }
             return l_strCondition;
         }
 
