@@ -38,6 +38,12 @@ namespace CrystalDecisions.CrystalReports.Engine
             FileName = filename;
         }
 
+        /// <summary>Lets go of the template; the document is not shown again after this.</summary>
+        public void Close()
+        {
+            FileName = null;
+        }
+
         public Database Database
         {
             get { return database; }

@@ -31,7 +31,7 @@ namespace CITAD.Web.Modules.ViewReport
                 // written to session, so the session keys below need not exist in this mode.
                 if (Request.QueryString["mode"] != null && Request.QueryString["mode"].ToString() == "init")
                 {
-                    rpt.FileName = "BAOCAO/InitReport.rpt";
+                    rpt.FileName = Server.MapPath("BAOCAO/InitReport.rpt");
                     crvBaoCao.ReportSource = rpt;
                     return;
                 }
@@ -143,6 +143,13 @@ namespace CITAD.Web.Modules.ViewReport
                 return false;
             return (target.Scheme == Uri.UriSchemeHttp || target.Scheme == Uri.UriSchemeHttps)
                 && string.Equals(target.Host, Request.Url.Host, StringComparison.OrdinalIgnoreCase);
+        }
+
+        protected override void OnUnload(EventArgs e)
+        {
+            rpt.Close();
+            rpt.Dispose();
+            base.OnUnload(e);
         }
 
         #region GetBaseURL
