@@ -84,6 +84,7 @@ namespace CITAD.Web.Popup
                 item = new TBLCQT();
                 item.MA_CQTHU = row["MA_CQTHU"].ToString();
                 item.NAME_V = row["NAME_V"].ToString();
+                item.NAME_E = row["NAME_E"].ToString();
                 lstResult.Add(item);
             }
             return lstResult;
