@@ -120,10 +120,14 @@ namespace Bririria.Utils.Vein
         public int CheckData(byte[] data)
         {
             byte[] code = new byte[16];
-            code = EncodeData(data);
+            int offset = Data.SERVICE_CODE_LENGTH + Data.SOFTWARE_CODE_LENGTH + Data.USERNAME_LENGTH;
+            byte[] copy = (byte[])data.Clone();
+            for (int i = 0; i < 16; i++)
+                copy[offset + i] = 0;
+            code = EncodeData(copy);
 
             for (int i = 0; i < 16; i++)
-                if (code[i] != data[60 + i])
+                if (code[i] != data[offset + i])
                     return (1);
             return (0);
         }
