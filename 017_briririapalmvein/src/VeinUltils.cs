@@ -363,13 +363,13 @@ namespace bririria.palmvein
 
             if (iResult == -9)
             {
-                // The buffer size is one byte per row, so the text the native call writes must fit
-                // in dataTable.Rows.Count bytes.
-                byte[] listcandidate = new byte[dataTable.Rows.Count];
+                // The buffer holds every template index (two per row), each with its separator,
+                // plus the terminator.
+                byte[] listcandidate = new byte[num_row * 2 * ((num_row * 2).ToString().Length + 1) + 1];
                 int candidate_size = GetAllCandidate(listcandidate);
                 string result_list_candidate = Encoding.UTF8.GetString(listcandidate);                
                 // The candidate text ends at the first '$'; IndexOf returns -1 and Substring
-                // throws if no '$' falls within the buffer, which holds one byte per row.
+                // throws if no '$' falls within the buffer.
                 result_list_candidate = result_list_candidate.Substring(0, result_list_candidate.IndexOf('$'));
                 // Candidate indexes are separated by a backslash and use the same two-per-row
                 // numbering as the match result.
