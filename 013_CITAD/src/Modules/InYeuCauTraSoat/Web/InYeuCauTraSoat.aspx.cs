@@ -283,7 +283,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 
 			clsDAL objDAL = new clsDAL();
 			// The substring function name differs by database: SUBSTRING on SQL Server, SUBSTR on
-			// Oracle. Only the print-flag filters built with strSUBSTR follow this choice.
+			// Oracle.
 			string strSUBSTR = "SUBSTR";
 			if (objDAL.DataBaseType == eDataBaseType.MSSQL)
 			{
@@ -452,7 +452,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 					strWHERE = strWHERE + " AND TBLCI.CI_CODE Like '%" + txtOCI_Code.Text.Trim().Replace("'", "''") + "%' ";
 				}
 				// Replies are listed only when character 6 (1-based) of their TRX_STATUS is '1'.
-				strWHERE += "AND SUBSTR(tbl.TRX_STATUS, 6, 1) = '1' ";
+				strWHERE += "AND " + strSUBSTR + "(tbl.TRX_STATUS, 6, 1) = '1' ";
 			}
 			else if (rdbTraSoatDen.Checked)
 			{
@@ -733,6 +733,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 				strWHERE += " AND SUBSTR(tbl.TRX_STATUS, 6, 1) = '1' ";
 				strWHERE += "and tbl.Msg_Key IN (" + strOut + ") ";
 
+				if (objDAL.DataBaseType == eDataBaseType.MSSQL) strWHERE = strWHERE.Replace("SUBSTR(", "SUBSTRING(");
 				DataSet ds = new DataSet();
 				ds = objDAL.fcnExecQuery(strWHERE);
 
@@ -1096,6 +1097,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 					strWHERE += "AND tbl.Msg_Key IN (" + strOut + ") ";
 				}
 
+				if (objDAL.DataBaseType == eDataBaseType.MSSQL) strWHERE = strWHERE.Replace("SUBSTR(", "SUBSTRING(");
 				DataSet ds = new DataSet();
 				ds = objDAL.fcnExecQuery(strWHERE);
 
