@@ -626,7 +626,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             // for one option and "10" for the other. With neither checked, no type limit is added.
             // Both branches of each inner if append the same clause whether or not other filters
             // exist.
-            if (datAccess.DataBaseType == eDataBaseType.ORACLE)
+            if (datAccess.DataBaseType == eDataBaseType.MSSQL)
             {
                 if (i_strWhereForm != "")
                 {
@@ -652,7 +652,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                     }
                 }
             }
-            else if (datAccess.DataBaseType == eDataBaseType.MSSQL)
+            else if (datAccess.DataBaseType == eDataBaseType.ORACLE)
             {
 
                 if (i_strWhereForm != "")
