@@ -200,7 +200,8 @@ namespace CITAD.Web
 
         /// <summary>
         /// Writes a logout record with MENU_ID 3, removes the login row and clears the session in
-        /// one transaction; on failure the record is rolled back and the error only logged.
+        /// one transaction; on failure the record is rolled back and the error only logged, and the
+        /// session is cleared all the same.
         /// </summary>
         private void subLogoff()
         {
@@ -234,6 +235,10 @@ namespace CITAD.Web
             {
                 objTBLUSER_LOGModule.Rollback();
                 clsCommon.fcnWriteLogFile("Master.subLogoff", ex.Message);
+            }
+            finally
+            {
+                subRemoveSession();
             }
         }
 
