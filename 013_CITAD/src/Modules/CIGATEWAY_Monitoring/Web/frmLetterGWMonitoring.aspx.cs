@@ -164,6 +164,10 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             else
             {
                 _InputStringDate = _InputStringDate.Trim();
+                if (_InputStringDate.Length < 10)
+                {
+                    return "";
+                }
                 string flow;
                 string strDay = _InputStringDate.Substring(0, 2);
                 string strMonth = _InputStringDate.Substring(3, 2);
