@@ -505,12 +505,12 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
             string strSql = "";
             if (dal.DataBaseType == CITAD.Data.eDataBaseType.ORACLE)
             {
-                // In Oracle, rownum is applied before ORDER BY, so this returns one arbitrary
-                // matching row rather than the latest by SD_TIME.
-                strSql = "SELECT  * FROM TBLREG_WARNING_BALANCE " +
+                // In Oracle, rownum is applied before ORDER BY, so the rows are sorted in an inner
+                // query and rownum then keeps the latest SD_TIME.
+                strSql = "SELECT * FROM (SELECT  * FROM TBLREG_WARNING_BALANCE " +
                         "where SUBSTR(RESPONSE_CODE,2,3)='000' " +   // CheckStatus's success
-                        "and rownum <=1 " +
-                        "ORDER BY SD_TIME DESC ";
+                        "ORDER BY SD_TIME DESC) " +
+                        "where rownum <=1 ";
             }
             else
             {
