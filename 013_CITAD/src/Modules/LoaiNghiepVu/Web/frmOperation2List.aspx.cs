@@ -244,7 +244,7 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
         /// <param name="e"></param>
         protected void Page_Load(object sender, EventArgs e)
         {
-
+            subSetAction();
             if (!this.Page.IsPostBack)
             {
 
