@@ -287,7 +287,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         objParaValue[3] = clsCommon.fcnGetCIName_ByCI_ID(dtsData.Tables[0].Rows[intCountIndex]["NGANHANG_ID"].ToString());
                         if (blnSend)
                         {
-                            if (strTrxTypeLVDi.Contains(dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString()))
+                            if (("," + strTrxTypeLVDi + ",").Contains("," + dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString() + ","))
                             {
                                 objParaValue[4] = "0";
                                 objParaValue[5] = clsCommon.fcnFomatAmount(dtsData.Tables[0].Rows[intCountIndex]["AMOUNT"]);
@@ -302,7 +302,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                         else
                         {
-                            if (strTrxTypeLVDi.Contains(dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString()))
+                            if (("," + strTrxTypeLVDi + ",").Contains("," + dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString() + ","))
                             {
                                 decAMT = Convert.ToDecimal(Convert.ToDecimal(decAMT) + Convert.ToDecimal(dtsData.Tables[0].Rows[intCountIndex]["AMOUNT"].ToString()));
 
@@ -1270,7 +1270,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             objParaValue[4] = 0;
             foreach (DataRow drItem in dtsRPC.Tables[0].Rows)
             {
-                bool LV = strARR_TRX_TYPE.Contains(drItem["TRX_TYPE"].ToString());
+                bool LV = ("," + strARR_TRX_TYPE + ",").Contains("," + drItem["TRX_TYPE"].ToString() + ",");
                 if (LV)
                 {
                     objParaValue[3] = (int)objParaValue[3] + 1;
@@ -1295,7 +1295,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             objParaValue[4] = 0;
             foreach (DataRow drItem in dtsCI.Tables[0].Rows)
             {
-                bool LV = strARR_TRX_TYPE.Contains(drItem["TRX_TYPE"].ToString());
+                bool LV = ("," + strARR_TRX_TYPE + ",").Contains("," + drItem["TRX_TYPE"].ToString() + ",");
                 if (LV)
                 {
                     objParaValue[3] = (int)objParaValue[3] + 1;
@@ -1775,7 +1775,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strAmount = clsCommon.fcnFomatAmount(item["AMOUNT"]);
                     if (rdbDi.Checked)
                     {
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = 0;
                             objParaValue[5] = strAmount;
@@ -1789,7 +1789,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                     }
                     else
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = strAmount;
                             objParaValue[5] = 0;
@@ -1929,7 +1929,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strAmount = clsCommon.fcnFomatAmount(item["AMOUNT"]);
                     if (rdbDi.Checked)
                     {
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = 0;
                             objParaValue[5] = strAmount;
@@ -1943,7 +1943,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                     }
                     else
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = strAmount;
                             objParaValue[5] = 0;
@@ -2109,7 +2109,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             long NODichVu = 0;
             foreach (DataRow item in dts.Tables[0].Rows)
             {
-                if (strDKLV.Contains(item["TRX_TYPE"].ToString()))
+                if (("," + strDKLV + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                 {
                     tongCODichVu += System.Convert.ToDecimal(item["TOTAL"]);
                     CODichVu += System.Convert.ToInt64(item["SO_MON"]);
