@@ -72,6 +72,26 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// In English (the master's language link), the list of tax offices (Popup/frmCQT.aspx) shows their English names.
+        /// </summary>
+        [Fact]
+        public void TaxOfficeListShowsTheEnglishNamesInEnglish()
+        {
+            Exec(CitadDb, "DELETE FROM TBLVST_CQT WHERE CQT_ID = 99001");
+            Exec(CitadDb, "INSERT INTO TBLVST_CQT (CQT_ID, MA_CQTHU, NAME_V, NAME_E, USED) VALUES (99001, '9901', 'CHI CUC THUE THU', 'TAX OFFICE', 'U')");
+            try
+            {
+                string strPage = m_objSite.LogIn("admin", "citad123");
+                m_objSite.Send("Default.aspx", Form(strPage, "__EVENTTARGET=ctl00$linkLang", "__EVENTARGUMENT="));
+                Assert.Matches("<option[^>]*value=\"9901\"[^>]*>9901 - TAX OFFICE</option>", m_objSite.Send("Popup/frmCQT.aspx?CQTCode=9901", null));
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLVST_CQT WHERE CQT_ID = 99001");
+            }
+        }
+
+        /// <summary>
         /// An order typed and saved on the order form, opened from the check list
         /// (Modules/KiemTraLenhChuyenTien/frmConf.aspx), is returned with a reason: Return asks for it
         /// (a prompt that fills hidMsg_Reason), and the reason posted lands in MSG_REASON.
@@ -97,6 +117,33 @@ namespace CITAD.Tests
             Assert.Matches("function " + strFunction + "\\(\\) \\{[^}]*prompt\\([^}]*'ctl00_ContentPlaceHolder1_hidMsg_Reason'", strPage);
             m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmDetailConf.aspx", Form(strPage, Field + "btnReturn=x", Field + "hidMsg_Reason=SAI TEN NGUOI NHAN"));
             Assert.Equal("SAI TEN NGUOI NHAN", Scalar(CitadDb, "SELECT MSG_REASON FROM TBLTRANSACTIONMSG_ORG WHERE RELATION_NO = @r", "@r", strRelationNo));
+        }
+
+        /// <summary>
+        /// A state budget order whose revenue content has no KLN element opens on the check page
+        /// with its taxpayer shown and no error.
+        /// </summary>
+        [Fact]
+        public void BudgetOrderWithoutKlnOpensOnTheCheckPage()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strRelationNo = (DateTime.Now.Ticks % 1000000000).ToString();
+            string strPage = m_objSite.Send(C_strOrder, null);
+            m_objSite.Send(C_strOrder, Form(strPage, Field + "btnSave=x",
+                Field + "txtRelation_No=" + strRelationNo, Field + "cboServ_Code=101001",
+                Field + "txtRCI_Code=01301001", Field + "txtR_Indirect_Code=01301001", Field + "txtAmount=1234500",
+                Field + "txtSD_Name=NGUYEN VAN A", Field + "txtSD_ACCNT=1234567", Field + "txtSD_ADDR=HA NOI",
+                Field + "txtRV_Name=TRAN VAN B", Field + "txtRV_ACCNT=7654321", Field + "txtContent=THANH TOAN"));
+            Exec(CitadDb, "UPDATE TBLTRANSACTIONMSG_ORG SET REFERENCE = 'IBPSVST000', CONTENT_EX = @c WHERE RELATION_NO = @r", "@c",
+                "<?xml version=\"1.0\" ?><VST><STC>1</STC><SCT>1</SCT><KCT>1</KCT><TNT>CONG TY NOP THUE</TNT><DNT>HA NOI</DNT><MST>0106680443</MST>"
+                + "<MDB>001</MDB><CQT>1</CQT><TCQ>CUC THUE</TCQ><NNT>20240101</NNT><LTH></LTH><TKN>01</TKN></VST>", "@r", strRelationNo);
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", null);
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0",
+                Field + "txtRelation_No=" + strRelationNo, Field + "chkTimChinhXac=on"));
+            Match r = Regex.Match(strPage, "__doPostBack\\(&#39;([^&]*grvListTrx)&#39;,&#39;(Select\\$\\d+)&#39;\\)\">" + strRelationNo + "<");
+            strPage = m_objSite.Send("Modules/KiemTraLenhChuyenTien/frmConf.aspx", Form(strPage, "__EVENTTARGET=" + r.Groups[1].Value, "__EVENTARGUMENT=" + r.Groups[2].Value));
+            Assert.Contains("value=\"CONG TY NOP THUE\"", strPage);
+            Assert.DoesNotContain("MSG001", strPage);
         }
     }
 }

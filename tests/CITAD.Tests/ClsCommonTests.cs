@@ -2,6 +2,8 @@ using System;
 using System.IO;
 using System.Resources;
 using CITAD.Common;
+using CITAD.Core.Domain;
+using CITAD.Data;
 using Xunit;
 
 namespace CITAD.Tests
@@ -54,6 +56,61 @@ namespace CITAD.Tests
             Assert.False(clsCommon.fcnValidDate(""));
             Assert.Equal("20240315", clsCommon.subDateToString("15/03/2024"));
             Assert.Equal("15/03/2024", clsCommon.subStringToDate("20240315"));
+        }
+
+        [Fact]
+        public void StatusOfAReturnedDebitOrderCarriesTheReason()
+        {
+            Assert.Equal("Bi tra lai(SAI SO TIEN)", DatabaseTests.Run(GetReturnedStatus));
+        }
+
+        /// <summary>A debit order returned (PROCESS 6) after it was sent (TRX_STATUS index 5 is 1).</summary>
+        private static void GetReturnedStatus()
+        {
+            const string C_strKey = "PAO4STATUS0001";
+            SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = @k", "@k", C_strKey);
+            SiteClient.Exec(SiteClient.CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, SERIAL_NO, TRX_DATE, PROCESS, TRX_STATUS, MSG_REASON)"
+                + " VALUES (@k, 'ST000001', '20260101', 6, '000001000000000', 'SAI SO TIEN')", "@k", C_strKey);
+            try
+            {
+                AppDomain.CurrentDomain.SetData("result", clsCommon.fcnGetStatus_R_Trx(C_strKey, "TBLTRANSACTIONMSG_ORG"));
+            }
+            finally
+            {
+                SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = @k", "@k", C_strKey);
+            }
+        }
+
+        [Fact]
+        public void TransferAlreadyQueuedIsQueuedAgainForBudgetRouting()
+        {
+            Assert.Equal("True|MLNS", DatabaseTests.Run(QueueForRouting));
+        }
+
+        /// <summary>A transfer in the queue under its own type, then queued as 501001.</summary>
+        private static void QueueForRouting()
+        {
+            const string C_strKey = "LFO4QUEUE00001";
+            SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = @k", "@k", C_strKey);
+            try
+            {
+                TBLTRANSACTIONMSG_ORG objTrx = new TBLTRANSACTIONMSG_ORG(C_strKey);
+                objTrx.TRX_TYPE = "101001"; objTrx.SERIAL_NO = "QU000001"; objTrx.TRX_DATE = "20260101";
+                objTrx.TRX_STATUS = "000100000000000"; objTrx.R_CI_ID = 1101014;
+                TBLMESSAGE_QUEUEModule objQueue = new TBLMESSAGE_QUEUEModule();
+                objQueue.BeginTransaction();
+                clsCommon.fcnPutMessageToQueue(objTrx, "ORG");
+                objQueue.Commit();
+                objQueue.BeginTransaction();
+                bool blnQueued = clsCommon.fcnPutMessageToQueueMLNS(objTrx, "MLNS");
+                objQueue.Commit();
+                AppDomain.CurrentDomain.SetData("result", blnQueued + "|" + SiteClient.Scalar(SiteClient.CitadDb,
+                    "SELECT MSG_CONTENT FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = @k AND TRX_TYPE = '501001'", "@k", C_strKey));
+            }
+            finally
+            {
+                SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = @k", "@k", C_strKey);
+            }
         }
 
         [Fact]

@@ -22,6 +22,12 @@ namespace CITAD.Tests
         }
 
         [Fact]
+        public void CommitWithoutTransactionReportsAFailedWrite()
+        {
+            Assert.Equal("thrown", Run(CommitDuplicateRow));
+        }
+
+        [Fact]
         public void ExecQueryReturnsTheRows()
         {
             Assert.Equal("1:1202001:01202001", Run(ExecQuery));
@@ -53,6 +59,19 @@ namespace CITAD.Tests
             module.Commit();
             module.Clear();
             if (module.GetById(key) == null) result += "|deleted";
+            AppDomain.CurrentDomain.SetData("result", result);
+        }
+
+        private static void CommitDuplicateRow()
+        {
+            // admin is already in group 1 (seed), so the insert that Commit flushes fails.
+            TBLUSER_GROUPModule module = new TBLUSER_GROUPModule();
+            TBLUSER_GROUP row = new TBLUSER_GROUP(new TBLUSER_GROUP.DomainObjectID("admin", 1));
+            row.USED = "1";
+            module.Save(row);
+            string result = "not thrown";
+            try { module.Commit(); }
+            catch (Exception) { result = "thrown"; }
             AppDomain.CurrentDomain.SetData("result", result);
         }
 

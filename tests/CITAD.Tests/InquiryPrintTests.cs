@@ -42,6 +42,17 @@ namespace CITAD.Tests
             }
         }
 
+        [Fact]
+        public void ReceivedLettersAreListedWithARelationNumberTyped()
+        {
+            SiteClient objSite = new SiteClient();
+            objSite.LogIn("admin", "citad123");
+            string strPage = objSite.Send(C_strPage, null);
+            string strReached = objSite.Send(C_strPage, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "Chieu=rdbTraSoatDen", Field + "txtSoButtoan=TS"), out strPage);
+            Assert.EndsWith("InYeuCauTraSoat.aspx", strReached);
+            Assert.Matches("lblTong\"[^>]*>[^<]*: \\d+ ", strPage);
+        }
+
         /// <summary>
         /// Seals the two transfers with their MAC (as the site's approval leaves them) and saves a
         /// sent inquiry letter about each, accepted by the central server.

@@ -1,4 +1,5 @@
 using System;
+using System.Net;
 using System.Text.RegularExpressions;
 using CITAD.Core.Domain;
 using CITAD.Data;
@@ -55,6 +56,78 @@ namespace CITAD.Tests
             strPage = objApprover.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "txtRelation_No=FR" + strSerial));
             strPage = objApprover.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "grvListTrx", "__EVENTARGUMENT=Select$0"));
             Assert.Equal(strSerial, Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No_Org\"[^>]*>").Value, "value"));
+        }
+
+        /// <summary>
+        /// Fund return requests received today, a high value one (HR) and a low value one (LR), are
+        /// labelled by their value in the list of Modules/DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A.aspx.
+        /// </summary>
+        [Fact]
+        public void FundReturnRequestsAreLabelledByTheirValueInTheReplyApproveList()
+        {
+            const string C_strList = "Modules/DuyetTraLoiYeuCauHoanChuyenDen/frmTrx_FR_A.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strList, null);
+            string strDate = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtTRX_Date\"[^>]*>").Value, "value");
+            string strSerial = (DateTime.Now.Ticks % 10000000).ToString("0000000");
+            foreach (string strType in new[] { "HR:209001", "LR:109001" })
+            {
+                Exec(CitadDb, "INSERT INTO TBLFUND_RETURN (MSG_KEY, TRX_TYPE, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS, AMOUNT_ORG)"
+                    + " VALUES (@k, @t, @s, @d, 1101014, 1202001, '000000000000000', 10, '1000000')", "@k", strType.Substring(0, 2) + "4" + strSerial,
+                    "@t", strType.Substring(3), "@s", strSerial + strType.Substring(0, 1), "@d", strDate.Substring(6, 4) + strDate.Substring(3, 2) + strDate.Substring(0, 2));
+            }
+            strPage = WebUtility.HtmlDecode(m_objSite.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "txtSerial_No=" + strSerial)));
+            Assert.Contains(Regex.Match(strPage, "<td>" + strSerial + "H</td>\\s*<td>[^<]*</td>\\s*<td>([^<]*)</td>").Groups[1].Value, new[] { "High value", "Giá trị cao" });
+            Assert.Contains(Regex.Match(strPage, "<td>" + strSerial + "L</td>\\s*<td>[^<]*</td>\\s*<td>([^<]*)</td>").Groups[1].Value, new[] { "Low value", "Giá trị thấp" });
+        }
+
+        /// <summary>
+        /// The transfer typed into Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx shows its
+        /// receiver's code in the receiver's box.
+        /// </summary>
+        [Fact]
+        public void FundReturnCreatePageShowsTheReceiverCodeOfTheTransfer()
+        {
+            const string C_strCreate = "Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strCreate, null);
+            string strDate = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtTrx_Date_Org_Day\"[^>]*>").Value, "value");
+            string strSerial = (DateTime.Now.Ticks % 100000000).ToString("00000000");
+            SaveSentTransfer(strSerial, strDate.Substring(6, 4) + strDate.Substring(3, 2) + strDate.Substring(0, 2), "RC" + strSerial, 1101014, "0000", null);
+            Exec(CitadDb, "UPDATE TBLTRANSACTIONMSG_ORG SET SD_CODE = 'SD01', RV_CODE = 'RV02' WHERE MSG_KEY = @k", "@k", "LFO4" + strSerial);
+            strPage = m_objSite.Send(C_strCreate, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No_Org", Field + "txtRelation_No_Org=RC" + strSerial));
+            Assert.Equal("RV02", Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtRV_Code_Org\"[^>]*>").Value, "value"));
+        }
+
+        /// <summary>
+        /// Two fund returns typed in one after the other on
+        /// Modules/KiemSoatLenhHoanChuyen/frmFundReturnApprove.aspx: Previous goes back to the first.
+        /// </summary>
+        [Fact]
+        public void PreviousOnTheFundReturnApprovePageGoesBackToTheOneTypedInBefore()
+        {
+            const string C_strCreate = "Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx", C_strApprove = "Modules/KiemSoatLenhHoanChuyen/frmFundReturnApprove.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strCreate, null);
+            string strDate = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtTrx_Date_Org_Day\"[^>]*>").Value, "value");
+            long lngSerial = DateTime.Now.Ticks % 99999999;
+            string[] arrSerial = { lngSerial.ToString("00000000"), (lngSerial + 1).ToString("00000000") };
+            foreach (string strSerial in arrSerial)
+            {
+                SaveSentTransfer(strSerial, strDate.Substring(6, 4) + strDate.Substring(3, 2) + strDate.Substring(0, 2), "FP" + strSerial, 1101014, "0000", null);
+                strPage = m_objSite.Send(C_strCreate, null);
+                strPage = m_objSite.Send(C_strCreate, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No_Org", Field + "txtRelation_No_Org=FP" + strSerial));
+                m_objSite.Send(C_strCreate, Form(strPage, Field + "btnSave=x", Field + "txtReturn_Reason=HOAN CHUYEN " + strSerial));
+            }
+            SiteClient objApprover = new SiteClient();
+            objApprover.LogIn("admin", "citad123");
+            strPage = objApprover.Send(C_strApprove, null);
+            foreach (string strSerial in arrSerial)
+            {
+                strPage = objApprover.Send(C_strApprove, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No_Org", Field + "txtRelation_No_Org=FP" + strSerial));
+            }
+            strPage = objApprover.Send(C_strApprove, Form(strPage, Field + "btnPrevios=x"));
+            Assert.Equal(arrSerial[0], Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No_Org\"[^>]*>").Value, "value"));
         }
 
         private static void FindLetter()

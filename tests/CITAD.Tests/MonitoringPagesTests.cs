@@ -42,6 +42,39 @@ namespace CITAD.Tests
             }
         }
 
+        /// <summary>A date typed shorter than dd/MM/yyyy is refused with a message; the query still answers, with no rows.</summary>
+        [Fact]
+        public void QueryOnAShortDateIsAnswered()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strExport, null);
+            Assert.EndsWith(C_strExport, m_objSite.Send(C_strExport, Form(strPage, Field + "txtDate=1/1/2024", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0"), out strPage));
+            Assert.Contains("Vmsg20", strPage);
+        }
+
+        [Fact]
+        public void OutgoingFilesKeepTheLastStatusOfTheListAsFilterOnReturn()
+        {
+            const string C_strPath = "Modules/CIGATEWAY_Monitoring/frmCIGateWayProc.aspx", C_strClean = "DELETE FROM TBLFILES_GTW WHERE FILE_NAME IN ('CIFSTA03', 'CIFSTA04')";
+            Exec(GatewayDb, C_strClean);
+            // "Xu ly thanh cong" (03) is the last status of the list, which is ordered by its name.
+            Exec(GatewayDb, "INSERT INTO TBLFILES_GTW (FILE_NAME, FILE_TYPE, FILE_STATUS, TRX_DATE, TRX_CNT, SUCC_CNT, ERR_CNT, ProcessingTime) VALUES ('CIFSTA03', '01', '03', @d, 0, 0, 0, @d || '080000'), ('CIFSTA04', '01', '04', @d, 0, 0, 0, @d || '080000')", "@d", GlobalDate());
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = m_objSite.Send(C_strPath, null);
+                string strStatus = Regex.Match(strPage, "name=\"([^\"]*\\$cboFileStatus)\"").Groups[1].Value;
+                m_objSite.Send(C_strPath, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", strStatus + "=03"));
+                strPage = m_objSite.Send(C_strPath, null);
+                Assert.Contains("CIFSTA03", strPage);
+                Assert.DoesNotContain("CIFSTA04", strPage);
+            }
+            finally
+            {
+                Exec(GatewayDb, C_strClean);
+            }
+        }
+
         [Fact]
         public void SelectedFilesShowTheStatusNamesOfTheirOrdersAndLetters()
         {

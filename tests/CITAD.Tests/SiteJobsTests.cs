@@ -56,6 +56,37 @@ namespace CITAD.Tests
         }
 
         [Fact]
+        public void OperationTypeListOffersOnlyTheActionsOfTheRight()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strRight = Scalar(CitadDb, "SELECT ACTION_RIGHT FROM TBLMENU_GROUP WHERE MENU_ID = 8");
+            Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = 'EDIT|' WHERE MENU_ID = 8");
+            try
+            {
+                // Edit (item 2) stays; New (1) and Delete (3) are not offered.
+                string strPage = m_objSite.Send("Modules/LoaiNghiepVu/frmOperation1List.aspx", null);
+                Func<int, string> fcnItem = i => "__doPostBack(&#39;" + Field + "Menu1&#39;,&#39;" + i + "&#39;)";
+                Assert.Contains(fcnItem(2), strPage);
+                Assert.DoesNotContain(fcnItem(1), strPage);
+                Assert.DoesNotContain(fcnItem(3), strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r WHERE MENU_ID = 8", "@r", strRight);
+            }
+        }
+
+        [Fact]
+        public void CumulativeEntryAnswersAClearedDateAndAnAmountTypedWrong()
+        {
+            const string C_strPage = "Modules/NhapLuyKe/NhapLuyKe.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage;
+            Assert.EndsWith("NhapLuyKe.aspx", m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), "__EVENTTARGET=" + Field + "dtpDate", Field + "dtpDate="), out strPage));
+            Assert.EndsWith("NhapLuyKe.aspx", m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnSave=x", Field + "txtDR_Out_HF=12a"), out strPage));
+        }
+
+        [Fact]
         public void TickedIncomingOrdersAreApprovedTogether()
         {
             const string C_strList = "Modules/KiemSoatLenhChuyenDen/frmApprove_TrxIncom.aspx";

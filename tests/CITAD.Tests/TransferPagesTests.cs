@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Net;
 using System.Text;
 using CITAD.Data;
 using Xunit;
@@ -29,6 +30,19 @@ namespace CITAD.Tests
                 Field + "txtSD_Name=NGUYEN VAN A", Field + "txtSD_ACCNT=1234567", Field + "txtSD_ADDR=HA NOI",
                 Field + "txtRV_Name=TRAN VAN B", Field + "txtRV_ACCNT=7654321", Field + "txtContent=THANH TOAN"));
             Assert.Contains("|" + strRelationNo + ":1234500:admin:101001|", DatabaseTests.Run(ListOutgoing));
+        }
+
+        /// <summary>An order saved without a receiving bank code is refused with the message that names it.</summary>
+        [Fact]
+        public void OrderWithoutReceivingBankListsTheMissingCode()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send("Modules/TaoLenhChuyenTien/frmDetailOrg.aspx", null);
+            strPage = m_objSite.Send("Modules/TaoLenhChuyenTien/frmDetailOrg.aspx", Form(strPage, Field + "btnSave=x",
+                Field + "txtRelation_No=" + (DateTime.Now.Ticks % 1000000000), Field + "cboServ_Code=101001", Field + "txtAmount=1234500",
+                Field + "txtSD_Name=NGUYEN VAN A", Field + "txtSD_ACCNT=1234567", Field + "txtSD_ADDR=HA NOI",
+                Field + "txtRV_Name=TRAN VAN B", Field + "txtRV_ACCNT=7654321", Field + "txtContent=THANH TOAN"));
+            Assert.Contains("Chưa nhập mã ngân hàng nhận.", WebUtility.HtmlDecode(strPage));
         }
 
         /// <summary>
