@@ -200,7 +200,8 @@ namespace CITAD.Web
 
         /// <summary>
         /// Writes a logout record with MENU_ID 3, removes the login row and clears the session in
-        /// one transaction; on failure the record is rolled back and the error only logged.
+        /// one transaction; on failure the record is rolled back and the error only logged, and the
+        /// session is cleared all the same.
         /// </summary>
         private void subLogoff()
         {
@@ -234,6 +235,10 @@ namespace CITAD.Web
             {
                 objTBLUSER_LOGModule.Rollback();
                 clsCommon.fcnWriteLogFile("Master.subLogoff", ex.Message);
+            }
+            finally
+            {
+                subRemoveSession();
             }
         }
 
@@ -335,15 +340,14 @@ namespace CITAD.Web
             // either end are trimmed.
             if (strSTEP == "2")
             {
-                // Plain text replace also strips "27" inside larger IDs, for example 127 becomes 1
-                // and 270 becomes 0.
-                strMenu = strMenu.Replace(C_lngMenuInitializing.ToString(), "");
+                // Only the exact ID is removed; larger IDs such as 127 or 270 are kept.
+                strMenu = String.Join(",", Array.FindAll(strMenu.Split(','), s => s.Trim() != C_lngMenuInitializing.ToString()));
                 strMenu = strMenu.Replace(",,", ",");
                 if (strMenu.Trim().IndexOf(",") == 0)
                 {
                     strMenu = strMenu.Trim().Substring(1);
                 }
-                if (strMenu.Trim().IndexOf(",") == (strMenu.Trim().Length - 1))
+                if (strMenu.Trim().EndsWith(","))
                 {
                     strMenu = strMenu.Trim().Substring(0, strMenu.Trim().Length - 1);
                 }

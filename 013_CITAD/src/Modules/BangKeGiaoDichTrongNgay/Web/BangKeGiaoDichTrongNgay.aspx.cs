@@ -287,7 +287,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         objParaValue[3] = clsCommon.fcnGetCIName_ByCI_ID(dtsData.Tables[0].Rows[intCountIndex]["NGANHANG_ID"].ToString());
                         if (blnSend)
                         {
-                            if (strTrxTypeLVDi.Contains(dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString()))
+                            if (("," + strTrxTypeLVDi + ",").Contains("," + dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString() + ","))
                             {
                                 objParaValue[4] = "0";
                                 objParaValue[5] = clsCommon.fcnFomatAmount(dtsData.Tables[0].Rows[intCountIndex]["AMOUNT"]);
@@ -302,7 +302,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                         else
                         {
-                            if (strTrxTypeLVDi.Contains(dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString()))
+                            if (("," + strTrxTypeLVDi + ",").Contains("," + dtsData.Tables[0].Rows[intCountIndex]["TRX_TYPE"].ToString() + ","))
                             {
                                 decAMT = Convert.ToDecimal(Convert.ToDecimal(decAMT) + Convert.ToDecimal(dtsData.Tables[0].Rows[intCountIndex]["AMOUNT"].ToString()));
 
@@ -1128,6 +1128,8 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             }
             lblSumDebit.Text = clsCommon.fcnFomatAmount(intSumDebit);
             lblSumCredit.Text = clsCommon.fcnFomatAmount(intSumCredit);
+            Session["TONG_NO"] = intSumDebit;
+            Session["TONG_CO"] = intSumCredit;
         }
         /// <summary>
         /// Load Song Bien of HO
@@ -1146,12 +1148,12 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 string strSqlDet = "";
                 if (Way)
                 {
-                    strSql = " SELECT R_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE ";
+                    strSql = " SELECT R_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE, TRX_DATE ";
                     strSqlDet = " WHERE TRX_DATE ='" + TrxDate + "' AND O_InDirect_ID = '" + BranchID + "' ";
                 }
                 else
                 {
-                    strSql = " SELECT O_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE ";
+                    strSql = " SELECT O_CI_ID AS NGANHANG_ID, SERIAL_NO, AMOUNT, TRX_TYPE, TRX_DATE ";
                     strSqlDet = " WHERE TRX_DATE ='" + TrxDate + "' AND R_InDirect_ID = '" + BranchID + "' ";
                 }
 
@@ -1169,6 +1171,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                 DataSet dtsHV = objDAL.fcnExecQuery(strSqlHV);
 
                 DataSet dtsSongBien = new DataSet();
+                dtsSongBien.Tables.Add(dtsLV.Tables[0].Clone());
 
                 int i;
                 DataRow dr;
@@ -1267,7 +1270,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             objParaValue[4] = 0;
             foreach (DataRow drItem in dtsRPC.Tables[0].Rows)
             {
-                bool LV = strARR_TRX_TYPE.Contains(drItem["TRX_TYPE"].ToString());
+                bool LV = ("," + strARR_TRX_TYPE + ",").Contains("," + drItem["TRX_TYPE"].ToString() + ",");
                 if (LV)
                 {
                     objParaValue[3] = (int)objParaValue[3] + 1;
@@ -1292,7 +1295,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             objParaValue[4] = 0;
             foreach (DataRow drItem in dtsCI.Tables[0].Rows)
             {
-                bool LV = strARR_TRX_TYPE.Contains(drItem["TRX_TYPE"].ToString());
+                bool LV = ("," + strARR_TRX_TYPE + ",").Contains("," + drItem["TRX_TYPE"].ToString() + ",");
                 if (LV)
                 {
                     objParaValue[3] = (int)objParaValue[3] + 1;
@@ -1772,7 +1775,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strAmount = clsCommon.fcnFomatAmount(item["AMOUNT"]);
                     if (rdbDi.Checked)
                     {
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = 0;
                             objParaValue[5] = strAmount;
@@ -1786,7 +1789,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                     }
                     else
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = strAmount;
                             objParaValue[5] = 0;
@@ -1926,7 +1929,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                     strAmount = clsCommon.fcnFomatAmount(item["AMOUNT"]);
                     if (rdbDi.Checked)
                     {
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = 0;
                             objParaValue[5] = strAmount;
@@ -1940,7 +1943,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
                         }
                     }
                     else
-                        if (strTrxTypeLVDi.Contains(item["TRX_TYPE"].ToString()))
+                        if (("," + strTrxTypeLVDi + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                         {
                             objParaValue[4] = strAmount;
                             objParaValue[5] = 0;
@@ -2106,7 +2109,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
             long NODichVu = 0;
             foreach (DataRow item in dts.Tables[0].Rows)
             {
-                if (strDKLV.Contains(item["TRX_TYPE"].ToString()))
+                if (("," + strDKLV + ",").Contains("," + item["TRX_TYPE"].ToString() + ","))
                 {
                     tongCODichVu += System.Convert.ToDecimal(item["TOTAL"]);
                     CODichVu += System.Convert.ToInt64(item["SO_MON"]);
