@@ -136,8 +136,9 @@ INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_
 ('101002', 'LI', 'Low value transfer inquiry', 'Van tin lenh gia tri thap', 'LI', '1', 'TBLINQ_TRX', '1'),
 ('201002', 'HI', 'High value transfer inquiry', 'Van tin lenh gia tri cao', 'HI', '2', 'TBLINQ_TRX', '1');
 -- The services that reach the bank only in the central server's files, as 006 reads them
--- (objCom.14 numbers the warnings 202002 and 104003; objCom.6 loads catalogue files by the service
--- of their TBLFILE_INFO row), and the citizen-budget message 501001 that the gateway queues itself
+-- (objCom.TransactionBySerial numbers the warnings 202002 and 104003; objCom.CompareTotalsAndCatalogueFiles
+-- loads catalogue files by the service of their TBLFILE_INFO row), and the citizen-budget message
+-- 501001 that the gateway queues itself
 -- (mdlCommon.fcnGetTable_Name3 looks it up as HL; its queue row is its only record).
 INSERT INTO TBLSERVICE_LIST (TRX_TYPE, SERV_CODE, NAME_E, NAME_V, TUX_SERV, CAT_ID, TABLE_NAME, PRIORITY) VALUES
 ('202002', 'WN', 'Settlement balance warning', 'Canh bao so du tai khoan quyet toan', 'WN', '2', 'TBLWARNING_BALANCE', '2'),
