@@ -666,6 +666,16 @@ namespace CITAD.Common
 
         #region sinh khoa 2014-04-12
         /// <summary>
+        /// Reads the maximum of strSql again after a failed save: true when it has reached the
+        /// number tried, that is, another caller took that number.
+        /// </summary>
+        private static bool fcnIsKeyTaken(clsDAL i_objDAL, string i_strSql, long i_lngKeyID)
+        {
+            DataSet dsMaxID = i_objDAL.fcnExecQuery(i_strSql);
+            return dsMaxID.Tables[0].Rows.Count > 0 && !dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
+                && Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) >= i_lngKeyID;
+        }
+        /// <summary>
         /// Hàm tạo ID cho khóa định danh theo mã loại
         /// </summary>
         /// <param name="i_strType">Loại: TBLTRANSACTIONMSG_ORG.SERV_CODE</param>
@@ -715,9 +725,7 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenKeyModule.Clear();
-                        dsMaxID = objDAL.fcnExecQuery(strSql);
-                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
-                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        if (!fcnIsKeyTaken(objDAL, strSql, lngKeyID))
                         {
                             throw;
                         }
@@ -792,9 +800,7 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenKeyModule.Clear();
-                        dsMaxID = objDAL.fcnExecQuery(strSql);
-                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
-                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        if (!fcnIsKeyTaken(objDAL, strSql, lngKeyID))
                         {
                             throw;
                         }
@@ -863,9 +869,7 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenIDModule.Clear();
-                        dsMaxID = objDAL.fcnExecQuery(strSql);
-                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
-                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        if (!fcnIsKeyTaken(objDAL, strSql, lngKeyID))
                         {
                             throw;
                         }
@@ -934,9 +938,7 @@ namespace CITAD.Common
                     catch (Exception)
                     {
                         objGenIDModule.Clear();
-                        dsMaxID = objDAL.fcnExecQuery(strSql);
-                        if (dsMaxID.Tables[0].Rows.Count == 0 || dsMaxID.Tables[0].Rows[0].IsNull("MAX_ID")
-                            || Convert.ToInt64(dsMaxID.Tables[0].Rows[0][0].ToString()) < lngKeyID)
+                        if (!fcnIsKeyTaken(objDAL, strSql, lngKeyID))
                         {
                             throw;
                         }
