@@ -135,18 +135,21 @@ namespace CITAD.Tests
             }
         }
 
-        /// <summary>frmUserLog names the log-out and the log-in that the master and the log-in page write.</summary>
+        /// <summary>frmUserLog names the log-out and the log-in that the master and the log-in page write, in whatever order rows of one second come.</summary>
         [Fact]
         public void UserLogNamesLogOutAndLogIn()
         {
             string strPage = m_objSite.LogIn("admin", "citad123");
+            System.Threading.Thread.Sleep(1000);
+            DateTime dtmFrom = DateTime.Now;
             m_objSite.Send("Default.aspx", Form(strPage, "__EVENTTARGET=ctl00$lbtLogout", "__EVENTARGUMENT="));
             m_objSite.LogIn("admin", "citad123");
-            string strToday = DateTime.Now.ToString("dd/MM/yyyy");
+            string strToday = dtmFrom.ToString("dd/MM/yyyy");
             strPage = m_objSite.Send("Modules/ThongKeTruyCapUngDung/frmUserLog.aspx", null);
             strPage = m_objSite.Send("Modules/ThongKeTruyCapUngDung/frmUserLog.aspx", Form(strPage, "__EVENTTARGET=" + Field + "mnToolBar", "__EVENTARGUMENT=1",
-                Field + "txtDateFrom=" + strToday, Field + "txtDateTo=" + strToday));
-            Assert.Matches("Dang nhap<(.|\\n)*Dang xuat<", strPage);
+                Field + "txtDateFrom=" + strToday, Field + "txtTimeFrom=" + dtmFrom.ToString("HH:mm:ss"), Field + "txtDateTo=" + strToday));
+            Assert.Contains("Dang xuat<", strPage);
+            Assert.Contains("Dang nhap<", strPage);
         }
 
         /// <summary>The menu leads to each screen that no other link reached, and the screen opens for the seeded group.</summary>
