@@ -98,9 +98,9 @@ Public Class DAL
     End Property
     Public Function GetDBConnectionString() As String
         Try
-            ' Only the exact value "SQL" selects this form. Any other value, including "ORA", gets
+            ' Only the value "SQL", in any case, selects this form. Any other value, including "ORA", gets
             ' the Oracle form, where DatabaseName is the data source and ServerName is not used.
-            If _DBType = "SQL" Then
+            If String.Equals(_DBType, "SQL", StringComparison.OrdinalIgnoreCase) Then
                 Return "Data Source=" & _ServerName & ";Initial Catalog=" & _DatabaseName & ";Persist Security Info=True; MultipleActiveResultSets=True;User Id=" & _UserName & ";Password=" & _Password
             Else
                 Return "Data Source =" & _DatabaseName & ";Integrated Security=False;Password=" & _Password & ";Persist Security Info=True;Unicode=True;User ID=" & _UserName
