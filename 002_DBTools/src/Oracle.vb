@@ -358,6 +358,7 @@ Public Class Oracle
     Public Sub Disconnect()
         Try
             oConnection.Close()
+            _isConnected = False
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
