@@ -107,6 +107,8 @@ Public Class MicrosoftAccess
     Public Function Disconnect() As Boolean
         Try
             Me.oConnection.Close()
+            _isConnected = False
+            Return True
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -430,7 +432,7 @@ Public Class MicrosoftSQLServer
                     Dim i As Integer
                     For i = 0 To UBound(sSQL)
                         Me.oCommand.CommandText = sSQL(i)
-                        Records = Me.oCommand.ExecuteNonQuery()
+                        Records += Me.oCommand.ExecuteNonQuery()
                     
                     Next
                     Call CommitTransaction()
@@ -445,7 +447,7 @@ Public Class MicrosoftSQLServer
                 Dim i As Integer
                 For i = 0 To UBound(sSQL)
                     Me.oCommand.CommandText = sSQL(i)
-                    Records = Me.oCommand.ExecuteNonQuery()
+                    Records += Me.oCommand.ExecuteNonQuery()
                 Next
                 blnRes = Records > 0
             End If
@@ -572,7 +574,7 @@ Public Class MicrosoftSQLServer
             Me.oCommand.CommandType = CommandType.StoredProcedure
             Dim i As Integer
             For i = 0 To UBound(ArrParam)
-                Me.oCommand.Parameters.Add(New SqlParameter(ArrParam(i), CType(CInt(Val(ArrVS(i))), SqlDbType), CInt(ArrValue(i)))).Value = ArrValue(i)
+                Me.oCommand.Parameters.Add(New SqlParameter(ArrParam(i), CType(CInt(Val(ArrVS(i))), SqlDbType))).Value = ArrValue(i)
             Next
             Return True
         Catch ex As Exception
@@ -617,6 +619,7 @@ Public Class MicrosoftSQLServer
     Public Sub Disconnect()
         Try
             Me.oConnection.Close()
+            _isConnected = False
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -641,17 +644,20 @@ Public Class Foxpro
             oDataSet = New DataSet
             With oCommand
                 .Connection.Open()
-                ' CommandTimeout is in seconds and is read when the command executes. Setting it
-                ' after Open but before Fill still applies to this query.
-                .CommandTimeout = 500
-                .CommandType = CommandType.Text
-                With oAdapter
-                    .SelectCommand = oCommand
-                    ' The result always arrives as a single table named "tbl" in the returned
-                    ' dataset.
-                    .Fill(oDataSet, "tbl")
-                End With
-                .Connection.Close()
+                Try
+                    ' CommandTimeout is in seconds and is read when the command executes. Setting it
+                    ' after Open but before Fill still applies to this query.
+                    .CommandTimeout = 500
+                    .CommandType = CommandType.Text
+                    With oAdapter
+                        .SelectCommand = oCommand
+                        ' The result always arrives as a single table named "tbl" in the returned
+                        ' dataset.
+                        .Fill(oDataSet, "tbl")
+                    End With
+                Finally
+                    .Connection.Close()
+                End Try
             End With
             Return oDataSet
         Catch ex As Exception
