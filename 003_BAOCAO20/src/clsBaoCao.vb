@@ -43,6 +43,8 @@ Public Class clsBaoCao
             End If
             Return oReport
         Catch objError As Exception
+            oReport.Close()
+            oReport.Dispose()
             ' Rethrowing the caught object passes the same exception on to the caller, but its
             ' stack trace restarts here.
             Throw objError
@@ -76,6 +78,8 @@ Public Class clsBaoCao
             End If
             Return oReport
         Catch objError As Exception
+            oReport.Close()
+            oReport.Dispose()
             Throw objError
         End Try
     End Function
@@ -144,6 +148,8 @@ Public Class clsBaoCao
             ' The caller owns the returned document and the template loaded into it.
             Return oReport
         Catch objError As Exception
+            oReport.Close()
+            oReport.Dispose()
             Throw objError
         End Try
     End Function
@@ -205,6 +211,8 @@ Public Class clsBaoCao
             End With
             Return oReport
         Catch objError As Exception
+            oReport.Close()
+            oReport.Dispose()
             Throw objError
         End Try
     End Function
