@@ -63,9 +63,7 @@ Public Class Encryption
                     Return Nothing
                 End If
 
-                If ikey.pKey <= 0 Then
-                    If (Not ikey.fGetPrivateKey(ikey.arrLabel(ind))) Then Return Nothing
-                End If
+                If (Not ikey.fGetPrivateKey(ikey.arrLabel(ind))) Then Return Nothing
 
                 intRet = CERT.Ikey1000.rsa_decrypt(ikey.hSession, desEcrypt, 128, aret, ikey.pKey)
                 If (intRet <= 0) Then
@@ -128,9 +126,7 @@ Public Class Encryption
                 If b.Length <= 0 Or b Is Nothing Or ind < 0 Then Return Nothing
 
                 'Lay Private key
-                If ikey.pKey <= 0 Then
-                    If (Not ikey.fGetPrivateKey(ikey.arrLabel(ind))) Then Return Nothing
-                End If
+                If (Not ikey.fGetPrivateKey(ikey.arrLabel(ind))) Then Return Nothing
 
                 intRet = CERT.Ikey1000.rsa_sign(ikey.hSession, b, b.Length, aRet, ikey.pKey)
 
@@ -176,7 +172,9 @@ Public Class Encryption
             BytArr = System.Text.Encoding.UTF8.GetBytes(s)
             If BytArr.Length <= 0 Or BytArr Is Nothing Then Return Nothing
 
-            fRSA_Sign = System.Text.Encoding.Default.GetString(fRSA_Sign(BytArr, ind))
+            Dim bSig As Byte() = fRSA_Sign(BytArr, ind)
+            If bSig Is Nothing Then Return Nothing
+            fRSA_Sign = System.Text.Encoding.Default.GetString(bSig)
         End Function
 
         Public Function fRSA_Sign(ByVal s As String, ByVal bSerialNum As Byte()) As String
@@ -187,7 +185,9 @@ Public Class Encryption
             BytArr = System.Text.Encoding.UTF8.GetBytes(s)
             If BytArr.Length <= 0 Or BytArr Is Nothing Then Return Nothing
 
-            fRSA_Sign = System.Text.Encoding.Default.GetString(fRSA_Sign(BytArr, intInd))
+            Dim bSig As Byte() = fRSA_Sign(BytArr, intInd)
+            If bSig Is Nothing Then Return Nothing
+            fRSA_Sign = System.Text.Encoding.Default.GetString(bSig)
         End Function
 
         Public Function fRSA_Sign(ByVal s As String, ByVal sSerialNum As String) As String
@@ -198,7 +198,9 @@ Public Class Encryption
             BytArr = System.Text.Encoding.UTF8.GetBytes(s)
             If BytArr.Length <= 0 Or BytArr Is Nothing Then Return Nothing
 
-            fRSA_Sign = System.Text.Encoding.Default.GetString(fRSA_Sign(BytArr, intInd))
+            Dim bSig As Byte() = fRSA_Sign(BytArr, intInd)
+            If bSig Is Nothing Then Return Nothing
+            fRSA_Sign = System.Text.Encoding.Default.GetString(bSig)
         End Function
 #End Region
 
@@ -211,9 +213,7 @@ Public Class Encryption
                    ind < 0 Then Return False
 
                 'Lay Public Key
-                If ikey.pubKey <= 0 Then
-                    If (Not ikey.fGetPublicKey(ikey.arrLabel(ind))) Then Return False
-                End If
+                If (Not ikey.fGetPublicKey(ikey.arrLabel(ind))) Then Return False
 
                 intRet = CERT.Ikey1000.rsa_verify(ikey.hSession, b, b.Length, d, d.Length, ikey.pubKey)
 
@@ -538,6 +538,7 @@ Public Class Encryption
             Dim s As String
             If msgEcrypt.Length <= 0 Or msgEcrypt Is Nothing Then Return Nothing
             b = fDES_Decrypt(msgEcrypt)
+            If b Is Nothing Then Return Nothing
             s = System.Text.Encoding.Default.GetString(b)
             Return s
         End Function
@@ -615,6 +616,7 @@ Public Class Encryption
             Dim b As Byte()
             If msgEcrypt.Length <= 0 Or msgEcrypt Is Nothing Then Return Nothing
             b = f3DES_Decrypt(msgEcrypt)
+            If b Is Nothing Then Return Nothing
             Return System.Text.Encoding.UTF8.GetString(b)
         End Function
     End Class
