@@ -153,6 +153,7 @@ Public Class ftpFCE
                 fcnGetFile = "47"
                 Code = fceClose(0)
                 Code = fceRelease()
+                isConnected = False
                 Exit Function
             End If
 
@@ -163,6 +164,7 @@ Public Class ftpFCE
                 fcnGetFile = "48"
                 Code = fceClose(0)
                 Code = fceRelease()
+                isConnected = False
                 Exit Function
             End If
             '        'bat dau down file ve
