@@ -202,7 +202,7 @@ Module FceNative
 	Declare Function fceGetLocalFList Lib "FCE32.DLL" Alias _
 		"fceGetLocalFList" (ByVal fceChan As Integer, _
 		ByVal fceBufPtr As String, _
-		ByVal fceBufLen As Long) As Integer
+		ByVal fceBufLen As Integer) As Integer
 	Declare Function fceGetLocalFSize Lib "FCE32.DLL" Alias _
 		"fceGetLocalFSize" (ByVal fceChan As Integer, _
 		ByVal fceNamePtr As String) As Integer
