@@ -157,8 +157,8 @@ Public Class clsVersion
                         dwFile = Nothing
                     End If
                 Next
+                rtnCopyBackupFile = True
             End If
-            rtnCopyBackupFile = True
         Catch ex As Exception
             Call subWriteLog("clsVersion.fcnCopyBackupFile", ex.Message)
         Finally
