@@ -20,6 +20,7 @@ Public Module mdlIBPS_Tux
     ''' This stays 0 until a failed ibps_term sets it to -1.
     ''' </summary>
     Dim initFlag As Integer = 0
+    Dim inReconnect As Boolean = False
     Public SESSION_KEY As String
     Public IP_SERVER As String, PORT As String
     Public IP2_SERVER As String, PORT2 As String
@@ -60,7 +61,7 @@ Public Module mdlIBPS_Tux
             pus = New TypedTPINIT(1024)
             pus.cltname = CLT_NAME
             pus.passwd = PASS_WD
-            pus.usrname = obj.CI_CODE
+            If obj IsNot Nothing Then pus.usrname = obj.CI_CODE
             pus.grpname = GRP_NAME
             subWriteLog("ibps_init")
             ' initFlag becomes -1 only after a failed ibps_term, so the next session asks for
@@ -192,7 +193,7 @@ Public Module mdlIBPS_Tux
                 End If
             End If
         Catch ex As TPEEVENTException
-            obj.CI_URCODE = TPException.tpurcode()
+            If obj IsNot Nothing Then obj.CI_URCODE = TPException.tpurcode()
             ' A TPEV_SVCSUCC event arrives as an exception but means the service succeeded, so it
             ' counts as success.
             If (ex.Event = TPEVENT.TPEV_SVCSUCC) Then
@@ -201,19 +202,23 @@ Public Module mdlIBPS_Tux
                 If ex.Message.ToString = "TPESYSTEM - internal system error" Or ex.Message = "TPEPROTO - protocol error" Then
                     ' "1XXX" marks a system or protocol failure, so callers can tell it from a
                     ' rejected session.
-                    obj.ERROR_CODE = "1XXX"
+                    If obj IsNot Nothing Then obj.ERROR_CODE = "1XXX"
                 End If
                 subWriteLog("ibps_init", ex.Message)
                 ret = -1
             End If
         Catch ex As Exception
             If ex.Message = "TPESYSTEM - internal system error" Or ex.Message = "TPEPROTO - protocol error" Then
-                obj.ERROR_CODE = "1XXX"
+                If obj IsNot Nothing Then obj.ERROR_CODE = "1XXX"
             End If
-            obj.CI_URCODE = TPException.tpurcode()
+            If obj IsNot Nothing Then obj.CI_URCODE = TPException.tpurcode()
             subWriteLog("ibps_init", ex.Message)
             ret = -1
         Finally
+            If pus IsNot Nothing Then
+                pus.Dispose()
+                pus = Nothing
+            End If
             GC.Collect()
         End Try
         Return ret
@@ -384,7 +389,10 @@ Public Module mdlIBPS_Tux
                         Return result
                     End Try
                     Try
-                        result = ibps_Get_msg_i(objInput.DATA, objInput.MSG_LEN, i, Requestdata)
+                        If (ibps_Get_msg_i(objInput.DATA, objInput.MSG_LEN, i, Requestdata) <> 0) Then
+                            subWriteLog("ibps_fchg", "DATA", "ibps_Get_msg_i")
+                            Return result
+                        End If
                         Fml32_Send.Fadds(co_fwfml32.DATA, Requestdata)
                     Catch ex As Exception
                         subWriteLog("ibps_fchg", "DATA", ex.Message)
@@ -440,8 +448,8 @@ Public Module mdlIBPS_Tux
     ' ***** call GDNH trong truong hop khong co file pelroro nghia khuon dang *****
     ' ***************************************************
     Public Function ibps_call(ByVal sServiceName As String, ByVal sInput As String, ByRef sOutput As String, Optional ByVal Flags As IBPS_FLAGS.TPFlags = IBPS_FLAGS.TPFlags.IBPS_NOFLAGS) As Integer
-        Dim ObjInput As TypedString
-        Dim objOutput As TypedString
+        Dim ObjInput As TypedString = Nothing
+        Dim objOutput As TypedString = Nothing
         Dim result As Integer = -1
         Try
             ' Without an open session nothing is sent and -1 is returned.
@@ -470,6 +478,8 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_call", sServiceName, ex.Message)
             result = -1
         Finally
+            If ObjInput IsNot Nothing Then ObjInput.Dispose()
+            If objOutput IsNot Nothing Then objOutput.Dispose()
             GC.Collect()
         End Try
         Return result
@@ -490,17 +500,18 @@ Public Module mdlIBPS_Tux
                     Fml32Inout_send = Nothing
                     Fml32Inout_send = New TypedFML32(Fml32Inout_recv.Size())
                     ac.tpcall(sServiceName, Fml32Inout_recv, Fml32Inout_send, Flags)
-                    ibps_fget(Fml32Inout_send, objOutput)
-                    result = 0
+                    result = CInt(ibps_fget(Fml32Inout_send, objOutput))
                 End If
             End If
         Catch ex As TPEEVENTException
             ' On a system error the session is closed and reopened from gMess_Con, and ERROR_CODE
             ' "1XXX" tells the caller. The failed call is not repeated.
-            If (ex.Message = "TPESYSTEM - internal system error") Then
+            If (ex.Message = "TPESYSTEM - internal system error") AndAlso Not inReconnect Then
                 ibps_term()
                 subSetMsgConn()
+                inReconnect = True
                 ibps_init(gMess_Con)
+                inReconnect = False
                 objOutput.ERROR_CODE = "1XXX"
             End If
             If ex.Event = TPEVENT.TPEV_SVCSUCC Then
@@ -511,10 +522,12 @@ Public Module mdlIBPS_Tux
             End If
         Catch ex As Exception
             ' Here a protocol error also rebuilds the session, not only a system error.
-            If (ex.Message = "TPESYSTEM - internal system error" Or ex.Message = "TPEPROTO - protocol error") Then
+            If (ex.Message = "TPESYSTEM - internal system error" Or ex.Message = "TPEPROTO - protocol error") AndAlso Not inReconnect Then
                 ibps_term()
                 subSetMsgConn()
+                inReconnect = True
                 ibps_init(gMess_Con)
+                inReconnect = False
                 objOutput.ERROR_CODE = "1XXX"
             End If
             subWriteLog("ibps_call32", "APP-ERR", sServiceName, ex.Message)
@@ -637,7 +650,7 @@ Public Module mdlIBPS_Tux
             If (Not ac Is Nothing) Then
                 BuffOutput = New TypedCArray(1)
                 ac.tprecv(CType(objConversation, ConversationDescriptor), BuffOutput, Flags)
-                ReDim ByteArray(BuffOutput.GetLength)
+                ReDim ByteArray(BuffOutput.GetLength - 1)
                 BuffOutput.GetBytes(ByteArray, BuffOutput.GetLength)
                 sOutput = System.Text.Encoding.Default.GetString(ByteArray) 'give me your array of bytes
                 vRes = 0
@@ -727,12 +740,13 @@ Public Module mdlIBPS_Tux
                     ' cannot be built.
                     obj_tmp = ac.tpacall(sServiceName, Fml32Inout_send, Flags)
                     Fml32Inout_send.Dispose()
+                    Fml32Inout_send = Nothing
                     oReturn = obj_tmp
                     Return oReturn
                 End If
             End If
         Catch ex As TPEEVENTException
-            If ex.Event <> TPEVENT.TPEV_SVCSUCC Then
+            If ex.Event = TPEVENT.TPEV_SVCSUCC Then
                 oReturn = obj_tmp
             Else
                 subWriteLog("ibps_acall32", sServiceName, ex.Message)
@@ -744,6 +758,10 @@ Public Module mdlIBPS_Tux
             oReturn = Nothing
             Return oReturn
         Finally
+            If Fml32Inout_send IsNot Nothing Then
+                Fml32Inout_send.Dispose()
+                Fml32Inout_send = Nothing
+            End If
             GC.Collect()
         End Try
         Return obj_tmp
