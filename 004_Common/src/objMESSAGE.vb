@@ -455,7 +455,7 @@ Public Class objMESSAGE
     End Function
     ''' <summary>
     ''' The signed part is 161 characters. Then come SESSION_KEY (512), RES_CODE (4), OPTION_CODE
-    ''' (8) and the signature (200), 885 in all. If an exception occurs, the part built so far is
+    ''' (8) and the signature (200), 885 in all. If an exception occurs, an empty string is
     ''' returned after a message box and a log entry.
     ''' </summary>
     Public Function getMessageStartSession() As String
@@ -486,6 +486,7 @@ Public Class objMESSAGE
         Catch ex As Exception
             MsgBox(ex.ToString)
             subWriteLog(New String() {"dev-user", "getMessageStartSession", ex.ToString})
+            getMessageStartSession = ""
         End Try
 
     End Function
@@ -526,6 +527,7 @@ Public Class objMESSAGE
         Catch ex As Exception
             MsgBox(ex.ToString)
             subWriteLog(New String() {"dev-user", "getMessageReceiveFile", ex.ToString})
+            getMessageReceiveFile = ""
         End Try
     End Function
 
