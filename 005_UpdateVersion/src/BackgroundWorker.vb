@@ -12,6 +12,7 @@ Public Class BackgroundWorker
         ' Inclusive bounds: 10001 lines here plus one after, 10002 in all.
         For intI = 0 To 10000
             Console.WriteLine("subSend" & Now.ToString)
+            If BackgroundWorker1.CancellationPending Then Exit Sub
         Next
         Console.WriteLine("subSend" & Now.ToString)
         isProcessing = True
@@ -21,15 +22,14 @@ Public Class BackgroundWorker
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Try
             Dim worker As System.ComponentModel.BackgroundWorker = CType(sender, System.ComponentModel.BackgroundWorker)
-            ' Cancellation is checked only here, before subRun starts; subRun never reads it, so a
-            ' later CancelAsync does not stop the loop.
+            ' Cancellation is checked here, before subRun starts, and again inside the loop of subRun.
             If worker.CancellationPending = True Then
+                ' The RunWorkerCompleted event reports the cancellation once the worker stops.
                 e.Cancel = True
-                Dim cancel As New RunWorkerCompletedEventArgs(sender, Nothing, True)
-                BackgroundWorker1_RunWorkerCompleted(sender, cancel)
             Else
                 e.Cancel = False
                 subRun()
+                If worker.CancellationPending Then e.Cancel = True
             End If
 
         Catch ex As Exception
@@ -56,10 +56,14 @@ Public Class BackgroundWorker
         Try
             If TypeOf (sender) Is System.ComponentModel.BackgroundWorker Then
                 Thread.Sleep(100)
+                sender.WorkerSupportsCancellation = True
                 sender.CancelAsync()
-                ' Reports cancellation at once, without waiting for the worker to stop.
-                Dim cancel As New RunWorkerCompletedEventArgs(sender, Nothing, True)
-                BackgroundWorker1_RunWorkerCompleted(sender, cancel)
+                ' Reports cancellation at once only when the worker is not running; otherwise the
+                ' RunWorkerCompleted event reports it when the worker stops.
+                If Not sender.IsBusy Then
+                    Dim cancel As New RunWorkerCompletedEventArgs(sender, Nothing, True)
+                    BackgroundWorker1_RunWorkerCompleted(sender, cancel)
+                End If
 
             End If
         Catch ex As Exception
