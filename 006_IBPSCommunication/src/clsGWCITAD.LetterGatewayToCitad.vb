@@ -229,12 +229,12 @@ Partial Public Class clsGWCITAD
             Dim strMessageContent As String
             ' CType to String throws InvalidCastException if CONTENTFROMFILE is DBNull.
             strMessageContent = CType(dr("CONTENTFROMFILE"), String)
-            ' ErrorMsg stores rescode, not sErrorMsg. Both MsgContent and ErrorMsg get a trailing
-            ' space, so "1413" is stored as "1413 ".
+            ' ErrorMsg stores rescode, not sErrorMsg. Both MsgContent and ErrorMsg are stored
+            ' as they are, so "1413" is stored as "1413".
             strSQLStatement = "INSERT INTO FILEERRORDETAIL(  trx_date, File_Name, LinePosition, MsgContent, ErrorMsg, CreatedOn, ProcessingTime  )  Values ('" & fcnSqlText(obj2String(dr("TRX_DATE"))) & "'," & _
                     "'" & fcnSqlText(obj2String(dr("File_Name"))) & "'," & _
                     "'" & fcnSqlText(obj2String(dr("LinePosition"))) & "'," & _
-                    "'" & fcnSqlText(strMessageContent) & " ','" & fcnSqlText(rescode) & " ','" & Date.Now.ToString(C_DATETIMEFORMAT) & "','" & fcnSqlText(obj2String(dr("FIleProcessingTime"))) & "'" & ")"
+                    "'" & fcnSqlText(strMessageContent) & "','" & fcnSqlText(rescode) & "','" & Date.Now.ToString(C_DATETIMEFORMAT) & "','" & fcnSqlText(obj2String(dr("FIleProcessingTime"))) & "'" & ")"
 
             If Not objDALTable.ExecNonQuery(strSQLStatement, True) Then
                 Return False
