@@ -671,7 +671,7 @@ Public Class FileProcessing
                                 FileErrorCode.setErrorInfo("3003", "SplitString", "ReadingMethod:[FieldOrderBase] FieldCode: [" & sCode & "]")
                                 Return Nothing
                             End If
-                            If Not IsNumeric(obj2String(dtMapTable.Rows(i)(C_FIELDLENGTH))) Then
+                            If Not IsNumeric(obj2String(arrMap(i)(C_FIELDLENGTH))) Then
                                 FileErrorCode.setErrorInfo("3021", "SplitString", "ReadingMethod:[FieldOrderBase] FieldLength: [" & obj2String(dtMapTable.Rows(i)(C_FIELDLENGTH)) & "]")
                                 Return Nothing
                             End If
@@ -703,7 +703,7 @@ Public Class FileProcessing
                             FileErrorCode.setErrorInfo("3003", "SplitString", "ReadingMethod:[FieldPosBase] FieldCode: [" & sCode & "]")
                             Return Nothing
                         End If
-                        If Not IsNumeric(obj2String(dtMapTable.Rows(i)(C_FIELDLENGTH))) Then
+                        If Not IsNumeric(obj2String(arrMap(i)(C_FIELDLENGTH))) Then
                             FileErrorCode.setErrorInfo("3021", "SplitString", "ReadingMethod:[FieldPosBase] FieldLength: [" & obj2String(dtMapTable.Rows(i)(C_FIELDLENGTH)) & "]")
                             Return Nothing
                         End If
@@ -905,8 +905,8 @@ Public Class FileProcessing
                         arrData(arrData.Length - 1) = smac
                     End If
                     If FileMac = FileMac.MacAtEndOfFile Then
-                        smac = Mid(strContent, strContent.Length - GetRealLength(smacformat, C_FORMATSPLITER), GetRealLength(smacformat, C_FORMATSPLITER))
-                        strContent = strContent.Substring(1, strContent.Length - smac.Length).Replace(vbCrLf, "").Replace(vbLf, "")
+                        smac = Mid(strContent, strContent.Length - GetRealLength(smacformat, C_FORMATSPLITER) + 1, GetRealLength(smacformat, C_FORMATSPLITER))
+                        strContent = strContent.Substring(0, strContent.Length - smac.Length).Replace(vbCrLf, "").Replace(vbLf, "")
                     End If
                     If sHeaderFormat <> "" Then
                         sheader = Mid(strContent, 1, GetRealLength(sHeaderFormat, C_FORMATSPLITER))
@@ -918,10 +918,14 @@ Public Class FileProcessing
                         sfooter = Mid(strContent, strContent.Length - GetRealLength(sFooterformat, C_FORMATSPLITER) + 1, GetRealLength(sFooterformat, C_FORMATSPLITER))
                         strContent = strContent.Substring(0, strContent.Length - sfooter.Length).Replace(vbCrLf, "").Replace(vbLf, "")
                     End If
-                    For i = arrData.Length To strContent.Replace(vbCrLf, "").Replace(vbLf, "").Length / iMsgLength
+                    For i = 0 To strContent.Replace(vbCrLf, "").Replace(vbLf, "").Length \ iMsgLength - 1
                         ReDim Preserve arrData(arrData.Length)
-                        arrData(arrData.Length - 1) = Mid(strContent.Replace(vbCrLf, "").Replace(vbLf, ""), 1, iMsgLength)
+                        arrData(arrData.Length - 1) = Mid(strContent.Replace(vbCrLf, "").Replace(vbLf, ""), i * iMsgLength + 1, iMsgLength)
                     Next
+                    If sFooterformat <> "" Then
+                        ReDim Preserve arrData(arrData.Length)
+                        arrData(arrData.Length - 1) = sfooter
+                    End If
                 Else
                     FileErrorCode.setErrorInfo("2002", "File2DataTable", "FileSpliter: [" & sSpliter & "]TypeCode.getFileType: [" & TypeCode.getFileType & "]")
                     Return -1
@@ -947,7 +951,11 @@ Public Class FileProcessing
                 ' What is left after the MAC and one separator is the text the MAC value is
                 ' checked against below. DataTable2File computes its MAC over the same span:
                 ' header, body and footer joined by FileSpliter.
-                strContent = strContent.Substring(smac.Length + sSpliter.Length, strContent.Length - smac.Length - sSpliter.Length)
+                If sSpliter <> "" Then
+                    strContent = strContent.Substring(smac.Length + sSpliter.Length, strContent.Length - smac.Length - sSpliter.Length)
+                Else
+                    strContent = String.Join("", arrData, 1, arrData.Length - 1)
+                End If
                 If sHeaderFormat <> "" And arrData.Length >= 2 Then
                     linecount -= 1
                     sheader = arrData(1).Replace(vbCr, "")
@@ -962,7 +970,7 @@ Public Class FileProcessing
                 linecount -= 1
                 iPos = arrData.Length - 1
                 smac = arrData(arrData.Length - 1)
-                strContent = strContent.Substring(1, strContent.Length - smac.Length - sSpliter.Length)
+                strContent = strContent.Substring(0, strContent.Length - smac.Length - sSpliter.Length)
                 If sHeaderFormat <> "" And arrData.Length >= 1 Then
                     linecount -= 1
                     sheader = arrData(0)
@@ -1150,9 +1158,9 @@ Public Class FileProcessing
                 iret = Row2Line(dtMap, dtInput.Rows(i), sLine, TypeCode, "", i + 1)
                 If iret <> 0 Then Return -1
                 If sText <> "" Then
-                    sText &= sSpliter & MakeValueFromFormat(TypeCode.getStringValue(C_SURFIXFORMAT), "#", "", i) & sLine & MakeValueFromFormat(TypeCode.getStringValue(C_SURFIXFORMAT), "#", "", i)
+                    sText &= sSpliter & sLine
                 Else
-                    sText = MakeValueFromFormat(TypeCode.getStringValue(C_SURFIXFORMAT), "#", "", i) & sLine & MakeValueFromFormat(TypeCode.getStringValue(C_SURFIXFORMAT), "#", "", i)
+                    sText = sLine
                 End If
             Next
             ' Header and footer are checked against their formats before they are added, so the
