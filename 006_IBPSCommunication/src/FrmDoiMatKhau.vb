@@ -10,13 +10,13 @@ Public Class FrmDoiMatKhau
             Return False
         End If
 
-        If (MD5Hash(txtNewPass.Text) = gPass) Or (MD5Hash(txtNewPass.Text) = gPass1) Or (MD5Hash(txtNewPass.Text) = gPass2) Then
+        If (MD5Hash(txtNewPass.Text.Trim) = gPass) Or (MD5Hash(txtNewPass.Text.Trim) = gPass1) Or (MD5Hash(txtNewPass.Text.Trim) = gPass2) Then
             MsgBox("Mật khẩu mới không trùng với mật khẩu 3 lần gần nhất", MsgBoxStyle.Exclamation, Me.Text)
             txtNewPass.Focus()
             Return False
         End If
 
-        If ((Me.txtNewPass.Text) = "") Then
+        If ((Me.txtNewPass.Text.Trim) = "") Then
             MsgBox("Nhập lại mật khẩu mới", MsgBoxStyle.Exclamation, Me.Text)
             txtNewPass.Focus()
             Return False
