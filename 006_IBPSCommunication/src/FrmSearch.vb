@@ -14,7 +14,7 @@ Public Class FrmSearch
     Private arrRow() As DataRow
     Private dtTRX_TYPE As System.Data.DataTable
     Public iIndex As Integer
-    Private sFILE_TYPE As String
+    Private sFILE_TYPE As String = "ALL"
     Public Sub subForm_Load()
         dtTRX_TYPE = New DataTable
         ' Only services with a TUX_SERV value are offered, sorted by TRX_TYPE.
@@ -57,13 +57,13 @@ Public Class FrmSearch
         ' entry appears.
         If CommonUsing.DBType = "SQL" Then
             ' 'ALL ' carries a trailing space; subSearch trims it before comparing with "ALL".
-            strSQL = "SELECT TOP 1 'ALL ' as file_name,'ALL ' as file_type, N'Tất cả ' as Description_V,N'ALL ' as Description_E FROM tblFile_info "
+            strSQL = "SELECT TOP 1 'ALL ' as file_name,'ALL ' as file_type, N'Tất cả ' as Description_V,N'ALL ' as Description_E, 0 as sort_no FROM tblFile_info "
             strSQL = strSQL + " UNION "
-            strSQL = strSQL + "SELECT  DISTINCT file_name, file_type, file_name+' '+Description_V as Description_V,file_name+' '+Description_E as Description_E FROM tblFile_info"
+            strSQL = strSQL + "SELECT  DISTINCT file_name, file_type, file_name+' '+Description_V as Description_V,file_name+' '+Description_E as Description_E, 1 as sort_no FROM tblFile_info ORDER BY sort_no, file_name"
         Else
-            strSQL = "SELECT  'ALL ' as file_name,'ALL ' as file_type, 'Tất cả ' as Description_V, 'ALL ' as Description_E FROM tblFile_info WHERE rownum=1"
+            strSQL = "SELECT  'ALL ' as file_name,'ALL ' as file_type, 'Tất cả ' as Description_V, 'ALL ' as Description_E, 0 as sort_no FROM tblFile_info WHERE rownum=1"
             strSQL = strSQL + " UNION "
-            strSQL = strSQL + "SELECT  DISTINCT file_name, file_type, file_name ||' '|| Description_V as Description_V,file_name ||' '||Description_E as Description_E FROM tblFile_info"
+            strSQL = strSQL + "SELECT  DISTINCT file_name, file_type, file_name ||' '|| Description_V as Description_V,file_name ||' '||Description_E as Description_E, 1 as sort_no FROM tblFile_info ORDER BY sort_no, file_name"
         End If
 
         Dim dt As DataTable = dal.ExecQuery(strSQL, "tbl")
