@@ -57,6 +57,8 @@ Public Class FrmUpdateFile
                 dtFile = objDAL.ExecQuery(SQL, "tbl")
                 If dtFile.Rows.Count > 0 Then
                     txtFileKey.Text = dtFile.Rows(0).Item("FILE_KEY").ToString
+                Else
+                    txtFileKey.Text = ""
                 End If
                 sType = "00"
             Else
