@@ -29,7 +29,7 @@ Public Class FrmVersionConfig
 
         DirVersion.SelectedPath = str
 
-        If DirVersion.ShowDialog Then
+        If DirVersion.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtVersion_Dir.Text = DirVersion.SelectedPath
         End If
     End Sub
@@ -111,6 +111,7 @@ Public Class FrmVersionConfig
                     MsgBox("CIWEB Directory is invalid!", MsgBoxStyle.Exclamation, Me.Text)
                 End If
                 txtCITAD_DIR.Focus()
+                Return False
             End If
         End If
 
