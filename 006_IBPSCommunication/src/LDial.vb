@@ -256,6 +256,7 @@ Public Class LDial
         If mlConnection Then 'is connection active? 
             Dim ok As Integer
             ok = InternetHangUp(mlConnection, 0)
+            If ok = 0 Then mlConnection = 0 ' InternetHangUp returns 0 (ERROR_SUCCESS) on success
             Return ok <> 0
         End If
     End Function
