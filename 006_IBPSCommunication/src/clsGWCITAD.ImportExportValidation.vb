@@ -116,6 +116,7 @@ Partial Public Class clsGWCITAD
             ' must it exist in TBLOPERATION2.
             If (subCountdata(sTbl, Nothing, Nothing, objDALValidate, "ID='" & obj2String(dr.Item("OPERT2")).Replace("'", "''") & "'") > 0) Then
                 If fncValidateImpTrxInterbankMarket(objDALValidate, strREFERENCE, strTRX_TYPE, strOPERT2, strRV_CODE, errField, strErrMessege) = False Then
+                    rescode = "1XXX"
                     dr.Item("RESPONSE_CODE") = rescode
                     sErrorCode = errField
                     sErrorMsg = sErrorMsgHead & sErrorCode & ":" & strErrMessege
@@ -230,7 +231,7 @@ Partial Public Class clsGWCITAD
             strMessage = fcnCreateMessage(dr, Me._MACFORGW, True)
             sMAC = fcnCreateMAC(strMessage)
             ' The comparison is made only when _ALLOW_CHECK_MAC is set. A mismatch gives 1322.
-            If (sMAC <> dr("MAC")) Then
+            If (sMAC <> obj2String(dr("MAC"))) Then
                 rescode = "1322"
                 sErrorCode = "MAC"
                 sErrorMsg = sErrorMsgHead & sErrorCode & "[" & obj2String(dr.Item(sErrorCode)) & "]"
@@ -261,10 +262,10 @@ Partial Public Class clsGWCITAD
 
         Dim rxNhom5 As New Regex("^\d{12}$")
         Dim rxNhom5transfer As New Regex("^\d{17}$")
-        ' The unescaped dots match any single character, so "1234-5-1234567" passes as well as
-        ' "1234.5.1234567".
-        Dim rxNhom9 As New Regex("^\d{4}.\d{1}.\d{7}$")
-        Dim rxNhom13 As New Regex("^\d{4}.\d{1}.\d{7}.\d{5}$")
+        ' The dots are matched literally, so "1234.5.1234567" passes and "1234-5-1234567" does
+        ' not.
+        Dim rxNhom9 As New Regex("^\d{4}\.\d{1}\.\d{7}$")
+        Dim rxNhom13 As New Regex("^\d{4}\.\d{1}\.\d{7}\.\d{5}$")
         Try
             If (rxNhom5.IsMatch(strRV_ACCNT) = False) And (rxNhom5transfer.IsMatch(strRV_ACCNT) = False) And (rxNhom9.IsMatch(strRV_ACCNT) = False) And (rxNhom13.IsMatch(strRV_ACCNT) = False) Then
                 Res = False
