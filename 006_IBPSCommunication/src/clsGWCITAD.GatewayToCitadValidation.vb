@@ -97,6 +97,7 @@ Partial Public Class clsGWCITAD
         'NH nhan khong dung
         If ValidateGW2CI = True And obj2String(dr("O_CI_CODE")) = obj2String(dr("R_CI_CODE")) Then
             rescode = "1111"
+            dr("RESPONSE_CODE") = rescode
             sErrorField = ("R_CI_CODE")
             sErrorMsg = (sHeader & "O_CI_CODE[" & obj2String(dr("O_CI_CODE")) & "] " & _
                              "R_CI_CODE[" & obj2String(dr("R_CI_CODE")) & "][Ngân hàng nhận không hợp lệ]")
@@ -358,12 +359,14 @@ Partial Public Class clsGWCITAD
                             ' On failure, SqlFiledSearch names the field that failed and sInfor
                             ' holds the reason.
                             If fncValidateImpTrxInterbankMarket(objDALValidate, _PaymentContent, sTableCode, sCode, sSearchValue, SqlFiledSearch, sInfor) = False Then
+                                rescode = "1XXX"
                                 dr("RESPONSE_CODE") = rescode
                                 sErrorField = SqlFiledSearch
                                 sErrorMsg = sHeader & sErrorField & ":" & sInfor
                                 ValidateGW2CI = False
                             End If
                         Else
+                            rescode = "1XXX"
                             dr("RESPONSE_CODE") = rescode
                             sErrorField = ("OPERT2")
                             sErrorMsg = (sHeader & sErrorField & "[" & obj2String(dr(sErrorField)) & "] : Loại GD thị trường LNH không đúng.")
@@ -424,6 +427,7 @@ Partial Public Class clsGWCITAD
                     ' against the full REFERENCE. Any other OPERT2 must exist in TBLOPERATION2.
                     If subCountdata(sTableNameSearch, Nothing, Nothing, objDALValidate, "ID='" & Replace(obj2String(dr("OPERT2")), "'", "''") + "'") > 0 Then
                         If fncValidateImpTrxInterbankMarket(objDALValidate, sIBPSVST, sTableCode, sCode, sSearchValue, SqlFiledSearch, sInfor) = False Then
+                            rescode = "1XXX"
                             dr("RESPONSE_CODE") = rescode
                             sErrorField = SqlFiledSearch
                             sErrorMsg = sHeader & sErrorField & ":" & sInfor
