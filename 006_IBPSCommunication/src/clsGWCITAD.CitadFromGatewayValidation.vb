@@ -75,14 +75,14 @@ Partial Public Class clsGWCITAD
 
         ' ToString turns DBNull into an empty string, so a null text field is stored as empty
         ' text. Line feeds become spaces, while tabs and null characters are dropped.
-        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
 
         ' Every message that passes the bank checks in this path is marked "M".
         dr("INPUT_TYPE") = "M"
@@ -187,16 +187,16 @@ Partial Public Class clsGWCITAD
 
         If obj2String(dr("CREATE_TIME")) = "" Then dr("CREATE_TIME") = Date.Now.ToString(C_DATETIMEFORMAT)
 
-        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
         ' This field is cleaned only in this variant.
-        dr("CONTENT_EX") = obj2String(dr("CONTENT_EX").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("CONTENT_EX") = obj2String(dr("CONTENT_EX").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
 
         dr("INPUT_TYPE") = "M"
         dr("ex_e_sign") = ""
@@ -294,14 +294,14 @@ Partial Public Class clsGWCITAD
 
         If obj2String(dr("CREATE_TIME")) = "" Then dr("CREATE_TIME") = Date.Now.ToString(C_DATETIMEFORMAT)
 
-        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
-        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbLf, " ").Replace(vbCrLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("CONTENT") = obj2String(dr("CONTENT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_NAME") = obj2String(dr("SD_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ADDR") = obj2String(dr("SD_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_NAME") = obj2String(dr("RV_NAME").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ADDR") = obj2String(dr("RV_ADDR").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("SD_ACCNT") = obj2String(dr("SD_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("RV_ACCNT") = obj2String(dr("RV_ACCNT").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
+        dr("REFERENCE") = obj2String(dr("REFERENCE").ToString.Trim()).Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbTab, String.Empty).Replace(vbNullChar, String.Empty) 'replace vbCrLf
 
         ' This is cleared on every message that passes the bank checks, before the lookup.
         dr("ex_e_sign") = ""
