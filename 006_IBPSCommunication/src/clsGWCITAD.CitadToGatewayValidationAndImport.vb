@@ -262,6 +262,7 @@ Partial Public Class clsGWCITAD
 
                         If Not fileTable.Columns.Contains("FileProcessingTime") Then TableAddColumn(fileTable, "FileProcessingTime", GetType(System.String), 14, True, "FileProcessingTime")
 
+                        Try
                         For ii As Integer = 0 To fileTable.Rows.Count - 1
                             fileTable.Rows(ii)("FILE_NAME") = ProcessingTime
                             fileTable.Rows(ii)("FileProcessingTime") = ProcessingDate
@@ -287,7 +288,7 @@ Partial Public Class clsGWCITAD
                                         ' Styles "00" and "01" round-trip the amount through
                                         ' UInt64 to drop leading zeros, e.g. "000150000" becomes
                                         ' "150000". A blank, signed or decimal amount throws and
-                                        ' ends the whole run in the Catch below.
+                                        ' moves the file to the error folder.
                                         fileTable.Rows(ii)("AMOUNT") = Convert.ToString(Convert.ToUInt64(obj2String(fileTable.Rows(ii)("AMOUNT"))))
 
                                     End If
@@ -296,6 +297,15 @@ Partial Public Class clsGWCITAD
                             End If
 
                         Next
+                        Catch ex As Exception
+                            Call subWriteLog(New String() {"subImportFileGateway", ex.Message})
+                            Call fcnCreateResponseFile(_TRX_DATE, FileNameGen, _PATH_FILE_OUTGOING_RESPONSE, ex.Message, "1XXX")
+                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, ProcessingTime, _TRX_DATE, "01", "01", _
+                                                                      0, 0, 0, ex.Message, ProcessingDate)
+                            Call fcnRemoveFileError(ProcessingTime, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
+                            oTableErrorDetail.Clear()
+                            Continue For
+                        End Try
 
                         ' Successes are rows read minus error rows, e.g. 10 read with 2 errors
                         ' gives 8.
