@@ -132,10 +132,10 @@ Partial Public Class clsGWCITAD
                                     If (dtFileTempData.Columns.Contains("AMOUNT")) Then
                                         If (Not dtFileTempData.Rows(iCounter)("AMOUNT") Is System.DBNull.Value) Then
                                             Dim sValue As String = dtFileTempData.Rows(iCounter)("AMOUNT").ToString.Trim()
-                                            ' The value must hold at least two characters. The
+                                            ' A value shorter than two characters becomes empty. The
                                             ' last two are dropped as the minor unit, so "150000"
                                             ' becomes "1500".
-                                            Dim sUnitValue As String = sValue.Substring(0, sValue.Length - 2)
+                                            Dim sUnitValue As String = sValue.Substring(0, Math.Max(sValue.Length - 2, 0))
                                             dtFileTempData.Rows(iCounter)("AMOUNT") = sUnitValue
                                         End If
                                     End If
@@ -145,11 +145,13 @@ Partial Public Class clsGWCITAD
                                     If (dtFileTempData.Columns.Contains("AMOUNT")) Then
                                         If (Not dtFileTempData.Rows(iCounter)("AMOUNT") Is System.DBNull.Value) Then
                                             ' A round trip through UInt64 strips leading zeros, so
-                                            ' "0001500" becomes "1500". A sign or a non-digit
-                                            ' throws, and the outer Catch then ends the run for
-                                            ' every remaining file.
-                                            dtFileTempData.Rows(iCounter)("AMOUNT") = _
-                                                Convert.ToString(Convert.ToUInt64(obj2String(dtFileTempData.Rows(iCounter)("AMOUNT"))))
+                                            ' "0001500" becomes "1500". A value that does not
+                                            ' parse is left as it is.
+                                            Dim uAmount As UInt64
+                                            If UInt64.TryParse(obj2String(dtFileTempData.Rows(iCounter)("AMOUNT")), uAmount) Then
+                                                dtFileTempData.Rows(iCounter)("AMOUNT") = _
+                                                    Convert.ToString(uAmount)
+                                            End If
                                         End If
                                     End If
                                 End If
