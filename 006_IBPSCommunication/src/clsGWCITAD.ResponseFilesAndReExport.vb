@@ -195,6 +195,7 @@ Partial Public Class clsGWCITAD
 
         Dim objDAL As New DAL("SQL")
         Dim objDALGW As New DAL("SQL")
+        Try
         subConnectDB(C_CIGWCONFIGFILE, objDALGW)
         subConnectDB(C_CICONFIGFILE, objDAL)
         objDAL.StartTransaction("T1")
@@ -215,15 +216,21 @@ Partial Public Class clsGWCITAD
             End If
         Next
         objDAL.CommitTransaction()
+        Finally
+            If objDAL.isConnected Then objDAL.Disconnect()
+            objDAL.Dispose()
+            If objDALGW.isConnected Then objDALGW.Disconnect()
+            objDALGW.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
-    ''' Subtracts the days as a plain number from the yyyyMMdd digits. For example, "20081118" minus
-    ''' 3 gives "20081115". A non-numeric date makes CDbl throw.
+    ''' Subtracts the days as calendar days from the yyyyMMdd date. For example, "20081118" minus
+    ''' 3 gives "20081115". A date not in yyyyMMdd form makes ParseExact throw.
     ''' </summary>
     Private Function BackDate(ByVal sTr_date As String, ByVal iBDate As Integer) As String
         Dim sBdate As String = ""
-        sBdate = CStr(CDbl(sTr_date) - iBDate)
+        sBdate = DateTime.ParseExact(sTr_date, "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture).AddDays(-iBDate).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
         Return sBdate
 
     End Function
@@ -257,6 +264,8 @@ Partial Public Class clsGWCITAD
                     Case "2"
                 End Select
 
+                If objDALGW.isConnected Then objDALGW.Disconnect()
+                objDALGW.Dispose()
                 Exit Sub
             End If
             ' A failed update is reported only for type flag "0".
@@ -302,6 +311,8 @@ Partial Public Class clsGWCITAD
             Dim dtQuery As DataTable = objDALGW.ExecQuery(sSQl, "tbl")
             If dtQuery.Rows.Count = 0 Then
                 MsgBox("Không có dữ liệu tra soát Export tại GW", MsgBoxStyle.Information, "Export")
+                If objDALGW.isConnected Then objDALGW.Disconnect()
+                objDALGW.Dispose()
                 Exit Sub
             End If
             If objDALGW.ExecNonQuery(sSQlUpdate, True) = False Then
@@ -340,6 +351,8 @@ Partial Public Class clsGWCITAD
             Dim dtQuery As DataTable = objDALGW.ExecQuery(sSQl, "tbl")
             If dtQuery.Rows.Count = 0 Then
                 MsgBox("Không có dữ liệu trả lời tra soát Export tại GW", MsgBoxStyle.Information, "Export")
+                If objDALGW.isConnected Then objDALGW.Disconnect()
+                objDALGW.Dispose()
                 Exit Sub
             End If
             If objDALGW.ExecNonQuery(sSQlUpdate, True) = False Then
@@ -487,9 +500,11 @@ Partial Public Class clsGWCITAD
             subConnectDB(C_CICONFIGFILE, objDAL)
             Dim dt As DataTable = DB2Table("TBLTRANSACTIONMSG_ORG", "TRX_DATE='" & Replace(sTrx_Date.Trim, "'", "''") & "' and O_CI_ID = '" & Replace(sO_CI_ID.Trim, "'", "''") & "' and Serial_no = '" & Replace(sSerialNo, "'", "''") & "'", objDAL)
             If dt Is Nothing Then
+                If Not objDAL Is Nothing Then objDAL.Dispose()
                 Return -1
             End If
             If dt.Rows.Count = 0 Then
+                If Not objDAL Is Nothing Then objDAL.Dispose()
                 Return 0
             End If
             If Not objDAL Is Nothing Then
@@ -499,6 +514,7 @@ Partial Public Class clsGWCITAD
             Return dt.Rows.Count
         Catch ex As Exception
             Common.CommonUsing.subWriteLog("Gateway", "Serial2Relation", ex.Message)
+            If Not objDAL Is Nothing Then objDAL.Dispose()
             Throw ex
         End Try
 
