@@ -41,7 +41,6 @@ Partial Public Class clsGWCITAD
             ' On -1 or 0 the ByRef outputs are left as the caller passed them.
             If mydtb Is Nothing Then Return -1
             If mydtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             sRelationNo = obj2String(mydtb.Rows(0)("RELATION_NO"))
             sRCICode = BankID2BankCode(obj2String(mydtb.Rows(0)("R_CI_ID")))
             sO_INDIRECT_Code = BankID2BankCode(obj2String(mydtb.Rows(0)("O_INDIRECT_ID")))
@@ -53,6 +52,8 @@ Partial Public Class clsGWCITAD
             subWriteLog("Gateway", "Serial2OtherInforGW", ex.Message)
             ' The error is logged here and thrown again, so the caller also sees it.
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -69,11 +70,12 @@ Partial Public Class clsGWCITAD
 
             If mydtb Is Nothing Then Return Nothing
             If mydtb.Rows.Count = 0 Then Return Nothing
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Return mydtb.Rows(0)
         Catch ex As Exception
             subWriteLog("Gateway", "Serial2dr", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -90,11 +92,12 @@ Partial Public Class clsGWCITAD
 
             If mydtb Is Nothing Then Return Nothing
             If mydtb.Rows.Count = 0 Then Return Nothing
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Return mydtb.Rows(0)
         Catch ex As Exception
             subWriteLog("Gateway", "Relation2dr", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
     Private Function SerialLetter2dr(ByVal sR_CI_ID As String, ByVal sTrx_Date As String, ByVal sSerialNo As String, ByVal sTrxType As String) As DataRow
@@ -107,11 +110,12 @@ Partial Public Class clsGWCITAD
             mydtb = Me.DB2Table("TBLLETTER_MSG", "TRX_DATE='" & EscapeSqlLiteral(sTrx_Date.Trim) & "' and R_CI_ID = '" & EscapeSqlLiteral(sR_CI_ID.Trim) & "' and Serial_no = '" & EscapeSqlLiteral(sSerialNo) & "' and Trx_Type = '" & EscapeSqlLiteral(sTrxType) & "'", objDAL)
             If mydtb Is Nothing Then Return Nothing
             If mydtb.Rows.Count = 0 Then Return Nothing
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Return mydtb.Rows(0)
         Catch ex As Exception
             subWriteLog("Gateway", "Serial2dr", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
 
@@ -139,7 +143,6 @@ Partial Public Class clsGWCITAD
 
             If myLetterdtb Is Nothing Then Return -1
             If myLetterdtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
 
 
             sO_CI_CODE_LET = BankID2BankCode(obj2String(myLetterdtb.Rows(0)("O_CI_ID")))
@@ -189,7 +192,6 @@ Partial Public Class clsGWCITAD
 
             If myLetterdtb Is Nothing Then Return -1
             If myLetterdtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
 
             myTransactiondtb = Me.DB2Table("tbltransactionmsg_org", "TRX_DATE='" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_DATE_ORG"))) & "' and O_CI_ID = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("O_CI_ID_ORG"))) & "' and Serial_no = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("SERIAL_NO_ORG"))) & "' and trx_type = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_TYPE_ORG"))) & "'", objDAL)
 
@@ -223,7 +225,6 @@ Partial Public Class clsGWCITAD
             ' next to a real relation number.
             If myLetterdtb Is Nothing Then Return -1
             If myLetterdtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
 
             myTransactiondtb = Me.DB2Table("tbltransactionmsg_org", "TRX_DATE='" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_DATE_ORG"))) & "' and O_CI_ID = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("O_CI_ID_ORG"))) & "' and Serial_no = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("SERIAL_NO_ORG"))) & "' and trx_type = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_TYPE_ORG"))) & "'", objDAL)
 
@@ -253,7 +254,6 @@ Partial Public Class clsGWCITAD
             ' next to a real amount.
             If myLetterdtb Is Nothing Then Return -1
             If myLetterdtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
 
             myTransactiondtb = Me.DB2Table("tbltransactionmsg_org", "TRX_DATE='" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_DATE_ORG"))) & "' and O_CI_ID = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("O_CI_ID_ORG"))) & "' and Serial_no = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("SERIAL_NO_ORG"))) & "' and trx_type = '" & EscapeSqlLiteral(obj2String(myLetterdtb.Rows(0)("TRX_TYPE_ORG"))) & "'", objDAL)
 
