@@ -121,8 +121,7 @@ Partial Public Class clsGWCITAD
                         ' Despite its name, this holds the action code passed to
                         ' ExecuteSQLFunction2. It is 1 to insert when no destination row matches
                         ' sPrimarykey2, 2 to update when one matches and the second validation
-                        ' passed, and 0 when one matches but that validation failed. When no row
-                        ' matches, the second validation result is not consulted.
+                        ' passed, and 0 when that validation failed, whether or not one matches.
                         Dim bIsCheckExised As Integer
                         If Not drSTK Is Nothing Then
                             If bValidateRow2 = True Then 'row was existed
@@ -131,7 +130,11 @@ Partial Public Class clsGWCITAD
                                 bIsCheckExised = 0 'update error: khi ghi log phai ghi acction la 2 chu ko phai la 0
                             End If
                         Else
-                            bIsCheckExised = 1 'add new
+                            If bValidateRow2 = True Then
+                                bIsCheckExised = 1 'add new
+                            Else
+                                bIsCheckExised = 0
+                            End If
                         End If
 
                         ' Runs the first validation again on the same row and ignores its result.
@@ -426,7 +429,7 @@ Partial Public Class clsGWCITAD
             If drOrg Is Nothing Then
                 rescode = "1413"
                 subWriteLog("ValidateLetterCI2GW", "Không tìm thấy giao dịch gốc của tra soát ", "O_CI_CODE_ORG:" & BankID2BankCode(obj2String(dr.Item("O_CI_ID_ORG"))), obj2String(dr.Item("TRX_DATE_ORG")), obj2String(dr.Item("SERIAL_NO_ORG")))
-                sFieldName = obj2String(dr(sFieldName))
+                sFieldName = "SERIAL_NO_ORG"
                 sErrorMsg = "Không tìm thấy giao dịch gốc của tra soát " & sFromCITad & "[" & sFieldName & "]"
 
                 ValidateLetterCI2GW = False
