@@ -152,6 +152,7 @@ Partial Public Class clsGWCITAD
                 For i = 0 To tblData.Rows.Count - 1
                     ' The result is not used here. Every fetched row goes on to the file, and
                     ' validation only changes fields on the row.
+                    sRescode = ""
                     ValidateFunction(tblData.Rows(i), sRescode, sError, objDALTable, objDALFileDefine)
                 Next i
             End If
@@ -219,12 +220,12 @@ Partial Public Class clsGWCITAD
                             End If
                         End If
 
-                        Dim sOldFile As String = sNewFile
+                        Dim sOldFile As String = sNewFileName
 
                         ' The name includes the current HHmmss. Chunks written within the same
                         ' second can build the same name.
                         sNewFileName = objDataFile.MakeValueFromFormat(obj2String(tblFileDefine.Rows(0)("FileNameFormat")), sSplitter, sFreeText, iNo, String2DateTime(_TRX_DATE & DateTime.Now.ToString("HHmmss")))
-                        ' Only a match with the previous chunk's final name adds a bracketed
+                        ' Only a match with the previous chunk's built name adds a bracketed
                         ' counter. Any other name resets the counter to 0.
                         If sOldFile = sNewFileName Then
                             iValue = iValue + 1
