@@ -259,8 +259,8 @@ Partial Public Class clsGWCITAD
     End Function
 
     ''' <summary>
-    ''' This does the same steps as ExecuteSQLCI_NOSERIAL_REPLY_CITAD2Gateway. It is the writer that
-    ''' ReplyGateway2CITAD passes to DB2DB_LETTER.
+    ''' This does the same steps as ExecuteSQLCI_NOSERIAL_REPLY_CITAD2Gateway, except that an exception
+    ''' returns -1. It is the writer that ReplyGateway2CITAD passes to DB2DB_LETTER.
     ''' </summary>
     Private Function ExecuteSQLCI_NOSERIAL_REPLY_Gateway2CITAD(ByVal dr As DataRow, ByVal PK As String(), ByVal iInsert As Integer, ByVal sWhere As String, ByVal objDAL As DAL, ByVal sUpdateFields() As String) As Integer
         Dim returnValue As Integer = 0
@@ -313,6 +313,7 @@ Partial Public Class clsGWCITAD
             End If
         Catch ex As Exception
             subWriteLog("ExecuteSQLCI_NOSERIAL_REPLY_Gateway2CITAD Exception", returnValue, ex.Message)
+            returnValue = -1
         End Try
         Return returnValue
     End Function
