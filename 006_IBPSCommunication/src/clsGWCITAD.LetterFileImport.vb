@@ -41,8 +41,8 @@ Partial Public Class clsGWCITAD
 
         ' A missing folder returns False without logging anything.
         If Not IO.Directory.Exists(_PATH_LETTER_OUTGOING) Then Exit Function
-        ' Any exception in the loop, for example an unparsable amount, lands in the Catch. The
-        ' remaining files are skipped and the current file is not moved to backup.
+        ' An exception while a file is read, for example an unparsable amount, is logged; that
+        ' file is still moved to backup and the next file is read.
         Try
             strResponseCode = "05"
             dtbFileDefine = objFileProcessing.fcnGetFileDefineTable("0", objDALFileDefine, strResponseCode)
@@ -62,6 +62,7 @@ Partial Public Class clsGWCITAD
             sFileNamePaths = IO.Directory.GetFiles(_PATH_LETTER_OUTGOING)
             If sFileNamePaths.Length > 0 Then
                 For iFileCount = 0 To sFileNamePaths.Length - 1
+                    Try
 
                     _Num_Succ = 0
                     _Succ_Import = 0
@@ -328,6 +329,9 @@ Partial Public Class clsGWCITAD
 
                     End If
 
+                    Catch exFile As Exception
+                        subWriteLog("Gateway", "subLetterImportFile2GW", exFile.Message)
+                    End Try
                     ' Clear keeps the columns added above, such as CREATEDON and ProcessingTime,
                     ' and the table name. The Contains checks then skip adding them again for the
                     ' next file.
@@ -340,6 +344,7 @@ Partial Public Class clsGWCITAD
 
                 Next iFileCount
             End If
+            Return True
         Catch ex As Exception
             subWriteLog("Gateway", "subLetterImportFile2GW", ex.Message)
         End Try
@@ -440,8 +445,8 @@ Partial Public Class clsGWCITAD
                     " Values ('" & Replace(obj2String(dr("TRX_DATE")), "'", "''") & "'," & _
                             "'" & Replace(obj2String(dr("File_Name")), "'", "''") & "'," & _
                             "'" & Replace(obj2String(dr("LinePosition")), "'", "''") & "'," & _
-                            "'" & Replace(strContentFromFile, "'", "''") & " '," & _
-                            "'" & Replace(rescode, "'", "''") & " '," & _
+                            "'" & Replace(strContentFromFile, "'", "''") & "'," & _
+                            "'" & Replace(rescode, "'", "''") & "'," & _
                             "'" & Date.Now.ToString(C_DATETIMEFORMAT) & "'," & _
                             "'" & Replace(obj2String(dr("FIleProcessingTime")), "'", "''") & "'" & _
                             ")"
