@@ -64,7 +64,7 @@ Partial Public Class clsGWCITAD
             _TRX_STEP = gTRX_STEP
 
             _ALLOW_PASS_1_STEP = objCom.fcnGetPARA_VALUE_ControlGW("ALLOW_PASS_1_STEP", _objDALGWCore2Ci) 'cho phep qua 1 giai doan tu dong (Check, Sign)
-            If objCom.fcnGetPARA_NAME_ControlGW("ALLOW_CHECK_ESIGN", _objDALGWCore2Ci) = "1" Then
+            If objCom.fcnGetPARA_VALUE_ControlGW("ALLOW_CHECK_ESIGN", _objDALGWCore2Ci) = "1" Then
                 _ALLOW_CHECK_ESIGN = True 'cho phep check chu ky dien tu
             Else
                 _ALLOW_CHECK_ESIGN = False 'khong cho phep check chu ky dien tu
@@ -253,6 +253,10 @@ Partial Public Class clsGWCITAD
         Catch ex As Exception
             Call subWriteLog("clsGWCITAD.fcnCheckExistFile", ex.Message)
             Return False
+        Finally
+            If objDAL IsNot Nothing AndAlso objDAL.isConnected Then
+                objDAL.Disconnect()
+            End If
         End Try
     End Function
 
@@ -415,6 +419,10 @@ Partial Public Class clsGWCITAD
         Catch ex As Exception
             Call subWriteLog("clsGWCITAD.fcnCheckCompare", ex.Message)
             Return False
+        Finally
+            If objDAL IsNot Nothing AndAlso objDAL.isConnected Then
+                objDAL.Disconnect()
+            End If
         End Try
 
     End Function
@@ -565,6 +573,10 @@ Partial Public Class clsGWCITAD
         Catch ex As Exception
             Call subWriteLog("clsGWCITAD.fcnCheckCompareHO", ex.Message)
             Return False
+        Finally
+            If objDAL IsNot Nothing AndAlso objDAL.isConnected Then
+                objDAL.Disconnect()
+            End If
         End Try
 
     End Function
