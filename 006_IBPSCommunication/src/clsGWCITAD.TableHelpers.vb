@@ -186,7 +186,8 @@ Partial Public Class clsGWCITAD
                 Result = obj2String(dtb.Rows(0).Item("FEE_CODE"))
             End If
         Catch ex As Exception
-
+            subWriteLog("fcnGetDefaultFeeFlag Exception", ex.Message)
+            Throw ex
         End Try
         Return Result
 
@@ -200,7 +201,8 @@ Partial Public Class clsGWCITAD
                 Result = obj2String(dtb.Rows(0).Item("OPERT2"))
             End If
         Catch ex As Exception
-
+            subWriteLog("fcnGetDefaultOpert2 Exception", ex.Message)
+            Throw ex
         End Try
         Return Result
 
@@ -305,8 +307,8 @@ Partial Public Class clsGWCITAD
                 Else
                     If dtErrorList Is Nothing = False Then
                         FP.AddErrorList(dtErrorList, _TRX_DATE, C_UNKNOWNFILENAME, strErrorMessage, strErrorCode, dtInput.Rows(iRow).Item("LinePosition"))
-                        iNumberError = iNumberError + 1
                     End If
+                    iNumberError = iNumberError + 1
                 End If
             Next
             FP = Nothing
