@@ -378,8 +378,7 @@ Partial Public Class clsGWCITAD
                 query = query & "'" & intTrx_Cnt & "','" & intSucc_Cnt & "','" & intErr_Cnt & "','" & sFileError.Trim.Replace("'", "''") & "','" & ProcessingTime & "')"
             End If
 
-            ' True is returned even when ExecNonQuery reports False. Only an exception gives
-            ' False.
+            ' False is returned when ExecNonQuery reports False or an exception occurs.
             If objDAL.ExecNonQuery(query, True) Then
                 Return True
             End If
@@ -387,7 +386,7 @@ Partial Public Class clsGWCITAD
             subWriteLog("fcnWriteLogProcessResult Exception", ex.Message, fcnGetMessage("ErrfcnWriteLogProcessResult"))
             Return False
         End Try
-        Return True
+        Return False
     End Function
 
 
@@ -397,11 +396,13 @@ Partial Public Class clsGWCITAD
     ''' </summary>
     Private Function BankCode2BankID(sbank_code As String, Optional objDal As DAL = Nothing) As String
 
+        Dim bOwnDal As Boolean = False
         Try
             Dim dt As DataTable
             If objDal Is Nothing Then
                 ' objDal is ByVal, so a connection opened here is used only inside this call.
                 subConnectDB(C_CICONFIGFILE, objDal)
+                bOwnDal = True
             End If
 
             dt = DB2Table("tblCI_List", "USED='U' and CI_Code like '" & sbank_code.Trim.Replace("'", "''") & "%'", objDal)
@@ -410,12 +411,14 @@ Partial Public Class clsGWCITAD
             Return obj2String(dt.Rows(0)("CI_ID"))
         Catch ex As Exception
             Return ""
+        Finally
+            If bOwnDal AndAlso objDal IsNot Nothing Then objDal.Dispose()
         End Try
 
     End Function
 
     ''' <summary>
-    ''' Inverse prefix lookup by CI_ID. There is no Try here, so connection or query errors reach
+    ''' Inverse prefix lookup by CI_ID. There is no Catch here, so connection or query errors reach
     ''' the caller.
     ''' </summary>
     Private Function BankID2BankCode(sbank_ID As String) As String
@@ -423,13 +426,16 @@ Partial Public Class clsGWCITAD
         Dim dt As DataTable
         Dim objDal As DAL = Nothing
 
-        subConnectDB(C_CICONFIGFILE, objDal)
+        Try
+            subConnectDB(C_CICONFIGFILE, objDal)
 
-        dt = DB2Table("tblCI_List", "USED='U' and CI_ID like '" & sbank_ID.Trim.Replace("'", "''") & "%'", objDal)
-        If dt Is Nothing Then Return ""
-        If dt.Rows.Count = 0 Then Return ""
-        If Not objDal Is Nothing Then objDal.Dispose()
-        Return obj2String(dt.Rows(0)("CI_CODE"))
+            dt = DB2Table("tblCI_List", "USED='U' and CI_ID like '" & sbank_ID.Trim.Replace("'", "''") & "%'", objDal)
+            If dt Is Nothing Then Return ""
+            If dt.Rows.Count = 0 Then Return ""
+            Return obj2String(dt.Rows(0)("CI_CODE"))
+        Finally
+            If Not objDal Is Nothing Then objDal.Dispose()
+        End Try
 
     End Function
 
@@ -555,9 +561,10 @@ Partial Public Class clsGWCITAD
             End If
 
         Catch ex As Exception
-            ' The exception is logged but not rethrown. The current iResult is returned, so an
-            ' error raised after a successful insert still reaches the caller as a positive count.
+            ' The exception is logged but not rethrown. -1 is returned, so the caller rolls back
+            ' the row.
             subWriteLog("ExecuteSQLCI Exception", iResult, ex.Message)
+            Return -1
         End Try
         Return iResult
     End Function
