@@ -168,6 +168,7 @@ Partial Public Class clsGWCITAD
 
         Dim FileServiceName As String
         Dim FileNameTemp As String
+        Dim sPrevFileName As String = ""
         Dim sSplitter As String
         Dim MServiceCode As String = ""
         Try
@@ -255,7 +256,7 @@ Partial Public Class clsGWCITAD
                         End If
 
 
-                        FileNameTemp = sFileNameNew
+                        FileNameTemp = sPrevFileName
                         FileServiceName = fileProcess.MakeValueFromFormat(obj2String(dtFileDefine.Rows(0).Item("FileNameFormat")), sSplitter, sFreeText, ErrorCode, String2DateTime(_TRX_DATE & Date.Now.ToString("HHmmss")))
 
                         ' The name carries HHmmss, so two batches in the same second get the same
@@ -274,6 +275,7 @@ Partial Public Class clsGWCITAD
                             sFileNameNew = FileServiceName
                             CountTime = 0
                         End If
+                        sPrevFileName = FileServiceName
 
 
 
