@@ -118,7 +118,7 @@ Partial Public Class clsGWCITAD
             _dt = objDAL.ExecQuery(_sQuery, "tbl")
             If _dt Is Nothing Then Return False
             If _dt.Rows.Count = 0 Then Return False
-            If _dt.Rows(0)(0) IsNot DBNull.Value AndAlso _dt.Rows(0)(0) <> "" Then Return True
+            If _dt.Rows(0)(0) IsNot DBNull.Value AndAlso obj2String(_dt.Rows(0)(0)) <> "" Then Return True
             Return False
         Catch ex As Exception
             subWriteLog("fcnIsExistCode Exception", ex.Message)
