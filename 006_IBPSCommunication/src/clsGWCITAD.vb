@@ -265,7 +265,7 @@ Partial Public Class clsGWCITAD
                     If _IMPORTTYPE = ImportExportType.FileBased Then
                         subImportFileGateway_Auto(_objDALCore2Ci, _objDALGWCore2Ci)
                     Else
-                        If _EXPORTSTYLE = ImportExportStyle.OldStyle Or _
+                        If _IMPORTSTYLE = ImportExportStyle.OldStyle Or _
                         _IMPORTSTYLE = ImportExportStyle.IBPS1 Then
                             subProcessImPortTrx(_objDALCore2Ci, _objDALGWCore2Ci)
                         End If
@@ -480,7 +480,7 @@ Partial Public Class clsGWCITAD
             aryTmp(0) = "RescodeCI2GW end"
             subWriteLog(aryTmp)
         End If
-        If Me._IMPORTSTYLE = ImportExportStyle.NewStyle21 And Me._IMPORTSTYLE = ImportExportStyle.NewStyle Then
+        If Me._IMPORTSTYLE = ImportExportStyle.NewStyle21 Or Me._IMPORTSTYLE = ImportExportStyle.NewStyle Then
             Gateway2ResponseFile(_objDALCiRescode2Core, _objDALGWCiRescode2Core)
         End If
 
@@ -597,7 +597,7 @@ Partial Public Class clsGWCITAD
             .RegisterMap("CONTENT", "F34", GetType(String), 210, "")
             .RegisterMap("OPERT1", "F36", GetType(String), 2, "")
             .RegisterMap("OPERT2", "F37", GetType(String), 3, "")
-            .RegisterMap("RELATION_NO", "F110", GetType(String), 6, "")
+            .RegisterMap("RELATION_NO", "F110", GetType(String), 40, "")
             .RegisterMap("SD_IDENTIFY", "F176", GetType(String), 25, "")
             .RegisterMap("RV_IDENTIFY", "F177", GetType(String), 25, "")
             .RegisterMap("FEE_FLAG", "F178", GetType(String), 1, "")
