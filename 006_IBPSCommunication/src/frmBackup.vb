@@ -615,6 +615,8 @@ Public Class frmBackup
             objDT = m_objDAL.ExecQuery(strSQL, "tbl")
 
             grbBackup.DataSource = objDT
+            m_objDAL.Disconnect()
+            m_objDAL.Dispose()
         Catch ex As Exception
             subWriteLog("frmBackup.subCreateFileRq", ex.Message)
             Throw New Exception(ex.Message)
@@ -733,7 +735,8 @@ Public Class frmBackup
                 End Select
                 strSQL = "SELECT * " + strFROM
                 If tblName = "TBLFILE_LIST" Then
-                    arrOutDel.Add("DELETE " + strDEL_Query_OUT)
+                    arrOutDel.Add("DELETE " + strFROM)
+                ElseIf tblName.Contains("GROUP") Or tblName = "TBLUSER" Then
                 Else
                     arrOutDel.Add("DELETE " + strFROM)
                 End If
@@ -870,10 +873,10 @@ Public Class frmBackup
             MsgBox("Có lỗi xảy ra trong quá trình sao lưu dữ liệu", MsgBoxStyle.Critical, Me.Text)
             Throw New Exception(ex.Message)
         Finally
+            m_objDAL.Disconnect()
+            m_objDAL.Dispose()
             System.GC.Collect()
         End Try
-        m_objDAL.Disconnect()
-        m_objDAL.Dispose()
     End Sub
 
 #Region "Restore Data Folder Backup"
@@ -922,9 +925,9 @@ Public Class frmBackup
         ''' neu 'hon' ta se lay trong 'bang' lay cot cung ten
         If strArrLFD.Length = objDT.Columns.Count Then
             Dim i As Integer
-            For i = 0 To objDT.Columns.Count - 1
-                If strArrLFD(i).ToString = objDT.Columns(i).ColumnName.ToString Then
-                    Dim sourceCol As DataColumn = objDT.Columns(i)
+            For i = 0 To strArrLFD.Length - 1
+                If objDT.Columns.Contains(strArrLFD(i).ToString) Then
+                    Dim sourceCol As DataColumn = objDT.Columns(strArrLFD(i).ToString)
                     Dim columCopy As New DataColumn()
 
                     columCopy.ColumnName = sourceCol.ColumnName
@@ -1195,6 +1198,8 @@ Public Class frmBackup
                 If objTBLBACK_DEF.Rows.Count = 0 Then
                     subUpdateStatusRestore("1", "BK13", lngRst_ID, m_objDAL)
                     subWriteLog("subRestore", "Không xác định được Table trong CSDL", strSQL)
+                    objStreadRFile.Close()
+                    objFileStream.Close()
                     Return
                 End If
 
@@ -1218,6 +1223,8 @@ Public Class frmBackup
 
                         If Not (blnHavingInfile) Then
                             subUpdateStatusRestore("1", "BK13", lngRst_ID, m_objDAL)
+                            objStreadRFile.Close()
+                            objFileStream.Close()
                             Exit Sub
                         End If
 
@@ -1646,7 +1653,7 @@ Public Class frmBackup
 
                         Select Case iRESULT_CODE
                             Case 0
-                                sERR_STATUS = "BK00"
+                                If sERR_STATUS = "" Then sERR_STATUS = "BK00"
                             Case 1
                                 sERR_STATUS = "BK10"
                             Case 3
@@ -1668,7 +1675,7 @@ Public Class frmBackup
 
                 Select Case iRESULT_CODE
                     Case 0
-                        sERR_STATUS = "BK00"
+                        If sERR_STATUS = "" Then sERR_STATUS = "BK00"
                     Case 1
                         sERR_STATUS = "BK10"
                     Case 3
@@ -1920,8 +1927,8 @@ Public Class frmBackup
 #Region "Delete Data Temp in Tables"
     Public Sub subDeleteData()
         Dim arrSql As New ArrayList
-        Dim objDAL As DBTools.DAL
-        Dim objDALGW As DBTools.DAL
+        Dim objDAL As DBTools.DAL = Nothing
+        Dim objDALGW As DBTools.DAL = Nothing
 
         Dim QDelSQLSrv, QDelGateway As String
         Dim FromDate, ToDate As String
@@ -1983,6 +1990,7 @@ Public Class frmBackup
 
                 objDALGW.Disconnect()
                 objDALGW.Dispose()
+                objDALGW = Nothing
             End If
 
             objDAL = New DBTools.DAL("SQL")
@@ -2011,6 +2019,7 @@ Public Class frmBackup
 
             objDAL.Disconnect()
             objDAL.Dispose()
+            objDAL = Nothing
         Catch ex As Exception
             isRun = False
             subWriteLog("subDeleteData", "Delete data temp error from: " & Common.CommonUsing.fcnGetDate(FromDate).ToString("dd/MM/yyyy") & " to: " & Common.CommonUsing.fcnGetDate(ToDate).ToString("dd/MM/yyyy") & " - " & ex.Message)
@@ -2020,6 +2029,15 @@ Public Class frmBackup
             Else
                 MsgBox("Delete data temp error from: " & Common.CommonUsing.fcnGetDate(FromDate).ToString("dd/MM/yyyy") & " to: " & Common.CommonUsing.fcnGetDate(ToDate).ToString("dd/MM/yyyy") & _
                      vbNewLine & ex.Message, MsgBoxStyle.Critical, Me.Text)
+            End If
+        Finally
+            If objDALGW IsNot Nothing Then
+                objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End If
+            If objDAL IsNot Nothing Then
+                objDAL.Disconnect()
+                objDAL.Dispose()
             End If
         End Try
     End Sub
