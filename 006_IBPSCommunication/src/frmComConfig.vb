@@ -100,7 +100,7 @@ Partial Public Class frmComConfig
         Dim strIP_ADD2 As String = ""
         Dim strPort2 As String = ""
 
-        Dim strPERIOD_NORMAL As String = ""
+        Dim strPERIOD_NORMAL As String = gPERIOD_NORMAL
         Dim strCONNECT_TYPE As String = ""
         Dim strBLOCK_SIZE As String = ""
         Dim strPHONE_NUMBER As String = ""
@@ -124,7 +124,7 @@ Partial Public Class frmComConfig
 
         iTime_Auto = CType(nudAuto.Value, Integer)
         If (strIP_ADD = "" Or strIP_ADD2 = "" Or strPort = "" Or strPort2 = "") Then
-            If CommonUsing.gLang = "" Then
+            If CommonUsing.gLang = "VN" Then
                 MsgBox("Kiểm tra lại số Địa chỉ kết nối", MsgBoxStyle.Exclamation, Me.Text)
             Else
                 MsgBox("Address connection is invalid", MsgBoxStyle.Exclamation, Me.Text)
@@ -140,6 +140,7 @@ Partial Public Class frmComConfig
             .ServerName = CommonUsing.DBServerName
 
             If .isConnected = False Then .Connect()
+            Try
 
             If rdoLeasedline.Checked = True Then strCONNECT_TYPE = "1"
             If rdoADSL.Checked = True Then strCONNECT_TYPE = "2"
@@ -249,10 +250,17 @@ Partial Public Class frmComConfig
                     End If
                 End If
 
-                .Disconnect()
-                .Dispose()
             Catch ex As Exception
                 CommonUsing.subWriteLog(New String() {"frmComConfig.subUpdateConfig", ex.ToString})
+                If CommonUsing.gLang = "VN" Then
+                    MsgBox("Cập nhật thông tin không thành công", MsgBoxStyle.Exclamation, Me.Text)
+                Else
+                    MsgBox("Update data fail", MsgBoxStyle.Exclamation, Me.Text)
+                End If
+            End Try
+            Finally
+                .Disconnect()
+                .Dispose()
             End Try
 
         End With
