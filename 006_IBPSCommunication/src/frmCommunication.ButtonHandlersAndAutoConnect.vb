@@ -59,8 +59,9 @@ Partial Public Class frmCommunication
                         subBackGroundCI2Core()
                         If bWRITE_LOG Then subWriteLog("Threading_BK CI2Core end")
                     Catch ex As Exception
-                        ' A failure here is not logged. The flag is set so the next pass tries
+                        ' A failure here is logged. The flag is set so the next pass tries
                         ' CI2Core again.
+                        Call subWriteLog(Me.Name & ".subBackGroundCI2Core", ex.Message)
                         isCI2Core = True
                     End Try
                 End If
