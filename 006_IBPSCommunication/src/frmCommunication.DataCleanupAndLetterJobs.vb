@@ -25,8 +25,8 @@ Partial Public Class frmCommunication
         Dim sSQL(63) As String
         Dim sSQLGW(7) As String
         Dim arrSQL As New ArrayList
-        Dim objDALGW As DBTools.DAL
-        Dim objDAL As DBTools.DAL
+        Dim objDALGW As DBTools.DAL = Nothing
+        Dim objDAL As DBTools.DAL = Nothing
 
         Try
             ' Single quotes are doubled so the date stays inside the SQL string literal it is
@@ -132,58 +132,58 @@ Partial Public Class frmCommunication
                 sSQL(63) = "Delete TBLUSER_LOG Where substr(ACTION_TIME,1,8) < '" & strDateSQL & "'"
             Else
                 sSQL(0) = "drop index TBLTRANSACTIONMSG_ORG.TBLTRANSACTIONMSG_ORG_IDX"
-                sSQL(1) = "create index TBLTRANSACTIONMSG_ORG_IDX on"
+                sSQL(1) = "create index TBLTRANSACTIONMSG_ORG_IDX on TBLTRANSACTIONMSG_ORG (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(2) = "drop index TBLTRANSACTIONMSG_AUDIT.TBLTRANSACTIONMSG_AUD_IDX"
-                sSQL(3) = "create index TBLTRANSACTIONMSG_AUD_IDX on"
+                sSQL(3) = "create index TBLTRANSACTIONMSG_AUD_IDX on TBLTRANSACTIONMSG_AUDIT (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(4) = "drop index TBLLETTER_MSG.TBLLETTER_MSG_IDX"
-                sSQL(5) = "create index TBLLETTER_MSG_IDX on"
+                sSQL(5) = "create index TBLLETTER_MSG_IDX on TBLLETTER_MSG (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(6) = "drop index TBLLETTER_MSGX.TBLLETTER_MSGX_IDX"
-                sSQL(7) = "create index TBLLETTER_MSGX_IDX on"
+                sSQL(7) = "create index TBLLETTER_MSGX_IDX on TBLLETTER_MSGX (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(8) = "drop index TBLFUND_RETURN.TBLFUND_RETURN_IDX"
-                sSQL(9) = "create index TBLFUND_RETURN_IDX on"
+                sSQL(9) = "create index TBLFUND_RETURN_IDX on TBLFUND_RETURN (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(10) = "drop index TBLFUND_RETURNX.TBLFUND_RETURNX_IDX"
-                sSQL(11) = "create index TBLFUND_RETURNX_IDX on"
+                sSQL(11) = "create index TBLFUND_RETURNX_IDX on TBLFUND_RETURNX (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(12) = "drop index TBLPRE_AUTH_DEBITX.TBLPRE_AUTH_DEBITX_IDX"
-                sSQL(13) = "create index TBLPRE_AUTH_DEBITX_IDX on"
+                sSQL(13) = "create index TBLPRE_AUTH_DEBITX_IDX on TBLPRE_AUTH_DEBITX (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(14) = "drop index TBLCANCEL_TRX.TBLCANCEL_TRX_IDX"
-                sSQL(15) = "create index TBLCANCEL_TRX_IDX on"
+                sSQL(15) = "create index TBLCANCEL_TRX_IDX on TBLCANCEL_TRX (TRX_DATE,SERIAL_NO,TRX_TYPE)"
 
                 sSQL(16) = "drop index TBLINQ_TRX.TBLINQ_TRX_IDX"
-                sSQL(17) = "create index TBLINQ_TRX_IDX on"
+                sSQL(17) = "create index TBLINQ_TRX_IDX on TBLINQ_TRX (TRX_DATE,SERIAL_NO,TRX_TYPE,SERIAL_NO_ORG)"
 
                 sSQL(18) = "drop index TBLINQ_BALANCE.TBLINQ_BALANCE_IDX"
-                sSQL(19) = "create index TBLINQ_BALANCE_IDX on"
+                sSQL(19) = "create index TBLINQ_BALANCE_IDX on TBLINQ_BALANCE (TRX_DATE,SERIAL_NO)"
 
                 sSQL(20) = "drop index TBLINQ_OVERALL_LIMIT.TBLINQ_OVERALL_LIMIT_IDX"
-                sSQL(21) = "create index TBLINQ_OVERALL_LIMIT_IDX on"
+                sSQL(21) = "create index TBLINQ_OVERALL_LIMIT_IDX on TBLINQ_OVERALL_LIMIT (TRX_DATE,SERIAL_NO)"
 
                 sSQL(22) = "drop index TBLREG_WARNING_BALANCE.TBLREG_WARNING_BALANCE_IDX"
-                sSQL(23) = "create index TBLREG_WARNING_BALANCE_IDX on"
+                sSQL(23) = "create index TBLREG_WARNING_BALANCE_IDX on TBLREG_WARNING_BALANCE (TRX_DATE,SERIAL_NO,O_CI_ID)"
 
                 sSQL(24) = "drop index TBLRECOVERY.TBLRECOVERY_IDX"
-                sSQL(25) = "create index TBLRECOVERY_IDX on"
+                sSQL(25) = "create index TBLRECOVERY_IDX on TBLRECOVERY (TRX_DATE,O_CI_ID,SERIAL_NO)"
 
                 sSQL(26) = "drop index TBLHHV_COMPARE.TBLHHV_COMPARE_IDX"
-                sSQL(27) = "create index TBLHHV_COMPARE_IDX on"
+                sSQL(27) = "create index TBLHHV_COMPARE_IDX on TBLHHV_COMPARE (TRX_DATE,O_CI_ID,SERIAL_NO,RESPONSE_CODE)"
 
                 sSQL(28) = "drop index TBLHLV_COMPARE.TBLHLV_COMPARE_IDX"
-                sSQL(29) = "create index TBLHLV_COMPARE_IDX on"
+                sSQL(29) = "create index TBLHLV_COMPARE_IDX on TBLHLV_COMPARE (TRX_DATE,O_CI_ID,SERIAL_NO,RESPONSE_CODE)"
 
                 sSQL(30) = "drop index TBLHV_COMPARE.TBLHV_COMPARE_IDX"
-                sSQL(31) = "create index TBLHV_COMPARE_IDX on"
+                sSQL(31) = "create index TBLHV_COMPARE_IDX on TBLHV_COMPARE (TRX_DATE,O_CI_ID,SERIAL_NO,RESPONSE_CODE)"
 
                 sSQL(32) = "drop index TBLLV_COMPARE.TBLLV_COMPARE_IDX"
-                sSQL(33) = "create index TBLLV_COMPARE_IDX on"
+                sSQL(33) = "create index TBLLV_COMPARE_IDX on TBLLV_COMPARE (TRX_DATE,O_CI_ID,SERIAL_NO,RESPONSE_CODE)"
 
                 sSQL(34) = "drop index TBLMESSAGE_QUEUE.TBLMESSAGE_QUEUE_IDX"
-                sSQL(35) = "create index TBLMESSAGE_QUEUE_IDX on"
+                sSQL(35) = "create index TBLMESSAGE_QUEUE_IDX on TBLMESSAGE_QUEUE (TRX_DATE,SERIAL_NO,TRX_TYPE,PROCESS,RESPONSE_CODE)"
 
                 sSQL(36) = "Delete TBLTRANSACTIONMSG_ORG Where TRX_DATE < '" & strDateSQL & "'"
                 sSQL(37) = "Delete TBLTRANSACTIONMSG_AUDIT Where TRX_DATE < '" & strDateSQL & "'"
@@ -262,6 +262,7 @@ Partial Public Class frmCommunication
                     .Disconnect()
                     .Dispose()
                 End With
+                objDALGW = Nothing
             End If
 
             objDAL = New DBTools.DAL("SQL")
@@ -289,9 +290,18 @@ Partial Public Class frmCommunication
                 .Dispose()
 
             End With
+            objDAL = Nothing
 
 
         Catch ex As Exception
+            If objDALGW IsNot Nothing Then
+                If objDALGW.isConnected Then objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End If
+            If objDAL IsNot Nothing Then
+                If objDAL.isConnected Then objDAL.Disconnect()
+                objDAL.Dispose()
+            End If
             If gLang = "VN" Then
                 MsgBox("Lỗi trong quá trình xóa dữ liệu thử nghiệm " & strDate & " " & ex.Message)
             Else
@@ -464,13 +474,16 @@ Partial Public Class frmCommunication
         End Try
     End Sub
     Public Sub subLetterCI2Core()
-        ' The flag is set True again only when LetterCI2Core returns normally. If it throws, the
-        ' flag stays False and this method never reaches the last line.
+        ' The flag is set True again when LetterCI2Core ends, whether it returns normally or
+        ' throws.
         isLetterCI2Core = False
-        If bWRITE_LOG Then subWriteLog("subLetterCI2Core begin")
-        mdlCommon.objGWCITAD.LetterCI2Core()
-        If bWRITE_LOG Then subWriteLog("subLetterCI2Core end")
-        isLetterCI2Core = True
+        Try
+            If bWRITE_LOG Then subWriteLog("subLetterCI2Core begin")
+            mdlCommon.objGWCITAD.LetterCI2Core()
+            If bWRITE_LOG Then subWriteLog("subLetterCI2Core end")
+        Finally
+            isLetterCI2Core = True
+        End Try
     End Sub
 
     Public Sub subBackGroundLetterCore2CI()
