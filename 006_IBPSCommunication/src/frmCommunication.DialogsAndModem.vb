@@ -137,6 +137,7 @@ Partial Public Class frmCommunication
             gIsLoginSucceed = -1
             subForm_Load()
         End If
+        frm.Dispose()
     End Sub
 
     Public Sub subShowConfigDBGW()
@@ -171,6 +172,7 @@ Partial Public Class frmCommunication
             gIsLoginSucceed = -1
             subForm_Load()
         End If
+        frm.Dispose()
     End Sub
 
     Public Sub subDangNhap()
