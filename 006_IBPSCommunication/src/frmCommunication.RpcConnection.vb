@@ -37,8 +37,7 @@ Partial Public Class frmCommunication
             subSetConnectInfo()
             gMess_Con = clsMess_Con
 
-            ' On an invalid iKey, ibps_term is not called here. Every other init failure
-            ' terminates the session before the message is shown.
+            ' Every init failure terminates the session before the message is shown.
             If ibps_init(clsMess_Con) = -1 Then
                 If clsMess_Con.isValidIkey = False Then
                     If gLang = "VN" Then
@@ -48,6 +47,7 @@ Partial Public Class frmCommunication
 
                     End If
                     subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "Dev-tt", "subConnectRPC", sERROR_DESCRIPTION)
+                    ibps_term()
                 Else
                     Call subGetResCodeDescription(clsMess_Con.CI_URCODE, sERROR_DESCRIPTION, sERROR_PRVINCE)
                     If gLang = "VN" Then
@@ -73,6 +73,7 @@ Partial Public Class frmCommunication
                 subShowFormMessage(sERROR_DESCRIPTION)
                 ' Line breaks become "-" so each failure is written as a single log entry.
                 subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC", sERROR_DESCRIPTION.Replace(vbNewLine, "-"))
+                fcnDisconnectDevice()
             Else
                 Try
                     Dim yyyy As Object
@@ -262,6 +263,7 @@ Partial Public Class frmCommunication
 
                 subShowFormMessage(sERROR_DESCRIPTION)
                 subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC2", sERROR_DESCRIPTION.Replace(vbNewLine, "-"))
+                fcnDisconnectDevice()
             Else
                 Try
                     Dim yyyy As Object
