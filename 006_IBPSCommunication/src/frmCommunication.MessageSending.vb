@@ -125,6 +125,7 @@ Partial Public Class frmCommunication
             ' A new send thread starts only if the previous one has finished, the connection is up
             ' and rows are queued.
             If Me.isProcessSend = True And Me.isConnectRPC = True And Me.dgvMsgQueue.RowCount > 0 Then
+                Me.isProcessSend = False
                 mThreadProcessSend = New System.Threading.Thread(AddressOf subSendMessage)
                 mThreadProcessSend.Start()
             End If
@@ -427,13 +428,16 @@ Partial Public Class frmCommunication
 
 #End Region
     Public Sub subConfigConnectRPC()
+        Dim frmConf As frmComConfig = Nothing
         Try
-            Dim frmConf As New frmComConfig
+            frmConf = New frmComConfig
             frmConf.ShowDialog()
-            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-            frmConf.Dispose()
+            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed below.
         Catch ex As Exception
-            MsgBox(Me.Text, vbCritical, Me.Text)
+            Call subWriteLog("subConfigConnectRPC", ex.ToString)
+            MsgBox(ex.Message, vbCritical, Me.Text)
+        Finally
+            If Not frmConf Is Nothing Then frmConf.Dispose()
         End Try
     End Sub
     Public Function fcnConnectGatewayDB() As Boolean
