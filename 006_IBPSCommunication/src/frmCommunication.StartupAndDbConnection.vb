@@ -71,6 +71,7 @@ Partial Public Class frmCommunication
                 End If
                 ' A second failure ends the application with no further retry.
                 Application.Exit()
+                Return False
             End Try
         End Try
 
@@ -283,6 +284,7 @@ Partial Public Class frmCommunication
 
         If Not fcnConnectDB() Then
             Application.Exit()
+            Exit Sub
         End If
 
         subReadConfigInfo()
@@ -426,8 +428,12 @@ Partial Public Class frmCommunication
         End If
         sSQL += " ORDER BY SD_TIME ASC"
 
-        Dim tbl As DataTable = clsDAL.ExecQuery(sSQL, "tbl")
-        clsDAL.Disconnect()
+        Dim tbl As DataTable = Nothing
+        Try
+            tbl = clsDAL.ExecQuery(sSQL, "tbl")
+        Finally
+            clsDAL.Disconnect()
+        End Try
 
         Dim FILE_STATUS_CODE As String = ""
         dgvFileReceive.Rows.Clear()
