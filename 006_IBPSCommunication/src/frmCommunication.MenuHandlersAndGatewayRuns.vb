@@ -304,14 +304,17 @@ Partial Public Class frmCommunication
 
     Public Sub subCore2CI()
         isCore2CI = False
-        objGWCITAD.Core2CI()
-        ' Characters 3 to 5 of the bank code pick the branch, e.g. "79614001" gives "614". Or
-        ' evaluates every Substring, so a code shorter than 5 characters throws here even when the
-        ' first test matches.
-        If gBANK_CODE = "79614001" Or gBANK_CODE.Substring(2, 3) = "903" Or gBANK_CODE.Substring(2, 3) = "905" Or gBANK_CODE.Substring(2, 3) = "906" Then
-            objGWCITAD.Core2CI_Auto()
-        End If
-        isCore2CI = True
+        Try
+            objGWCITAD.Core2CI()
+            ' Characters 3 to 5 of the bank code pick the branch, e.g. "79614001" gives "614". Or
+            ' evaluates every Substring, so a code shorter than 5 characters throws here even when
+            ' the first test matches.
+            If gBANK_CODE = "79614001" Or gBANK_CODE.Substring(2, 3) = "903" Or gBANK_CODE.Substring(2, 3) = "905" Or gBANK_CODE.Substring(2, 3) = "906" Then
+                objGWCITAD.Core2CI_Auto()
+            End If
+        Finally
+            isCore2CI = True
+        End Try
     End Sub
 
     Public Sub subCI2Core()
