@@ -165,6 +165,7 @@ Public Class frmDeleteData
                 Next
                 objDbGtw.Disconnect()
                 objDbGtw.Dispose()
+                objDbGtw = Nothing
             End If
 
             objDb = New DBTools.DAL("SQL")
@@ -195,6 +196,14 @@ Public Class frmDeleteData
 
 
         Catch ex As Exception
+            If objDbGtw IsNot Nothing Then
+                If objDbGtw.isConnected Then objDbGtw.Disconnect()
+                objDbGtw.Dispose()
+            End If
+            If objDb IsNot Nothing Then
+                If objDb.isConnected Then objDb.Disconnect()
+                objDb.Dispose()
+            End If
             ' The log line is written before the message box, so the failure is recorded even
             ' while the box waits for the operator.
             subWriteLog("subDeleteData", "Delete data error from: " & fcnGetDate(TmpDateFrom).ToString("dd/MM/yyyy") & " to: " & fcnGetDate(TmpDateTo).ToString("dd/MM/yyyy") & " - " & ex.Message)
