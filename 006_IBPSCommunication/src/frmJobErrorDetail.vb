@@ -44,9 +44,13 @@ Public Class frmJobErrorDetail
         strSQL += "INNER JOIN TBLJOB_DEFINE job ON t.JOB_ID=job.JOB_ID "
         ' Doubling single quotes keeps the ID inside the SQL string literal.
         strSQL += "WHERE t.LOG_ID='" & Replace(strID, "'", "''") & "'"
-        Dim dt As DataTable = objDALGW.ExecQuery(strSQL, "tbl")
-        objDALGW.Disconnect()
-        objDALGW.Dispose()
+        Dim dt As DataTable = Nothing
+        Try
+            dt = objDALGW.ExecQuery(strSQL, "tbl")
+        Finally
+            objDALGW.Disconnect()
+            objDALGW.Dispose()
+        End Try
         ' With no matching row the boxes stay empty; with several, the last row's values remain.
         If dt.Rows.Count > 0 Then
             Dim drow As DataRow
