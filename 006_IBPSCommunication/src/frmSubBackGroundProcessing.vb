@@ -114,9 +114,9 @@ Public Class BackGroundProcessingX
         If myCounter = 0 And Not myLoopTYpe = 0 Then
             tm.Enabled = False
         Else
-            ' RunFlag stays True here, so every counted tick decrements, including ticks skipped
-            ' because the worker is busy.
-            If Not myLoopTYpe = 0 And RunFlag = True Then
+            ' RunFlag stays True here, so only counted ticks that find the worker idle decrement;
+            ' ticks skipped because the worker is busy do not.
+            If Not myLoopTYpe = 0 And RunFlag = True And Not bgw.IsBusy Then
                 myCounter = myCounter - 1
             End If
             If Not bgw.IsBusy Then
