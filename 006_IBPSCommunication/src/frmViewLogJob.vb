@@ -55,10 +55,13 @@ Public Class frmViewLogJob
             ' full string, so the whole start day is included too.
             strSQL = strSQL & "AND substr(t.LOG_TIME,0,8) <='" & dtpToDate.Value.ToString("yyyyMMdd") & "' "
             '3.Thuc hien truy van
-            Dim dt As DataTable = objDALGW.ExecQuery(strSQL, "tbl")
-
-            objDALGW.Disconnect()
-            objDALGW.Dispose()
+            Dim dt As DataTable = Nothing
+            Try
+                dt = objDALGW.ExecQuery(strSQL, "tbl")
+            Finally
+                objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End Try
 
             Dim i As Integer = 0
             ' On an empty result STT and btnDetail are not added, so those grid columns stay
