@@ -45,6 +45,10 @@ Public Class frmViewStatusJob
             cboJob.DataSource = tblJob
 
         Catch ex As Exception
+            If objDALGW.isConnected Then
+                objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End If
             subWriteLog("frmViewStatusJob:", "subLoadCboJob", ex.Message)
             Throw New Exception(ex.Message)
         End Try
@@ -111,6 +115,10 @@ Public Class frmViewStatusJob
             dgvJobList.AutoGenerateColumns = False
             dgvJobList.DataSource = tblResult
         Catch ex As Exception
+            If objDALGW.isConnected Then
+                objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End If
             subWriteLog("frmViewStatusJob:", "subQuery()", ex.Message)
             Throw New Exception(ex.Message)
         End Try
@@ -159,8 +167,8 @@ Public Class frmViewStatusJob
                 intRowindex += 1
                 dr("STTErr") = intRowindex
                 dr("LOG_TIME") = fcnConvertTrxDate(dr("LOG_TIME").ToString())
-                ' Integer.Parse throws on an empty or non-numeric level. The catch below only logs
-                ' it, so the grid keeps its previous rows. Levels outside 1 to 4 keep their
+                ' Integer.Parse throws on an empty or non-numeric level. The catch below logs
+                ' it and clears the grid. Levels outside 1 to 4 keep their
                 ' numeric text.
                 intLevel = Integer.Parse(dr("LOG_LEVEL").ToString())
                 If intLevel = 1 Then
@@ -178,6 +186,11 @@ Public Class frmViewStatusJob
             dgvErrorDetail.DataSource = tblResult
 
         Catch ex As Exception
+            If objDALGW.isConnected Then
+                objDALGW.Disconnect()
+                objDALGW.Dispose()
+            End If
+            dgvErrorDetail.DataSource = Nothing
             subWriteLog("frmViewStatusJob:", "subQueryLog", ex.Message)
 
         End Try
