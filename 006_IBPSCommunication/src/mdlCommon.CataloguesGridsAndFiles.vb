@@ -212,13 +212,13 @@ Partial Module mdlCommon
 
                 ds.Dispose()
                 ds = Nothing
-                clsDAL = Nothing
             End If
             If Not clsDAL Is Nothing Then
                 If clsDAL.isConnected Then
                     clsDAL.Disconnect()
                 End If
                 clsDAL.Dispose()
+                clsDAL = Nothing
             End If
 
         Catch ex As Exception
@@ -255,7 +255,7 @@ Partial Module mdlCommon
                 ' SD_TIME is sTRX_DATE followed by the current time as HHmmss, so an 8-character
                 ' date gives 14 characters. TRX_DATE is characters 7 to 14 of the file name.
                 strSQL = "INSERT INTO tblFILE_LIST(SD_TIME,TRX_FILE_NAME,TRX_DATE,UPDATE_SUCC,SR,FILE_STATUS,FILE_SIZE,RECORD_COUNT,FILE_KEY) " & _
-                        "VALUES ('" & Replace(sTRX_DATE, "'", "''") & Now.ToString("HHmmss") & "','" & sTRX_FILE_NAME.Trim.Replace("'", "''") & "','" & Replace(Mid(sTRX_FILE_NAME, 7, 8), "'", "''") & "','N','R','00','" & Replace(sFILE_SIZE, "'", "''") & "','N','" & Replace(sFILE_KEY, "'", "''") & "')"
+                        "VALUES ('" & Replace(sTRX_DATE, "'", "''") & Now.ToString("HHmmss") & "','" & sTRX_FILE_NAME.Trim.Replace("'", "''") & "','" & Replace(Mid(sTRX_FILE_NAME, 7, 8), "'", "''") & "','N','R','00','" & Replace(sFILE_SIZE, "'", "''") & "','" & Replace(sRECORD_COUNT, "'", "''") & "','" & Replace(sFILE_KEY, "'", "''") & "')"
             Else
                 ' The update keeps FILE_SIZE and TRX_DATE as they were and refreshes only status,
                 ' time and key.
