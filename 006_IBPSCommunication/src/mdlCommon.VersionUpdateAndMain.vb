@@ -130,8 +130,8 @@ Partial Module mdlCommon
         Dim bIsUpdated As Boolean
         Dim dtValue As DataTable
 
-        Dim objDAL_CITAD As DBTools.DAL
-        Dim objDAL_SCITAD As DBTools.DAL
+        Dim objDAL_CITAD As DBTools.DAL = Nothing
+        Dim objDAL_SCITAD As DBTools.DAL = Nothing
 
         Dim sQuery As String = ""
         Dim sMessage As String = ""
@@ -286,18 +286,6 @@ Partial Module mdlCommon
             ' or "2". Field 2 is written back unchanged.
             sQuery = "UPDATE tblENV_CONTROL SET VALUE='" & sArrVersion(0) & "#" & sArrVersion(1) & "#" & sArrVersion(2) & "#" & sArrVersion(3) & "#" & sArrVersion(4) & "' WHERE TYPE='VERSION_UPDATE_INFO'"
             bIsUpdated = objDAL_CITAD.ExecNonQuery(sQuery, True)
-            If Not objDAL_CITAD Is Nothing Then
-                If objDAL_CITAD.isConnected Then
-                    objDAL_CITAD.Disconnect()
-                End If
-                objDAL_CITAD.Dispose()
-            End If
-            If Not objDAL_SCITAD Is Nothing Then
-                If objDAL_SCITAD.isConnected Then
-                    objDAL_SCITAD.Disconnect()
-                End If
-                objDAL_SCITAD.Dispose()
-            End If
 
             ' Field 2 at "0" hands control to the updater: older UpdateVersion instances are
             ' killed, the new one is started and this process ends.
@@ -350,6 +338,19 @@ Partial Module mdlCommon
             sValues(0) = "mdlcommon.subCheckVersionUpdate Exception"
             sValues(1) = ex.ToString
             subWriteLog(sValues)
+        Finally
+            If Not objDAL_CITAD Is Nothing Then
+                If objDAL_CITAD.isConnected Then
+                    objDAL_CITAD.Disconnect()
+                End If
+                objDAL_CITAD.Dispose()
+            End If
+            If Not objDAL_SCITAD Is Nothing Then
+                If objDAL_SCITAD.isConnected Then
+                    objDAL_SCITAD.Disconnect()
+                End If
+                objDAL_SCITAD.Dispose()
+            End If
         End Try
     End Sub
 
@@ -439,9 +440,10 @@ Partial Module mdlCommon
         fcnStopService = False
         Try
             Dim oServiceCon As New ServiceController(sServiceName)
-            ' Stop only requests the stop and does not wait for the Stopped state. True means the
-            ' request was accepted. If it throws, Dispose is skipped.
+            ' Stop requests the stop and then waits up to a minute for the Stopped state. True
+            ' means the service stopped. If it throws or times out, Dispose is skipped.
             oServiceCon.Stop()
+            oServiceCon.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromMinutes(1))
             fcnStopService = True
             oServiceCon.Dispose()
         Catch ex As Exception
