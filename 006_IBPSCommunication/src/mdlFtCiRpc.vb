@@ -414,7 +414,7 @@ Module mdlFtCiRpc
                 Common.CommonUsing.subWriteLog(FncName, messagelog.ROUTINGCODE_LENGTH_ERR_LOG)
                 fcnReceiveFileList = False
                 Exit Function
-            ElseIf (strErrorCode.Length > clsFT_Message.ERROR_CODE_LEN Or strRoutingCode.Length < clsFT_Message.ERROR_CODE_LEN) Then
+            ElseIf (strErrorCode.Length > clsFT_Message.ERROR_CODE_LEN Or strErrorCode.Length < clsFT_Message.ERROR_CODE_LEN) Then
                 Common.CommonUsing.subWriteLog(FncName, messagelog.ERRORCODE_LENGTH_ERR_LOG)
                 fcnReceiveFileList = False
                 Exit Function
@@ -561,7 +561,7 @@ Module mdlFtCiRpc
                 fcnValidate_Data_Input = False
                 Exit Function
 
-            ElseIf (strErrorCode.Length > clsFT_Message.ERROR_CODE_LEN Or strRoutingCode.Length < clsFT_Message.ERROR_CODE_LEN) Then
+            ElseIf (strErrorCode.Length > clsFT_Message.ERROR_CODE_LEN Or strErrorCode.Length < clsFT_Message.ERROR_CODE_LEN) Then
                 Common.CommonUsing.subWriteLog(FncName, messagelog.ERRORCODE_LENGTH_ERR_LOG)
                 fcnValidate_Data_Input = False
                 Exit Function
@@ -619,7 +619,7 @@ Module mdlFtCiRpc
 
         Try
 
-            Dim fs As New FileStream(strFull_Path, FileMode.OpenOrCreate)
+            Dim fs As New FileStream(strFull_Path, FileMode.Create)
             Dim bw As BinaryWriter
             bw = New BinaryWriter(fs, System.Text.Encoding.Default)
 
@@ -686,7 +686,7 @@ Module mdlFtCiRpc
                     ' page (Encoding.Default).
                     bytebuff = System.Text.Encoding.Default.GetBytes(message)
                     If (intLen > 0) Then
-                        bw.Write(bytebuff, 0, intLen)
+                        bw.Write(bytebuff, 0, bytebuff.Length)
                     End If
                 Catch exp2 As Exception
                     Common.CommonUsing.subWriteLog(FncName, messagelog.WRITE_FILE_ERR_LOG)
@@ -1027,6 +1027,8 @@ Module mdlFtCiRpc
                                 strMessage = messagelog.DISCONNECT_ERR_LOG
                                 Common.CommonUsing.subWriteLog(FncName, strMessage)
                             End If
+                            If bolDelete_File Then fcnDelete_File(strMessageReceiveFromCI)
+                            Return False
                         End If
 
                         strMessageSendDataInput = ""
@@ -1167,6 +1169,8 @@ Module mdlFtCiRpc
 
         ' This is the same file as strMessageReceiveFromCI. Windows treats the doubled backslash
         ' there as a single separator.
+        TempFolder = Trim(TempFolder)
+        strFileName = Trim(strFileName)
         If IO.File.Exists(TempFolder & "\" & strFileName) Then
             System.Threading.Thread.Sleep(5)
             ' Copy with overwrite and then Delete, instead of File.Move, because File.Move fails
