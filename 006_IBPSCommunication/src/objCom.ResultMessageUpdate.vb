@@ -26,15 +26,15 @@ Partial Public Class objCom
                 For Each rowCur In dtMsgRet.Rows
                     If bWRITE_LOG_TEST Then log_beginblock()
                     sngData = rowCur("DATA").ToString
-                    strOCIOrig = Mid(sngData, C_INT_POS_O_CI_ID, 8)
-                    strTrxType = Mid(sngData, C_INT_POS_TRX_TYPE, 6)
-                    strSerialOrig = Mid(sngData, C_INT_POS_SERIAL_NO, 8)
-                    strTrxDate = Mid(sngData, C_INT_POS_TRX_DATE, 8)
-                    strRspCode = Mid(sngData, C_INT_POS_RESPONSE_CODE, 4)
+                    strOCIOrig = Mid(sngData, C_INT_POS_O_CI_ID, 8).Replace("'", "''")
+                    strTrxType = Mid(sngData, C_INT_POS_TRX_TYPE, 6).Replace("'", "''")
+                    strSerialOrig = Mid(sngData, C_INT_POS_SERIAL_NO, 8).Replace("'", "''")
+                    strTrxDate = Mid(sngData, C_INT_POS_TRX_DATE, 8).Replace("'", "''")
+                    strRspCode = Mid(sngData, C_INT_POS_RESPONSE_CODE, 4).Replace("'", "''")
 
                     'Cap nhat gtri 0134) posting time neu khong la TH response tu 110002
                     If Not strTrxType.Substring(0, 2) = "10" Then
-                        strTrxTime = Mid(sngData, C_INT_POS_POSTING_TIME_HV, 14)
+                        strTrxTime = Mid(sngData, C_INT_POS_POSTING_TIME_HV, 14).Replace("'", "''")
                     Else
                         strTrxTime = ""
                     End If
@@ -243,9 +243,9 @@ Partial Public Class objCom
                                         Dim strTrxDateOrg As String = ""
 
                                         If bIsHighService Then
-                                            strOrignalResCode = Mid(sngData, C_INT_POS_ORG_RES_CODE_HV, 4)
-                                            strEnqueueReason = Mid(sngData, C_INT_POS_ENQUEUE_REASON_HV, 1)
-                                            strProcessTimeLv = Mid(sngData, C_INT_POS_PROCESS_TIME_HV, 14)
+                                            strOrignalResCode = Mid(sngData, C_INT_POS_ORG_RES_CODE_HV, 4).Replace("'", "''")
+                                            strEnqueueReason = Mid(sngData, C_INT_POS_ENQUEUE_REASON_HV, 1).Replace("'", "''")
+                                            strProcessTimeLv = Mid(sngData, C_INT_POS_PROCESS_TIME_HV, 14).Replace("'", "''")
 
                                             StrSQL = "UPDATE TBLINQ_TRX SET RESPONSE_CODE = '" & strRspCode & "', RESULT_PROCESS = '" & strOrignalResCode & "', QUEUE_REASON = '" & strEnqueueReason & "'  WHERE  TRX_DATE = '" & strTrxDate & "' AND SERIAL_NO = '" & strSerialOrig & "'"
 
@@ -278,7 +278,7 @@ Partial Public Class objCom
 
                                             strResultReturn = strOrignalResCode
                                         Else
-                                            strOrignalResCodeLV = Mid(sngData, C_INT_POS_ORG_RES_CODE_LV, 4)
+                                            strOrignalResCodeLV = Mid(sngData, C_INT_POS_ORG_RES_CODE_LV, 4).Replace("'", "''")
 
                                             StrSQL = "UPDATE TBLINQ_TRX SET RESPONSE_CODE = '" & strRspCode & "', RESULT_PROCESS = '" & strOrignalResCodeLV & "' WHERE TRX_DATE = '" & strTrxDate & "' AND SERIAL_NO = '" & strSerialOrig & "'"
 
