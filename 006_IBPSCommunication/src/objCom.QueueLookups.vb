@@ -34,7 +34,7 @@ Partial Public Class objCom
             Select Case CommonUsing.DBType
                 Case "SQL"
                     strSQLGet = strSQLGet & " WHERE Q.TRX_DATE = '" & Replace(i_strTrxDate, "'", "''") & "' AND (Q.PROCESS = 'F' OR (Q.PROCESS='P' AND Q.RESPONSE_CODE='????')) AND Q.MSG_CONTENT <> '' AND NOT (Q.MSG_CONTENT IS NULL) AND  NOT (Q.MSG_CONTENT LIKE '%'+ CHAR(10)+'%' ) ORDER BY Q.SQ ASC "
-                    strSQLCount = strSQLCount & " WHERE Q.TRX_DATE = '" & Replace(i_strTrxDate, "'", "''") & "' AND (Q.PROCESS = 'F' OR (Q.PROCESS='P' AND Q.RESPONSE_CODE='????')) AND Q.MSG_CONTENT <> '' AND NOT (Q.MSG_CONTENT IS NULL) "
+                    strSQLCount = strSQLCount & " WHERE Q.TRX_DATE = '" & Replace(i_strTrxDate, "'", "''") & "' AND (Q.PROCESS = 'F' OR (Q.PROCESS='P' AND Q.RESPONSE_CODE='????')) AND Q.MSG_CONTENT <> '' AND NOT (Q.MSG_CONTENT IS NULL) AND  NOT (Q.MSG_CONTENT LIKE '%'+ CHAR(10)+'%' ) "
                 Case "ORA"
                     strSQLCount = strSQLCount & " WHERE Q.TRX_DATE = '" & Replace(i_strTrxDate, "'", "''") & "' AND (Q.PROCESS = 'F' OR (Q.PROCESS='P' AND Q.RESPONSE_CODE='????')) AND length(Q.MSG_CONTENT) > 0  AND NOT (Q.MSG_CONTENT IS NULL) AND  NOT (Q.MSG_CONTENT LIKE '%'|| CHR(10)||'%' )"
 
@@ -117,6 +117,7 @@ Partial Public Class objCom
             dtRETURN.Columns.Remove("DESCRIPTION")
             Return dtRETURN
         Catch ex As Exception
+            CommonUsing.subWriteLog(New String() {"objCom.fcnGetQueueData", ex.Message})
             Return Nothing
         End Try
 
@@ -301,7 +302,7 @@ Partial Public Class objCom
         Dim iByteCount As Integer
         iByteCount = Text.Encoding.UTF8.GetByteCount(sOriginal.Trim) ' Chuyen sang kieu ma hoa UTF8
         Dim RightStr As String = ""
-        result = sOriginal.Trim & RightStr.PadRight(iLength - iByteCount, " "c)
+        result = sOriginal.Trim & RightStr.PadRight(Math.Max(0, iLength - iByteCount), " "c)
         Return result
     End Function
 
@@ -417,7 +418,7 @@ Partial Public Class objCom
                             If drTrx(sFieldCode).ToString = "" Then
                                 sValue = "0"
                             Else
-                                sValue = Convert.ToString(Convert.ToDecimal(drTrx(sFieldCode)) * 100D)
+                                sValue = Convert.ToString(Decimal.Truncate(Convert.ToDecimal(drTrx(sFieldCode)) * 100D))
                             End If
                         Else
                             sValue = drTrx(sFieldCode).ToString
