@@ -71,7 +71,7 @@ Partial Public Class objCom
 						If strMONEYFIELD.Trim.ToUpper = "T" Then
 							' Amounts are scaled to minor units. A value of 12 with no decimal
 							' places becomes "1200", and an empty value becomes "0".
-							If rowTRX(strFIELD_CODE).ToString = "" Then strORG_CONTENT = "0" Else strORG_CONTENT = Convert.ToString(Convert.ToDecimal(rowTRX(strFIELD_CODE)) * 100)
+							If rowTRX(strFIELD_CODE).ToString = "" Then strORG_CONTENT = "0" Else strORG_CONTENT = Convert.ToString(Decimal.Truncate(Convert.ToDecimal(rowTRX(strFIELD_CODE)) * 100))
 						Else
 							strORG_CONTENT = rowTRX(strFIELD_CODE).ToString()
 						End If
@@ -152,7 +152,7 @@ Partial Public Class objCom
                         strORG_CONTENT = ""
                     Else
                         If strMONEYFIELD.Trim.ToUpper = "T" Then
-                            If rowTRX(strFIELD_CODE).ToString = "" Then strORG_CONTENT = "0" Else strORG_CONTENT = Convert.ToString(Convert.ToDecimal(rowTRX(strFIELD_CODE)) * 100)
+                            If rowTRX(strFIELD_CODE).ToString = "" Then strORG_CONTENT = "0" Else strORG_CONTENT = Convert.ToString(Decimal.Truncate(Convert.ToDecimal(rowTRX(strFIELD_CODE)) * 100))
                         Else
                             strORG_CONTENT = rowTRX(strFIELD_CODE).ToString()
                         End If
