@@ -55,8 +55,7 @@ Partial Public Class objCom
             End If
 
             ' A failed insert is taken to mean the number is already reserved, so the next number
-            ' is tried. After 100 failed attempts the default "10000001" is returned without being
-            ' reserved.
+            ' is tried. After 100 failed attempts an exception is thrown.
             While Not flagOK
                 currFound = currFound + 1
                 i = i + 1
@@ -66,7 +65,7 @@ Partial Public Class objCom
                 flagOK = objDAL.ExecNonQuery(strExe, flagCommit)
                 If i = 100 Then
                     subWriteLog("fcnCreateSerialNo fail", strExe)
-                    Return strSerial
+                    Throw New Exception("fcnCreateSerialNo fail")
                 End If
             End While
             ' Keeps a leading 1 and zero-fills to 8 characters. For example, 25 gives "100000" &
@@ -75,7 +74,7 @@ Partial Public Class objCom
             Return strSerial
         Catch ex As Exception
             subWriteLog("objCom.fcnCreateSerialNo Exception", strSerial, ex.Message)
-            Return strSerial
+            Throw
         Finally
             GC.Collect()
         End Try
@@ -118,7 +117,7 @@ Partial Public Class objCom
                 flagOK = objDAL.ExecNonQuery(strExe, flagCommit)
                 If i = 100 Then
                     subWriteLog("fcnCreateSerialNoLetter false", strExe)
-                    Return strSerial
+                    Throw New Exception("fcnCreateSerialNoLetter fail")
                 End If
             End While
             ' Same 8-character format as fcnCreateSerialNo, so 3 gives "10000003".
@@ -126,7 +125,7 @@ Partial Public Class objCom
             Return strSerial
         Catch ex As Exception
             subWriteLog("fcnCreateSerialNoLetter Exception", strSerial, ex.Message)
-            Return strSerial
+            Throw
         Finally
             GC.Collect()
         End Try
@@ -188,7 +187,7 @@ Partial Public Class objCom
             End If
 
             ' Allows up to 1000 insert attempts here, against 100 in the other generators. On
-            ' reaching the limit it returns a fixed key ending in 00000001.
+            ' reaching the limit it throws an exception.
             While Not flagOK
                 currFound = currFound + 1
                 i = i + 1
@@ -196,7 +195,7 @@ Partial Public Class objCom
                 flagOK = objDAL.ExecNonQuery(strExe, flagCommit)
                 If i = 1000 Then
                     subWriteLog("objCom.fcnCreateKey", "Create MsgKey fail")
-                    Return sSERV_CODE & sIO & lastDigitYear & "00000001"
+                    Throw New Exception("Create MsgKey fail")
                 End If
             End While
 
@@ -211,7 +210,7 @@ Partial Public Class objCom
 
         Catch ex As Exception
             subWriteLog("fcnCreateKey Exception:", sKeyCurrent, ex.Message)
-            Return sSERV_CODE & sIO & lastDigitYear & "00000001"
+            Throw
         Finally
             GC.Collect()
         End Try
@@ -247,7 +246,7 @@ Partial Public Class objCom
                 currFound = 0
             End If
 
-            ' After 100 failed inserts a key ending in 00000001 is returned.
+            ' After 100 failed inserts an exception is thrown.
             While Not flagOK
                 currFound = currFound + 1
                 i = i + 1
@@ -255,7 +254,7 @@ Partial Public Class objCom
                 flagOK = objDAL.ExecNonQuery(strExe, flagCommit)
                 If i = 100 Then
                     subWriteLog("fcnCreateKeyLetter fail", strExe)
-                    Return sSERV_CODE & sYear & "00000001"
+                    Throw New Exception("fcnCreateKeyLetter fail")
                 End If
             End While
 
@@ -269,7 +268,7 @@ Partial Public Class objCom
 
         Catch ex As Exception
             subWriteLog("fcnCreateKeyLetter Exception", sKeyCurrent, ex.Message)
-            Return sSERV_CODE & sYear & "00000001"
+            Throw
         Finally
             GC.Collect()
         End Try
