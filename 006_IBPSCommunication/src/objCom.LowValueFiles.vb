@@ -132,7 +132,8 @@ Partial Public Class objCom
                                         "WHERE TRX_DATE = '" & Replace(strTRXDate, "'", "''") & "' " & _
                                             "AND SERIAL_NO = '" & Replace(strSerialNo, "'", "''") & "' " & _
                                             "AND TRX_TYPE = '" & Replace(strTRXType, "'", "''") & "'"
-                        objDAL.ExecNonQuery(strSQL, False)
+                        bolResult = objDAL.ExecNonQuery(strSQL, False)
+                        arrResult.Add(bolResult)
                     End If
                 Else
                     Dim strSqlFieldName As String = ""
@@ -195,7 +196,7 @@ Partial Public Class objCom
                         " FROM TBLTRANSACTIONMSG_ORG" & _
                         " WHERE SERIAL_NO='" & Replace(strSerialNo, "'", "''") & "'" & _
                         " and O_CI_ID='" & Replace(strOCIIDNumber, "'", "''") & "'" & _
-                        " and TRX_DATE='" & Replace(strTRXDate, "'", "''") & "' AND RELATION_NO='" & Replace(strRelationNo, "'", "''") & "'"
+                        " and TRX_DATE='" & Replace(strTRXDate, "'", "''") & "' AND RELATION_NO=N'" & Replace(Common.mdlIBPS_Tux.ibps_StringToUTF8(strRelationNo), "'", "''") & "'"
                 Else
                     strSQL = "SELECT MSG_KEY, TRX_STATUS, PROCESS, APPR_IN_TIME, APPR_IN_ID, MAC" & _
                         " FROM TBLTRANSACTIONMSG_ORG" & _
@@ -223,7 +224,7 @@ Partial Public Class objCom
                         " MAC = '" & strNewMac & "'" & _
                         " WHERE SERIAL_NO='" & Replace(strSerialNo, "'", "''") & "'" & _
                         " AND O_CI_ID='" & Replace(strOCIIDNumber, "'", "''") & "'" & _
-                        " AND TRX_DATE='" & Replace(strTRXDate, "'", "''") & "' AND RELATION_NO='" & Replace(strRelationNo, "'", "''") & "'"
+                        " AND TRX_DATE='" & Replace(strTRXDate, "'", "''") & "' AND RELATION_NO=N'" & Replace(Common.mdlIBPS_Tux.ibps_StringToUTF8(strRelationNo), "'", "''") & "'"
                     Else
                         strSQL = "UPDATE TBLTRANSACTIONMSG_ORG SET" & _
                         " MAC = '" & strNewMac & "'" & _
