@@ -38,11 +38,13 @@ Partial Public Class objCom
                 Dim strSrevName As String = fcnGetServ_Code2(strServicekey)
                 If strSrevName = "" Then
                     subWriteLog("fcnUpdateDataFileTypeAllTrx2DB", strFileName, "Khong lay duoc SERV_CODE lay cau truc du lieu ")
+                    objDAL.RollbackTransaction("T1")
                     Return False
                 End If
                 Dim strTableName = fcnGetTable_Name2(strServicekey, strFileName)
                 If strTableName Is Nothing Then
                     subWriteLog("fcnUpdateDataFileTypeAllTrx2DB", strFileName, "Khong lay duoc ten bang lay cau truc du lieu ")
+                    objDAL.RollbackTransaction("T1")
                     Return False
                 End If
                 lstSearchFields = New List(Of clsField)
@@ -139,6 +141,7 @@ Partial Public Class objCom
                                 iLengContent = iLengContent + objField.FieldSize
                             Catch ex As Exception
                                 subWriteLog("fcnUpdateDataFileTypeAllTrx2DB Exception", strFileName, objField.FieldName, iLengContent.ToString, objField.FieldSize.ToString, "ContentFile", iContentFile(i), ex.ToString)
+                                objDAL.RollbackTransaction("T1")
                                 Return False
                             End Try
                         Next
@@ -170,8 +173,7 @@ Partial Public Class objCom
                                     strAPPR_IN_ID = tblRecord.Rows(0).Item("APPR_IN_ID").ToString.Trim
                                 End If
                                 strContent = fcnMakeMessage(strMSG_KEY, objDAL)
-                                strContent = strContent & strTRXSTATUS & strPROCESS & strAPPR_IN_ID & strAPPR_IN_TIME
-                                strMAC = fcnCreateMAC(strContent)
+                                strMAC = fcnCreateMAC(strContent & strTRXSTATUS & strPROCESS & strAPPR_IN_ID & strAPPR_IN_TIME)
 
                                 If String.IsNullOrEmpty(strMAC) Or String.IsNullOrEmpty(strContent) Then
                                     bCreateMACSuccess = False
@@ -236,6 +238,7 @@ Partial Public Class objCom
                             iBlock = iBlock + objField.FieldSize
                         Catch ex As Exception
                             subWriteLog("fcnUpdateDataFileTypeAllTrx2DB Exception", strFileName, objField.FieldName, iBlock.ToString, objField.FieldSize.ToString, "ContentFile", iContentFile(i), ex.ToString)
+                            objDAL.RollbackTransaction("T1")
                             Return False
                         End Try
                     Next
