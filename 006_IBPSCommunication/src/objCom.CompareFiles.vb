@@ -263,7 +263,7 @@ Partial Public Class objCom
 
 
                                     strMSGBalance = fcnMakeMessage(strMSG_KEY, objDAL)
-                                    strMac_Org_Msg = fcnCreateMAC(strMSGBalance & strTRX_STATUS_ORG & strPROCESS_ORG & strAppr_In_Id_MAC & strAppr_In_Time_MAC)
+                                    strMac_Org_Msg = fcnCreateMAC(strMSGBalance & "000000000000000" & "8" & strAppr_In_Id_MAC & strAppr_In_Time_MAC)
 
                                     strSQL2 = "UPDATE tblTRANSACTIONMSG_ORG SET MAC ='" & strMac_Org_Msg & "' "
                                     strSQL2 = strSQL2 & " WHERE TRX_DATE='" & strTrxDate & "' AND O_CI_ID='" & strO_CI_ID & "' AND SERIAL_NO='" & strSerialNo & "'"
@@ -290,7 +290,7 @@ Partial Public Class objCom
                                 strSQL2 = strSQL2 & " WHERE TRX_DATE='" & strTrxDate & "' AND O_CI_ID='" & strO_CI_ID & "' AND SERIAL_NO='" & strSerialNo & "'"
                                 blnKQ = objDAL.ExecNonQuery(strSQL2, False)
                                 arrResult.Add(blnKQ)
-                            ElseIf blnConditionFileKT = ((Not (Mid(strResponseCode_ORG_MSG, 2) = "000")) And Mid(strResponseCode_HV, 2) = "7") Then
+                            ElseIf blnConditionFileKT = ((Not (Mid(strResponseCode_ORG_MSG, 2) = "000")) And Mid(strResponseCode_HV, 1, 1) = "7") Then
                                 strSQL2 = "UPDATE tblTRANSACTIONMSG_ORG SET RESPONSE_CODE ='" & strResponseCode_HV & "', ERR_STATUS='" & strErr_Status_MSG & "',GTW_FLAG='0'"
                                 strSQL2 = strSQL2 & " WHERE TRX_DATE='" & strTrxDate & "' AND O_CI_ID='" & strO_CI_ID & "' AND SERIAL_NO='" & strSerialNo & "'"
 
@@ -339,7 +339,7 @@ Partial Public Class objCom
                             Try
                                 For Each clsName In ArrField
                                     FieldValue = iContentFile(iLoop).Substring(iStart, clsName.FieldSize)
-                                    For Each clsName1 In ArrField2
+                                    For Each clsName1 In ArrMsgOrder
                                         If clsName1.FieldName = clsName.FieldName Then
                                             If clsName1.MoneyField = "T" Then
                                                 FieldValue = Convert.ToDecimal(FieldValue.Substring(0, FieldValue.Length - 2))
@@ -459,6 +459,8 @@ Partial Public Class objCom
 
 
                             blnResult = objDAL.ExecNonQuery(strSQL3, False)
+
+                            arrResult.Add(blnResult)
 
                             strSQL3 = "UPDATE " & tbName1 & " SET TRX_STATUS='110100010000101',Process = '9' WHERE TRX_DATE ='" & strTrxDate & "' AND  O_CI_ID ='" & strO_CI_ID & "' AND SERIAL_NO='" & strSerialNo & "'"
                             blnResult = objDAL.ExecNonQuery(strSQL3, False)
