@@ -241,7 +241,9 @@ Partial Public Class objCom
                     strSQL = "DELETE FROM TBLVST_PHT"
                     blnResult = objDAL.ExecNonQuery(strSQL, False)
             End Select
+            objList.Add(blnResult)
             If strFieldKey = "" Then
+                objDAL.RollbackTransaction("T1")
                 Return False
             End If
             For intRec = 0 To iContentFile.Length - 1
