@@ -36,6 +36,7 @@ Partial Public Class objCom
             End If
             If strServCode Is Nothing Then
                 Call subWriteLog(New String() {"objCom.fcnUpdateDataFileBackUp2DB", "Không lấy được SERV_CODE, để lấy cấu trúc tin điện trong quá trình bóc tách dữ liệu "})
+                objDAL.RollbackTransaction("T1")
                 Return False
             End If
             'Lại phải truy vấn để lấy tên bảng
@@ -44,6 +45,7 @@ Partial Public Class objCom
 
             If strTableName Is Nothing Then
                 Call subWriteLog(New String() {"objCom.fcnUpdateDataFileBackUp2DB", "Không lấy được tên bảng, để lấy cấu trúc tin điện trong quá trình bóc tách dữ liệu "})
+                objDAL.RollbackTransaction("T1")
                 Return False
             End If
 
@@ -106,7 +108,12 @@ Partial Public Class objCom
                             Dim strLinkUpdate As String = ""
                             Dim intPos As Integer = 0
                             For Each fitemMsg As clsField In lstFD
-                                Dim strValue As String = iContentFile(index).Substring(intPos, fitemMsg.FieldSize)
+                                Dim strValue As String
+                                If fitemMsg.FieldName = "CONTENT_EX" Then
+                                    strValue = iContentFile(index).Substring(intPos)
+                                Else
+                                    strValue = iContentFile(index).Substring(intPos, fitemMsg.FieldSize)
+                                End If
                                 For Each fitemTbl As clsField In lstField_Cfg
 
                                     If fitemTbl.FieldName = fitemMsg.FieldName Then
@@ -149,6 +156,9 @@ Partial Public Class objCom
                             If bIsExcute Then
                                 'Kiem tra truong MAC
                                 Dim strLink As String = "SELECT * FROM " & strTableName & " WHERE TRX_DATE = '" & fcnSqlText(strTRX_DATE) & "' AND O_CI_ID = '" & fcnSqlText(strI_CI_ID) & "' AND  SERIAL_NO = '" & fcnSqlText(strSerialNo) & "'"
+                                If strTableName.ToUpper = "TBLCANCEL_TRX" Then
+                                    strLink = "SELECT * FROM " & strTableName & " WHERE TRX_DATE = '" & fcnSqlText(strTRX_DATE) & "' AND SERIAL_NO = '" & fcnSqlText(strSerialNo) & "'"
+                                End If
                                 Dim strMactype As String = ""
                                 Dim strMsgKey As String = ""
                                 Dim strMac As String = ""
@@ -242,8 +252,10 @@ Partial Public Class objCom
 
                         strField = "(MSG_KEY" & strField & ",Trx_File_Name,TRX_STATUS,Process)"
 
-                        strHeaderID = iContentFile(0).Substring(8, 6)
-                        strServCode = fcnGetServ_Code2(strHeaderID)
+                        If strFileName.Substring(3, 3) <> "121" Then
+                            strHeaderID = iContentFile(0).Substring(8, 6)
+                            strServCode = fcnGetServ_Code2(strHeaderID)
+                        End If
                         Dim strKey As String = fcnCreateKey(strTransType, strServCode, strYear.Substring(2, 2), objDAL, False)
 
                         strValueInsert = "('" & strKey & "'" & strValueInsert & ",'" & fcnSqlText(strFileName) & "','000000000000000','8' )"
@@ -354,8 +366,10 @@ Partial Public Class objCom
                             End If
                         Next
                         strField = "(MSG_KEY" & strField & ")"
-                        strHeaderID = iContentFile(0).Substring(8, 6)
-                        strServCode = fcnGetServ_Code2(strHeaderID)
+                        If strFileName.Substring(3, 3) <> "121" Then
+                            strHeaderID = iContentFile(0).Substring(8, 6)
+                            strServCode = fcnGetServ_Code2(strHeaderID)
+                        End If
 
                         strValueInsert = "('" & fcnCreateKey(strTransType, strServCode, strYear.Substring(2, 2), objDAL, False) & "'" & strValueInsert & ")"
                         Dim strLinkInsert As String = "INSERT INTO " & strTableName & strField & " VALUES " & strValueInsert
