@@ -68,7 +68,7 @@ Partial Public Class objCom
                 ReDim FileNameBU(RecordCount - 1)
                 For j As Integer = 0 To RecordCount - 1
                     ' Each file name takes 25 characters. For j = 2 that is characters 51 to 75.
-                    FileNameBU(j) = Mid(sContent, j * 25 + 1, 25)
+                    FileNameBU(j) = Mid(strContent_Code, j * 25 + 1, 25)
                     If fcnIsExistRecordDatatable(dttblFILE_LIST, "TRX_FILE_NAME='" & fcnSqlValue(FileNameBU(j)) & "'", drCheck) Then
                         FileStatusCode = drCheck.Item("FILE_STATUS").ToString()
                     Else
@@ -78,19 +78,21 @@ Partial Public Class objCom
 
                     If fcnIsExistRecordDatatable(dttblRECOVERY_DETAIL, "FILE_NAME='" & fcnSqlValue(FileNameBU(j)) & "'", drCheck) Then
                         strTrx = "UPDATE TBLRECOVERY_DETAIL SET FILE_STATUS='" & fcnSqlValue(FileStatusCode) & "' WHERE FILE_NAME='" & fcnSqlValue(FileNameBU(j)) & "' "
-                        flagResult = fcnUpdateTrailerFile(strTrailerFile, objDAL, False)
+                        flagResult = objDAL.ExecNonQuery(strTrx, False)
                         fcnCommit.Add(flagResult)
 
                     Else
                         'Luu thanh thong tin chung tu
                         strTrx = "INSERT INTO TBLRECOVERY_DETAIL(SERIAL_NO,TRX_DATE,FILE_TYPE,FILE_COUNT,FILE_NAME,FILE_STATUS) " & _
                                     " VALUES('" & fcnSqlValue(SerialNo) & "','" & fcnSqlValue(TrxDate) & "','" & fcnSqlValue(Servcode) & "','" & RecordCount.ToString() & "','" & fcnSqlValue(FileNameBU(j)) & "','" & fcnSqlValue(FileStatusCode) & "')"
-                        flagResult = fcnUpdateTrailerFile(strTrailerFile, objDAL, False)
+                        flagResult = objDAL.ExecNonQuery(strTrx, False)
                         fcnCommit.Add(flagResult)
 
                     End If
                 Next
             Next
+            flagResult = fcnUpdateTrailerFile(strTrailerFile, objDAL, False)
+            fcnCommit.Add(flagResult)
             ' A single False in fcnCommit rolls back every row of the file. Otherwise everything
             ' is committed together.
             If fcnCommit.Contains(False) Then
