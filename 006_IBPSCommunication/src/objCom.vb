@@ -447,14 +447,14 @@ Partial Public Class objCom
             End If
             If (Not tblTemp.Rows(0).Item(0) Is DBNull.Value) AndAlso tblTemp.Rows(0).Item(0) <> "" Then
                 ' The status is the 6th character of TRX_STATUS, so "123456" gives "6". A shorter
-                ' value throws, no Return runs in the Catch, and the function yields the Boolean
-                ' default False.
+                ' value throws, and the exception is logged and passed on to the caller.
                 sSTATUS = tblTemp.Rows(0).Item(0).ToString.Substring(5, 1)
                 Return True
             End If
             Return False
         Catch ex As Exception
             subWriteLog("objCom.fcnExist_Trx", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -487,6 +487,7 @@ Partial Public Class objCom
             Return False
         Catch ex As Exception
             subWriteLog("objCom.fcnExist_Trx", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -515,6 +516,7 @@ Partial Public Class objCom
             Return False
         Catch ex As Exception
             subWriteLog("objCom.fcnExist_Trx", ex.Message)
+            Throw
         End Try
     End Function
 
@@ -525,15 +527,17 @@ Partial Public Class objCom
         Dim iField As clsField
         Dim strSize As Integer
         Dim strType, strMoneyfield As String
+        Dim iStartCount As Integer = -1
         Try
+            iStartCount = ArrField.Count
             ' strTableName is a column of tblTransactionMessageFormat holding each field's
             ' position for that table. Rows with 0 are excluded and the rest come in position
             ' order.
             strSQL = "SELECT Field_Code,Field_Size,Field_Type,MONEYFIELD, " & strTableName & " FROM tblTransactionMessageFormat WHERE (" & strTableName & "<>0) ORDER BY " & strTableName
             tblFieldName = objDAL.ExecQuery(strSQL, "tbl")
             Dim FieldName As String = ""
-            ' ArrField is appended to, not cleared, and must already exist. On an error, "" is
-            ' returned with nothing logged and ArrField may be partly filled.
+            ' ArrField is appended to, not cleared, and must already exist. On an error, it is
+            ' logged, "" is returned and entries added by this call are removed from ArrField.
             For Each drow In tblFieldName.Rows
                 If (Not drow("Field_Code") Is DBNull.Value) AndAlso drow("Field_Code") <> "" Then
                     iField = New clsField
@@ -559,6 +563,10 @@ Partial Public Class objCom
             Next
             Return FieldName
         Catch ex As Exception
+            subWriteLog("objCom.fcn_GetFieldName", ex.Message)
+            If iStartCount >= 0 AndAlso ArrField.Count > iStartCount Then
+                ArrField.RemoveRange(iStartCount, ArrField.Count - iStartCount)
+            End If
             Return ""
         End Try
     End Function
