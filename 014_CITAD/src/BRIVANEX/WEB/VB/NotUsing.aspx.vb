@@ -60,9 +60,9 @@ Public Class NotUsing
                         subSetControls()
                     End If
                 Case "mnuPrint"
-                    ' With And rather than AndAlso, fcnLoadUserlog runs even when the date check
-                    ' fails. fcnPrint then builds the dataset again.
-                    If (fcnCheckDate(txtDateFrom.Text, txtDateTo.Text) = True And fcnCheckDataSet(fcnLoadUserlog()) = True) Then
+                    ' With AndAlso, fcnLoadUserlog runs only when the date check passes. fcnPrint
+                    ' then builds the dataset again.
+                    If (fcnCheckDate(txtDateFrom.Text, txtDateTo.Text) = True AndAlso fcnCheckDataSet(fcnLoadUserlog()) = True) Then
                         fcnPrint()
                         subSetControls()
                     End If
@@ -340,6 +340,7 @@ Public Class NotUsing
             End If
             Return dsTemp
         Catch ex As Exception
+            fcnWriteLogFile("NotUsing.fcnLoadUserlog", ex.Message)
             Return Nothing
         End Try
     End Function
