@@ -131,7 +131,12 @@ Partial Class PCDetail
                 MessageBox1.Show("IGB00R17: " + clsCommon.fcnGetMessage("IGB00R17"), Global.CITAD.Common.MessageBoxType.Warning)
                 Return
             End If
-            fcnUpdateHDDserial(CInt(Session("HDD_ID_MayThamGiaHeThong").ToString))
+            Dim objHddId As Object = Session("HDD_ID_MayThamGiaHeThong")
+            If objHddId Is Nothing OrElse objHddId.ToString = "" Then
+                MessageBox1.Show("IGB00R15: " + clsCommon.fcnGetMessage("IGB00R15"), Global.CITAD.Common.MessageBoxType.Warning)
+                Return
+            End If
+            fcnUpdateHDDserial(CInt(objHddId.ToString))
 
             MessageBox1.Show("IGB00R16: " + clsCommon.fcnGetMessage("IGB00R16"), Global.CITAD.Common.MessageBoxType.Info)
         Catch ex As Exception
