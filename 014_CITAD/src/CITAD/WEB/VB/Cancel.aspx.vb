@@ -184,8 +184,6 @@ Partial Class Cancel
             cboTrx_Status.Items.Add(New ListItem(clsCommon.fcnGetMessage("STMSG15"), -2))
             cboTrx_Status.SelectedIndex = 0
 
-            subGetListTrx()
-
             ' Any language other than these two keeps the grid's default empty text.
             Dim strLanguage As String = Session("gstrLanguage").ToString()
             Select Case strLanguage
@@ -194,6 +192,8 @@ Partial Class Cancel
                 Case "vi-VN"
                     grvListTrx.EmptyDataText = "Không có bản ghi nào."
             End Select
+
+            subGetListTrx()
         End If
     End Sub
 
