@@ -75,12 +75,18 @@ Partial Class ChangePass
             'Neu mat khau nhap lai khong dung
             If (txtPassNew.Text.Trim() <> txtPassNewReInput.Text.Trim()) Then
                 MessageBox1.Show("PWmsg1: " & clsCommon.fcnGetMessage("PWmsg1"), MessageBoxType.Error)
+                If (objTBLUSERModule.HaveTransaction = True) Then
+                    objTBLUSERModule.Rollback()
+                End If
                 Exit Sub
             End If
 
             'Neu mat khau sai
             If (MD5Hash(txtPassword.Text.Trim()) <> objTBLUSER.PASSWORDS) Then
                 MessageBox1.Show("PWMSG6: " & clsCommon.fcnGetMessage("PWmsg6"), MessageBoxType.Error)
+                If (objTBLUSERModule.HaveTransaction = True) Then
+                    objTBLUSERModule.Rollback()
+                End If
                 Exit Sub
             End If
 
