@@ -236,7 +236,7 @@ Partial Class PCList
                 Exit Sub
             End If
 
-            Dim intCount As Integer = e.Row.RowIndex + 1
+            Dim intCount As Integer = dgvComputer.PageIndex * dgvComputer.PageSize + e.Row.RowIndex + 1
             e.Row.Cells(1).Text = intCount.ToString
             e.Row.Attributes.Add("onmouseover", "row_ChangeBackColor(this,true);")
             e.Row.Attributes.Add("onmouseout", "row_ChangeBackColor(this,false);")
