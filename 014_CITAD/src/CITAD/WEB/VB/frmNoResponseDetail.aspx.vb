@@ -80,6 +80,7 @@ Public Class frmNoResponseDetail
             txtUser_ID.Text = ""
 
             txtSerial_No.Text = ""
+            txtSD_Time.Text = ""
 
             txtSD_Name.Text = ""
             txtSD_Code.Text = ""
@@ -619,9 +620,11 @@ Public Class frmNoResponseDetail
         Dim v_clsSC As New clsNoResponse
         Dim strMessage As String
         Dim v_msg_key As String = hidMsg_Key.Value.Trim()
+        Dim blnCreated As Boolean = False
         Try
             ' On success the order is reloaded so its new status is visible.
             If v_clsSC.fcnCreateInq(v_msg_key) Then
+                blnCreated = True
                 subLoadTrx(v_msg_key)
                 Select Case Session("gstrLanguage")
                     Case "en-US"
@@ -636,8 +639,14 @@ Public Class frmNoResponseDetail
             End If
 
         Catch ex As Exception
-            ' Failures here are only logged and no message box is shown.
+            ' Failures here are logged and reported: the inquiry error message when the inquiry
+            ' was not created, the general error when only the reload failed.
             clsCommon.fcnWriteLogFile("frmNoResponseDetail.btnInquiry.Click", ex.Message)
+            If blnCreated Then
+                MessageBox1.Show("MSG001: " & fcnGetMessage("MSG001"), MessageBoxType.Error)
+            Else
+                MessageBox1.Show(fcnGetMessage("Trxmsg5"), MessageBoxType.Error)
+            End If
         End Try
     End Sub
 
