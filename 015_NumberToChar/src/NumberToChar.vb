@@ -82,8 +82,8 @@ Public Class NumberToChar
                     Int2 = strSoLe
                     If Int2 > 0 Then
                         strKetQua = strKetQua & " phẩy "
-                        If strSoLe.Substring(1, 1) = 0 Then
-                            strKetQua = strKetQua & "không" & fcnDoi3So(Int2, False)
+                        If strSoLe.Substring(0, 1) = 0 Then
+                            strKetQua = strKetQua & fcnDoi3So(Int2, True)
                         Else
                             strKetQua = strKetQua & fcnDoi3So(Int2, False)
                         End If
@@ -363,7 +363,7 @@ Public Class NumberToChar
                 End If
             End If
             strKetQua = strKetQua.Trim
-            If (strKetQua.Substring(strKetQua.Length - 1, 1) = ",") Then strKetQua = strKetQua.Substring(0, strKetQua.Length)
+            If strKetQua.Length > 0 AndAlso (strKetQua.Substring(strKetQua.Length - 1, 1) = ",") Then strKetQua = strKetQua.Substring(0, strKetQua.Length)
             fcnToChar = strKetQua.Replace("  ", " ")
         Catch ex As Exception
             fcnToChar = ex.Message
@@ -384,13 +384,14 @@ Public Class NumberToChar
             Tram = Math.Floor((so / 100))
             Chuc = Math.Floor((so - Tram * 100) / 10)
             Hang = so Mod 10
-            If Tram > 0 Or full Then
-                strLoai = strLoai & fcnSo2Chu_EN(Tram) & " a hundred "
+            If Tram > 0 Then
+                strLoai = strLoai & fcnSo2Chu_EN(Tram) & " hundred "
             End If
             If Chuc > 0 Then
                 If Chuc = 1 Then
-                    strLoai = strLoai & " ten "
-                Else : strLoai = strLoai & fcnSo2Chu_EN(Chuc) & " ten "
+                    strLoai = strLoai & " " & fcnChuc2Chu_EN(10 + Hang) & " "
+                    Hang = 0
+                Else : strLoai = strLoai & fcnChuc2Chu_EN(Chuc * 10) & " "
                 End If
             Else
                 If (Hang > 0) And (Tram > 0 Or full) Then
@@ -458,7 +459,7 @@ Public Class NumberToChar
                 End If
             Else
                 If (full) Or (Trieu > 0 And Chuc > 0) Then
-                    strLoai = strLoai & " thousand "
+                    strLoai = strLoai & " "
                 End If
             End If
             If (Chuc > 0) Then
@@ -514,6 +515,30 @@ Public Class NumberToChar
         Catch ex As Exception
             fcnSo2Chu_EN = ex.Message
         End Try
+    End Function
+
+    Private Shared Function fcnChuc2Chu_EN(ByVal x As Long) As String
+        Select Case x
+            Case 10 : Return "ten"
+            Case 11 : Return "eleven"
+            Case 12 : Return "twelve"
+            Case 13 : Return "thirteen"
+            Case 14 : Return "fourteen"
+            Case 15 : Return "fifteen"
+            Case 16 : Return "sixteen"
+            Case 17 : Return "seventeen"
+            Case 18 : Return "eighteen"
+            Case 19 : Return "nineteen"
+            Case 20 : Return "twenty"
+            Case 30 : Return "thirty"
+            Case 40 : Return "forty"
+            Case 50 : Return "fifty"
+            Case 60 : Return "sixty"
+            Case 70 : Return "seventy"
+            Case 80 : Return "eighty"
+            Case 90 : Return "ninety"
+        End Select
+        Return ""
     End Function
 
 End Class
