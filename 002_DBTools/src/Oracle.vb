@@ -150,10 +150,9 @@ Public Class Oracle
                     i_RecordsEffect = 0
                     For i = 0 To UBound(sSQL)
                         oCommand.CommandText = sSQL(i)
-                        ' Each statement overwrites the count, so the result reflects only the
-                        ' last statement. For example, counts 3 then 0 give False. An empty array
-                        ' skips the loop and also yields False.
-                        i_RecordsEffect = oCommand.ExecuteNonQuery
+                        ' The counts of all statements are added up, so counts 3 then 0 give
+                        ' True. An empty array skips the loop and yields False.
+                        i_RecordsEffect = i_RecordsEffect + oCommand.ExecuteNonQuery
                     Next
                     CommitTransaction()
                     bIsResult = i_RecordsEffect > 0
@@ -166,7 +165,7 @@ Public Class Oracle
                 i_RecordsEffect = 0
                 For i = 0 To UBound(sSQL)
                     oCommand.CommandText = sSQL(i)
-                    i_RecordsEffect = oCommand.ExecuteNonQuery
+                    i_RecordsEffect = i_RecordsEffect + oCommand.ExecuteNonQuery
                 Next
                 bIsResult = i_RecordsEffect > 0
             End If
