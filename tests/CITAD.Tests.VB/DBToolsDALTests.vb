@@ -56,4 +56,12 @@ Public Class DBToolsDALTests
         Assert.Equal(0, dal.ExecQuery("SELECT TYPE FROM TBLENV_CONTROL WHERE TYPE = 'DAL_ROLLBACK'").Rows.Count)
         dal.Disconnect()
     End Sub
+
+    <Fact>
+    Public Sub SqlTypeInLowerCaseGetsTheSqlServerConnectionString()
+        Dim dal As New DBTools.DAL("sql")
+        dal.ServerName = "DBSRV"
+        dal.DatabaseName = "CITAD"
+        Assert.StartsWith("Data Source=DBSRV;Initial Catalog=CITAD;", dal.GetDBConnectionString())
+    End Sub
 End Class
