@@ -23,4 +23,10 @@ Public Class NumberToCharTests
         Assert.StartsWith("one million", en.ToLower())
         Assert.Contains(" , ", en)
     End Sub
+
+    <Fact>
+    Public Sub EnglishSpellsTensHundredsAndAZeroThousandsGroupAsWords()
+        Assert.Equal("one hundred twenty five", NumberToChar.NumberToChar.fcnToChar(125D, "ENGLISH"))
+        Assert.Equal("one million twenty five", NumberToChar.NumberToChar.fcnToChar(1000025D, "ENGLISH"))
+    End Sub
 End Class
