@@ -55,5 +55,26 @@ namespace CITAD.Tests
             }
             Assert.Empty(lstFailed);
         }
+
+        /// <summary>Printing the unused-users list with a date typed shorter than dd/MM/yyyy answers with the page, not an error.</summary>
+        [Fact]
+        public void NotUsingPrintOnAShortDateIsAnswered()
+        {
+            const string C_strPath = "Modules/ThongKeKhongSuDungChuongTrinh/NotUsing.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPath, null);
+            Assert.EndsWith(C_strPath, m_objSite.Send(C_strPath, Form(strPage, Field + "txtDateFrom=1/1/2024", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=2"), out strPage));
+        }
+
+        /// <summary>Saving a PC's name on PCDetail.aspx opened without a PC chosen on the list warns (IGB00R15) instead of failing.</summary>
+        [Fact]
+        public void PCDetailSaveWithNoPCChosenWarns()
+        {
+            const string C_strPath = "Modules/MayThamGiaHeThong/PCDetail.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPath, null);
+            Assert.EndsWith(C_strPath, m_objSite.Send(C_strPath, Form(strPage, Field + "txtCOMPUTER_NAME=PC01", Field + "TinhTrang=rdbDangSuDung", Field + "btnSave=x"), out strPage));
+            Assert.Contains("IGB00R15", strPage);
+        }
     }
 }
