@@ -573,6 +573,7 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_connect32", sServiceName, ex.Message)
             objReturn = Nothing
         Finally
+            If Fml32Inout_send IsNot Nothing Then Fml32Inout_send.Dispose()
             GC.Collect()
         End Try
         Return objReturn
@@ -606,7 +607,7 @@ Public Module mdlIBPS_Tux
     ' ***** gui giao dich khi dung tpsend *****
     ' ***************************************************
     Public Function ibps_send(ByVal objConversation As Object, ByVal sInput As String, Optional ByVal Flags As IBPS_FLAGS.TPFlags = IBPS_FLAGS.TPFlags.IBPS_NOFLAGS) As Integer
-        Dim BuffInput As TypedCArray
+        Dim BuffInput As TypedCArray = Nothing
         Dim objConversation_tmp As ConversationDescriptor
         Dim vRes As Integer = -1
 
@@ -633,6 +634,7 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_send", ex.Message)
             vRes = -1
         Finally
+            If BuffInput IsNot Nothing Then BuffInput.Dispose()
             GC.Collect()
         End Try
         ibps_send = vRes
@@ -642,7 +644,7 @@ Public Module mdlIBPS_Tux
     ' ***** nhan giao dich khi dung tprecv. Loai ket noi cua tprecv - TPNoFlags *****
     ' ***************************************************
     Public Function ibps_recv(ByVal objConversation As Object, ByRef sOutput As String, Optional ByVal Flags As IBPS_FLAGS.TPFlags = IBPS_FLAGS.TPFlags.IBPS_NOFLAGS) As Integer
-        Dim BuffOutput As TypedCArray
+        Dim BuffOutput As TypedCArray = Nothing
         Dim ByteArray() As Byte
         Dim vRes As Integer = -1
 
@@ -655,6 +657,7 @@ Public Module mdlIBPS_Tux
                 sOutput = System.Text.Encoding.Default.GetString(ByteArray) 'give me your array of bytes
                 vRes = 0
                 BuffOutput.Dispose()
+                BuffOutput = Nothing
             End If
         Catch ex As TPEEVENTException
             If ex.Event <> TPEVENT.TPEV_SVCSUCC Then
@@ -667,6 +670,7 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_recv", ex.Message)
             vRes = -1
         Finally
+            If BuffOutput IsNot Nothing Then BuffOutput.Dispose()
             GC.Collect()
         End Try
         Return vRes
@@ -675,7 +679,7 @@ Public Module mdlIBPS_Tux
     ' ***** nhan giao dich khi dung tprecv. Loai ket noi cua tprecv - TPRowFlags *****
     ' ***************************************************
     Public Function ibps_recv(ByVal objConversation As Object, ByRef sOutput As String, ByRef Flags_Ret As IBPS_FLAGS.TPEVENT, Optional ByVal Flags As IBPS_FLAGS.TPFlags = IBPS_FLAGS.TPFlags.IBPS_NOFLAGS) As Integer
-        Dim BuffOutput As TypedCArray
+        Dim BuffOutput As TypedCArray = Nothing
         Dim ConDes As ConversationDescriptor
         Dim ByteArray() As Byte
         Dim vRes As Integer = -1
@@ -695,6 +699,7 @@ Public Module mdlIBPS_Tux
                 vRes = 0
 
                 BuffOutput.Dispose()
+                BuffOutput = Nothing
             End If
         Catch ex As TPEEVENTException
             ' SENDONLY and SVCSUCC are normal conversation events and return 0. SVCFAIL, SVCERR
@@ -722,6 +727,7 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_recv", ex.Message)
             vRes = -1
         Finally
+            If BuffOutput IsNot Nothing Then BuffOutput.Dispose()
             GC.Collect()
         End Try
         Return vRes
@@ -769,7 +775,7 @@ Public Module mdlIBPS_Tux
 
     Public Function ibps_getreply32(ByVal objAcdHandle As Object, ByRef objOutPut As objUIData, Optional ByVal Flags As IBPS_FLAGS.TPFlags = IBPS_FLAGS.TPFlags.IBPS_NOFLAGS) As Integer
         Dim aCall_tmp As AsyncCallDescriptor
-        Dim FML32Inout_recv As TypedFML32
+        Dim FML32Inout_recv As TypedFML32 = Nothing
         Dim result As Integer = -1
 
         Try
@@ -778,10 +784,9 @@ Public Module mdlIBPS_Tux
             FML32Inout_recv = New TypedFML32(objOutPut.MSG_TOTAL_LEN)
             aCall_tmp = CType(objAcdHandle, AsyncCallDescriptor)
             ac.tpgetrply(aCall_tmp, FML32Inout_recv, Flags)
-            ibps_fget(FML32Inout_recv, objOutPut)
+            result = CInt(ibps_fget(FML32Inout_recv, objOutPut))
             FML32Inout_recv.Dispose()
             FML32Inout_recv = Nothing
-            result = 0
         Catch ex As TPException
             If ex.Message = "TPEBADDESC - bad communication descriptor" Then
                 subWriteLog("ibps_getreply32", ex.Message)
@@ -795,6 +800,7 @@ Public Module mdlIBPS_Tux
             subWriteLog("ibps_getreply32", ex.Message)
             result = -1
         Finally
+            If FML32Inout_recv IsNot Nothing Then FML32Inout_recv.Dispose()
             GC.Collect()
         End Try
         Return result
