@@ -132,4 +132,18 @@ Public Class CommonUsingTests
         File.Delete(sZip)
         Directory.Delete(sDir, True)
     End Sub
+
+    <Fact>
+    Public Sub BackupThatCannotBeMadeIsReportedAsFailed()
+        ' The backup root lies below a plain file, so its folders cannot be made.
+        Dim sDir As String = TempFile("")
+        Directory.CreateDirectory(Path.Combine(sDir, "bin"))
+        File.WriteAllText(Path.Combine(sDir, "bin", "a.dll"), "old")
+        Dim sBlock As String = TempFile("")
+        File.WriteAllText(sBlock, "")
+        Dim oVer As New clsVersion With {.PATH = sDir, .PATH_BACKUP = Path.Combine(sBlock, "BACKUP")}
+        Assert.False(oVer.fcnCopyBackupFile(New String() {"bin\a.dll"}))
+        File.Delete(sBlock)
+        Directory.Delete(sDir, True)
+    End Sub
 End Class
