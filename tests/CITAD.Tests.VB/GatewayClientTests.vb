@@ -62,6 +62,63 @@ Public Class GatewayClientTests
         Directory.Delete(sCentral, True)
     End Sub
 
+    <Fact>
+    Public Sub SessionStartWithoutAMessageFailsWithoutThrowing()
+        ' The central server's folder is missing, so the session cannot be opened.
+        NewCentral()
+        IP_SERVER = "127.0.0.1" : PORT = "7000" : IP2_SERVER = "127.0.0.1" : PORT2 = "7001"
+        Assert.Equal(-1, ibps_init())
+    End Sub
+
+    <Fact>
+    Public Sub SystemErrorAtSessionStartOpensTheSessionAgainOnce()
+        Dim server As New FailingServer()
+        Bea.Tuxedo.ATMI.AppContext.Transport = server
+        Try
+            Dim msg As New objMESSAGE("CI")
+            msg.setValue("IBPS", "4001", "404001", "", "20261214", "20261214093000", sCI_ID:="01202001", sCI_CODE:="01202001", sTAD_ID:="00001", sTAD_NAME:="PC1", sTAD_IP:="127.0.0.1", sTAD_MAC:="00-11-22-33-44-55", sCI_VERSION:="1.0", sUSER_ID:="00001")
+            msg.Ikey_Serial = "A1B2"
+            CommonUsing.gMess_Con = msg
+            IP_SERVER = "127.0.0.1" : PORT = "7000" : IP2_SERVER = "127.0.0.1" : PORT2 = "7001"
+            ibps_init(msg)
+            ' The failed start-session call and the one of the session opened again.
+            Assert.Equal(2, server.Calls)
+        Finally
+            Bea.Tuxedo.ATMI.AppContext.Transport = Nothing
+            CommonUsing.gMess_Con = Nothing
+            ibps_term()
+        End Try
+    End Sub
+
+    ''' <summary>A server that answers every call with an internal system error (from the sixth
+    ''' call on with a service failure, so that a client that keeps reconnecting still stops).</summary>
+    Private Class FailingServer
+        Implements Bea.Tuxedo.ATMI.ITransport
+        Public Calls As Integer
+
+        Public Sub Open(ByVal address As String, ByVal init As Bea.Tuxedo.ATMI.TypedTPINIT) Implements Bea.Tuxedo.ATMI.ITransport.Open
+        End Sub
+        Public Sub Close() Implements Bea.Tuxedo.ATMI.ITransport.Close
+        End Sub
+        Public Function Start(ByVal kind As String, ByVal service As String, ByVal data As Bea.Tuxedo.ATMI.TypedBuffer, ByVal flags As Long) As String Implements Bea.Tuxedo.ATMI.ITransport.Start
+            Calls += 1
+            If Calls > 5 Then Throw New Bea.Tuxedo.ATMI.TPException(Bea.Tuxedo.ATMI.TPError.TPESVCFAIL, "TPESVCFAIL - application level service failure")
+            Throw New Bea.Tuxedo.ATMI.TPException(Bea.Tuxedo.ATMI.TPError.TPESYSTEM, "TPESYSTEM - internal system error")
+        End Function
+        Public Function Reply(ByVal id As String, ByRef urcode As Integer, ByRef outcome As String) As Bea.Tuxedo.ATMI.TypedBuffer Implements Bea.Tuxedo.ATMI.ITransport.Reply
+            Return Nothing
+        End Function
+        Public Sub Cancel(ByVal id As String) Implements Bea.Tuxedo.ATMI.ITransport.Cancel
+        End Sub
+        Public Sub ConvSend(ByVal id As String, ByVal data As Bea.Tuxedo.ATMI.TypedBuffer, ByVal flags As Long) Implements Bea.Tuxedo.ATMI.ITransport.ConvSend
+        End Sub
+        Public Function ConvRecv(ByVal id As String, ByRef evt As Integer) As Bea.Tuxedo.ATMI.TypedBuffer Implements Bea.Tuxedo.ATMI.ITransport.ConvRecv
+            Return Nothing
+        End Function
+        Public Sub Disconnect(ByVal id As String) Implements Bea.Tuxedo.ATMI.ITransport.Disconnect
+        End Sub
+    End Class
+
     ''' <summary>Answers the first call of the service with DATA and the user return code; returns
     ''' the request file's text.</summary>
     Private Shared Function ServeOneCall(ByVal sCentral As String, ByVal sService As String, ByVal sData As String, ByVal iUrcode As Integer) As String
