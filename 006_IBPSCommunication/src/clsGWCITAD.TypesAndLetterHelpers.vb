@@ -226,6 +226,7 @@ Partial Public Class clsGWCITAD
             End If
         Catch ex As Exception
             subWriteLog(sName & " Exception", returnValue, ex.Message)
+            returnValue = -1
         End Try
         Return returnValue
     End Function
