@@ -216,7 +216,8 @@ Partial Public Class clsGWCITAD
                 Result = obj2String(dtb.Rows(0).Item("OPERT1"))
             End If
         Catch ex As Exception
-
+            subWriteLog("fcnGetDefaultOpert1 Exception", ex.Message)
+            Throw ex
         End Try
         Return Result
 
