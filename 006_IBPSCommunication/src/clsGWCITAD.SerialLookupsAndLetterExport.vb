@@ -157,8 +157,6 @@ Partial Public Class clsGWCITAD
             ' while the other outputs keep whatever the caller passed in.
             If myTransactiondtb.Rows.Count = 0 Then Return 0
 
-            If Not objDAL Is Nothing Then objDAL.Dispose()
-
             sOCICode = BankID2BankCode(obj2String(myTransactiondtb.Rows(0)("O_CI_ID")))
             sCurrency = obj2String(myTransactiondtb.Rows(0)("CURRENCY"))
             sAmount = obj2String(myTransactiondtb.Rows(0)("AMOUNT"))
@@ -172,6 +170,8 @@ Partial Public Class clsGWCITAD
         Catch ex As Exception
             subWriteLog("Gateway", "GetOtherInforGW2Reply", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
 
@@ -197,7 +197,6 @@ Partial Public Class clsGWCITAD
 
             If myTransactiondtb Is Nothing Then Return -1
             If myTransactiondtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
 
             sRelation_no = obj2String(myTransactiondtb.Rows(0)("RELATION_NO"))
             sOCICode = BankID2BankCode(obj2String(myTransactiondtb.Rows(0)("O_CI_ID")))
@@ -206,6 +205,8 @@ Partial Public Class clsGWCITAD
         Catch ex As Exception
             subWriteLog("Gateway", "GetRelation_no_orgGW2Reply", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
 
@@ -230,12 +231,13 @@ Partial Public Class clsGWCITAD
 
             If myTransactiondtb Is Nothing Then Return -1
             If myTransactiondtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Return obj2String(myTransactiondtb.Rows(0)("RELATION_NO"))
 
         Catch ex As Exception
             subWriteLog("Gateway", "GetRelno_orgReply", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
 
@@ -259,12 +261,13 @@ Partial Public Class clsGWCITAD
 
             If myTransactiondtb Is Nothing Then Return -1
             If myTransactiondtb.Rows.Count = 0 Then Return 0
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Return obj2String(myTransactiondtb.Rows(0)("AMOUNT"))
 
         Catch ex As Exception
             subWriteLog("Gateway", "GetRelno_orgReply", ex.Message)
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
     End Function
 
