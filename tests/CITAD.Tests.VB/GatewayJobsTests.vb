@@ -33,4 +33,42 @@ Public Class GatewayJobsTests
             DeleteCoreOrder(sName, sRel)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CoreFileWithAnUnreadableAmountIsSetAsideAndItsResultLogged()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sRel As String = "GW" & Now.ToString("HHmmssfff")
+        Dim sName As String = "CIOCS" & sDate & Now.ToString("mmss")
+        Dim sOut As String = Path.Combine(m_sDir, "GTW", "OUTGOING")
+        ' The core order of DropCoreFile, with a decimal amount.
+        DropCoreFile(sName, sDate, sRel)
+        File.WriteAllText(Path.Combine(sOut, sName), File.ReadAllText(Path.Combine(sOut, sName)).Replace("|027150000|", "|0271500.50|"))
+        Try
+            m_frm.subCore2CI()
+            ' The file leaves the folder for the error folder of the day, so later runs read on.
+            Assert.False(File.Exists(Path.Combine(sOut, sName)))
+            Assert.True(File.Exists(Path.Combine(sOut, "ERROR", sDate, sName)))
+            Assert.Equal("01", Sql(m_dbGW, "SELECT FILE_STATUS FROM TBLFILES_GTW WHERE FILE_NAME = :p0", sName))
+        Finally
+            DeleteCoreOrder(sName, sRel)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrderCitadAlreadyHoldsIsRejectedWithItsCodeInTheErrorDetail()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sRel As String = "GW" & Now.ToString("HHmmssfff")
+        Dim sName As String = "CIOCS" & sDate & Now.ToString("mmss")
+        ' CITAD already holds an order of the bank under this relation number for the day.
+        Sql(m_db, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_DATE, RELATION_NO, O_CI_ID) VALUES (:p0, :p1, :p2, '1202001')", sRel, sDate, sRel)
+        DropCoreFile(sName, sDate, sRel)
+        Try
+            m_frm.subCore2CI()
+            ' The error detail holds the code as the monitoring pages join it to the code list.
+            Assert.Equal("1514", Sql(m_dbGW, "SELECT ERRORMSG FROM FILEERRORDETAIL WHERE FILE_NAME = :p0", sName))
+        Finally
+            Sql(m_dbGW, "DELETE FROM FILEERRORDETAIL WHERE FILE_NAME = :p0", sName)
+            DeleteCoreOrder(sName, sRel)
+        End Try
+    End Sub
 End Class
