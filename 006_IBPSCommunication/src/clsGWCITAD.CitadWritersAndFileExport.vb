@@ -191,6 +191,7 @@ Partial Public Class clsGWCITAD
                 ' The validator runs before the fixed values below are set, so it sees the rows as
                 ' read.
                 For i = 0 To dtDB.Rows.Count - 1
+                    sSeq = ""
                     ValidateFunction(dtDB.Rows(i), sSeq, sPosNumber, objDALTable, objDALFileDefine)
 
                 Next
