@@ -171,8 +171,8 @@ Partial Public Class objCom
                     strQuery = "SELECT  A.*, C1.CI_CODE AS O_CI_CODE, C2.CI_CODE AS R_CI_CODE, C3.CI_CODE AS O_Indirect_Code, "
                     strQuery &= " C4.CI_CODE AS R_Indirect_Code, B.BALANCE_TIME, B.O_INDIRECT_ID, B.R_INDIRECT_ID, "
                     strQuery &= " B.R_CI_ID AS R_CI_ID_ORG,B.FEE_CI_ID, C5.CI_CODE AS FEE_CI_CODE "
-                    strQuery &= ",C6.CI_CODE AS O_INDIRECT_CODE_ORG,C7.CI_CODE AS R_INDIRECT_CODE_ORG"
-                    strQuery &= ",C8.CI_CODE AS O_CI_CODE_ORG,C9.CI_CODE AS R_CI_CODE_ORG"
+                    strQuery &= ",C6.CI_CODE AS O_INDIRECT_CODE_ORG,C9.CI_CODE AS R_INDIRECT_CODE_ORG"
+                    strQuery &= ",C7.CI_CODE AS O_CI_CODE_ORG,C8.CI_CODE AS R_CI_CODE_ORG"
                     ' Empty LET_* columns carry the same names as the link fields of
                     ' TBLLETTER_MSGX. Letter rows and letter reply rows then both expose them.
                     strQuery &= ",'' AS LET_O_CI_ID,'' AS LET_SERIAL_NO,'' AS LET_TRX_DATE,'' AS LET_TRX_TYPE"
@@ -193,8 +193,8 @@ Partial Public Class objCom
                     strQuery = "SELECT  A.*,C1.CI_CODE AS O_CI_CODE, C2.CI_CODE AS R_CI_CODE, "
                     strQuery &= " B.O_INDIRECT_ID, C3.CI_CODE AS O_Indirect_Code, B.R_INDIRECT_ID, C4.CI_CODE AS R_Indirect_Code, "
                     strQuery &= " B.R_CI_ID AS R_CI_ID_ORG,B.BALANCE_TIME, B.FEE_CI_ID, C5.CI_CODE AS FEE_CI_CODE "
-                    strQuery &= ",C6.CI_CODE AS O_INDIRECT_CODE_ORG,C7.CI_CODE AS R_INDIRECT_CODE_ORG "
-                    strQuery &= ",C8.CI_CODE AS O_CI_CODE_ORG,C9.CI_CODE AS R_CI_CODE_ORG "
+                    strQuery &= ",C6.CI_CODE AS O_INDIRECT_CODE_ORG,C9.CI_CODE AS R_INDIRECT_CODE_ORG "
+                    strQuery &= ",C7.CI_CODE AS O_CI_CODE_ORG,C8.CI_CODE AS R_CI_CODE_ORG "
                     strQuery &= ",A1.O_CI_ID_ORG,A1.SERIAL_NO_ORG,A1.TRX_DATE_ORG,A1.TRX_TYPE_ORG "
                     strQuery &= ",A1.O_INDIRECT_ORG,A1.R_INDIRECT_ORG"
                     strQuery &= " FROM TBLLETTER_MSGX A INNER JOIN "
