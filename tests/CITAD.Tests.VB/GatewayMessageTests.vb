@@ -45,4 +45,15 @@ Public Class GatewayMessageTests
         Assert.Equal("nwT0GoSFFBYgUOPWjBp6u0QdwrU=", objCom.fcnCreateMAC("abc"))
         Assert.Equal("GIJAsVm+OFkiH/IiHGflEUAdaCM=", objCom.fcnCreateMAC(HVMessage()))
     End Sub
+
+    <Fact>
+    Public Sub AmountReadWithDecimalPlacesIsSentInMinorUnits()
+        HVMessage() ' puts the layout in place
+        Dim dtTrx As New DataTable
+        dtTrx.Columns.Add("TRX_TYPE") : dtTrx.Columns.Add("AMOUNT", GetType(Decimal))
+        dtTrx.Columns.Add("SD_NAME") : dtTrx.Columns.Add("TRX_DATE")
+        ' A decimal column of scale two gives 1500000.50, which is 150000050 minor units.
+        Dim row As DataRow = dtTrx.Rows.Add("101001", New Decimal(150000050, 0, 0, False, 2), "A", "20261214")
+        Assert.Equal("000150000050", objCom.fcnMakeMessage("HF0000000001", Nothing, row).Substring(10, 12))
+    End Sub
 End Class
