@@ -319,38 +319,50 @@ Partial Public Class frmCommunication
 
     Public Sub subCI2Core()
         isCI2Core = False
-        ' For codes whose characters 3 to 5 are "203" the gateway call is skipped, but the flag
-        ' still goes back to True, so the job counts as done.
-        If gBANK_CODE.Substring(2, 3) <> "203" Then
-            objGWCITAD.CI2Core()
-        End If
-        isCI2Core = True
+        Try
+            ' For codes whose characters 3 to 5 are "203" the gateway call is skipped, but the flag
+            ' still goes back to True, so the job counts as done.
+            If gBANK_CODE.Substring(2, 3) <> "203" Then
+                objGWCITAD.CI2Core()
+            End If
+        Finally
+            isCI2Core = True
+        End Try
     End Sub
 
     Public Sub subCIRecon2Core()
         isCIRecon2Core = False
-        If gBANK_CODE.Substring(2, 3) <> "203" Then
-            objGWCITAD.CIRecon2Core()
-        End If
-        isCIRecon2Core = True
+        Try
+            If gBANK_CODE.Substring(2, 3) <> "203" Then
+                objGWCITAD.CIRecon2Core()
+            End If
+        Finally
+            isCIRecon2Core = True
+        End Try
     End Sub
 
     Public Sub subUpdateResCodeCI2GW()
         isCIRescode2Core = False
-        If gBANK_CODE.Substring(2, 3) <> "203" Then
-            objGWCITAD.UpdateResCodeCI2GW()
-        End If
-        isCIRescode2Core = True
+        Try
+            If gBANK_CODE.Substring(2, 3) <> "203" Then
+                objGWCITAD.UpdateResCodeCI2GW()
+            End If
+        Finally
+            isCIRescode2Core = True
+        End Try
     End Sub
 
     Public Sub subExportGW2Core()
         isCIExport2Core = False
-        ' Same "203" rule as the other core transfers: the export is skipped but the flag is
-        ' restored.
-        If gBANK_CODE.Substring(2, 3) <> "203" Then
-            objGWCITAD.ExportGateway()
-        End If
-        isCIExport2Core = True
+        Try
+            ' Same "203" rule as the other core transfers: the export is skipped but the flag is
+            ' restored.
+            If gBANK_CODE.Substring(2, 3) <> "203" Then
+                objGWCITAD.ExportGateway()
+            End If
+        Finally
+            isCIExport2Core = True
+        End Try
     End Sub
 
     <STAThread()> Public Sub subRunProcessFile()
