@@ -504,10 +504,13 @@ Partial Public Class frmCommunication
     ''' </summary>
     Public Sub subLetterCore2CI()
         isLetterCore2CI = False
-        If bWRITE_LOG Then subWriteLog("subLetterCore2CI begin")
-        mdlCommon.objGWCITAD.LetterGW2CI()
-        If bWRITE_LOG Then subWriteLog("subLetterCore2CI end")
-        isLetterCore2CI = True
+        Try
+            If bWRITE_LOG Then subWriteLog("subLetterCore2CI begin")
+            mdlCommon.objGWCITAD.LetterGW2CI()
+            If bWRITE_LOG Then subWriteLog("subLetterCore2CI end")
+        Finally
+            isLetterCore2CI = True
+        End Try
     End Sub
 
 
