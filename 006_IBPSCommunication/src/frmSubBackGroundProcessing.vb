@@ -162,7 +162,7 @@ Public Class BackGroundProcessingY
         If myCounter = 0 And Not myLoopTYpe = 0 Then
             tm.Enabled = False
         Else
-            If Not myLoopTYpe = 0 And RunFlag = True Then
+            If Not myLoopTYpe = 0 And RunFlag = True And Not bgw.IsBusy Then
                 myCounter = myCounter - 1
             End If
             If Not bgw.IsBusy Then
