@@ -47,7 +47,7 @@ Public Class FrmVersionConfig
 
             DirCITAD.SelectedPath = str
 
-            If DirCITAD.ShowDialog Then
+            If DirCITAD.ShowDialog = Windows.Forms.DialogResult.OK Then
                 txtCITAD_DIR.Text = DirCITAD.SelectedPath
             End If
 
@@ -67,7 +67,7 @@ Public Class FrmVersionConfig
 
         DirUPDATER.SelectedPath = str
 
-        If DirUPDATER.ShowDialog Then
+        If DirUPDATER.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtUpdater.Text = DirUPDATER.SelectedPath
         End If
     End Sub
@@ -82,7 +82,7 @@ Public Class FrmVersionConfig
 
         DirCom.SelectedPath = str
 
-        If DirCom.ShowDialog Then
+        If DirCom.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtCommmunication_Dir.Text = DirCom.SelectedPath
         End If
     End Sub
