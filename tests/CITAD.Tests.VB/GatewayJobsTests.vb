@@ -71,4 +71,18 @@ Public Class GatewayJobsTests
             DeleteCoreOrder(sName, sRel)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CoreFileJobIsFreeAgainAfterAFailedRun()
+        ' A bank code too short for the branch test makes the run throw; the next tick must still
+        ' find the job free.
+        Dim sCode As Object = Field("gBANK_CODE")
+        tModule.GetField("gBANK_CODE", ANY).SetValue(Nothing, "0120")
+        Try
+            Assert.ThrowsAny(Of Exception)(Sub() m_frm.subCore2CI())
+            Assert.True(CBool(GetType(frmCommunication).GetField("isCore2CI", ANY).GetValue(m_frm)))
+        Finally
+            tModule.GetField("gBANK_CODE", ANY).SetValue(Nothing, sCode)
+        End Try
+    End Sub
 End Class
