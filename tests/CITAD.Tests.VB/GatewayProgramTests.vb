@@ -145,4 +145,31 @@ Public Class GatewayProgramTests
             Next
         End Try
     End Sub
+
+    <Fact>
+    Public Sub UserBackupWithDeleteKeepsTheUsers()
+        ' The user-administration backup with "delete after backup" saves TBLUSER but leaves it in
+        ' place, as the older backup path does.
+        Dim sDir As String = CommonUsing.gBACKUP_DIR
+        CommonUsing.gBACKUP_DIR = Path.Combine(m_sDir, "BACKUP")
+        Dim req As New DataTable
+        req.Columns.Add("IS_DEL")
+        req.Rows.Add("1")
+        Dim iUsers As Integer = CInt(Sql("SELECT COUNT(*) FROM TBLUSER"))
+        Dim dal As New DBTools.DAL("SQL") With {.DBType = CommonUsing.DBType, .ServerName = CommonUsing.DBServerName,
+            .DatabaseName = CommonUsing.DBDatabaseName, .UserName = CommonUsing.DBUserName, .Password = CommonUsing.DBPassword}
+        dal.Connect()
+        Try
+            Using frm As New frmBackup
+                ' The list of written files, which createFile starts before each backup.
+                GetType(frmBackup).GetField("listFILE_NAME", ANY).SetValue(frm, New List(Of String))
+                frm.createFileByType("4User", req, CStr(Field("gTRX_DATE")), dal)
+            End Using
+        Finally
+            dal.Disconnect()
+            CommonUsing.gBACKUP_DIR = sDir
+        End Try
+        Assert.Equal(iUsers, CInt(Sql("SELECT COUNT(*) FROM TBLUSER")))
+        Assert.NotEqual(0, iUsers)
+    End Sub
 End Class
