@@ -106,8 +106,7 @@ Public Class FileProcessing
         Public Function getErrorMsg() As String
             ' The result has the form "code-text-content", for example "1006-" & text &
             ' "-sFileName: [x]". A code not in the table gives an empty text part.
-            Dim sMsg As String = ErrorCode & "-" & hErrorTable(ErrorCode) & "-" & ErrorContent
-            Return sMsg
+            Return ErrorCode & "-" & hErrorTable(ErrorCode) & "-" & ErrorContent
         End Function
         Public Sub setErrorInfo(ByVal sErrorCode As String, Optional ByVal sFunctionName As String = "", Optional ByVal sErrorContent As String = "")
             ErrorCode = sErrorCode
@@ -218,8 +217,7 @@ Public Class FileProcessing
             Return getStringValue(C_FILEMACFORMAT)
         End Function
         Public Function getFileEncode() As String
-            Dim nFileEncode As String = getStringValue(C_FILEENCODE)
-            Return nFileEncode
+            Return getStringValue(C_FILEENCODE)
         End Function
         Public Function getRowEncode() As String
             Return getStringValue(C_ROWENCODE)

@@ -275,8 +275,7 @@ Partial Public Class clsGWCITAD
                                         ' Style "02" drops the last two characters, e.g. "150000"
                                         ' becomes "1500". An amount shorter than two characters
                                         ' throws here.
-                                        Dim temp4 As String = sAmount.Substring(0, sAmount.Length - 2)
-                                        fileTable.Rows(ii)("AMOUNT") = temp4
+                                        fileTable.Rows(ii)("AMOUNT") = sAmount.Substring(0, sAmount.Length - 2)
                                     End If
 
                                 End If
