@@ -184,10 +184,10 @@ Partial Public Class clsGWCITAD
         Dim fileTable As DataTable
         Dim sDBColumnValidateList() As String = {"RELATION_NO", "O_CI_CODE", "TRX_DATE", "TYPE_FLAG"}
         Dim sDBColumnValidateStatusList() As String = {"FILE_NAME", "TRX_DATE", "LINEPOSITION", "ProcessingTime"}
-        Dim tuteman As String = ""
-        Dim tuteman_Priority As String = ""
-        Dim tuteman_errfree As String = ""
-        Dim readErrFree As Integer = 0
+        Dim sHeader As String = ""
+        Dim sFooter As String = ""
+        Dim sMac As String = ""
+        Dim iLineCount As Integer = 0
         Dim type2read As String
         Dim FileNameGen As String
         Try
@@ -245,14 +245,14 @@ Partial Public Class clsGWCITAD
                         Return False
                     End If
                     fileTable = New DataTable
-                    tuteman = ""
-                    tuteman_Priority = ""
-                    tuteman_errfree = ""
-                    readErrFree = 0
+                    sHeader = ""
+                    sFooter = ""
+                    sMac = ""
+                    iLineCount = 0
                     System.Threading.Thread.Sleep(1)
                     objFileProcessing.ConvertTYpeFromFile = _CONVERT_OUTGOING_UNICODE
-                    Dim result As Integer = objFileProcessing.File2DataTable(objDALFileDefine, fullFileName, fileTable, ft, tuteman, tuteman_Priority,
-                                                                         tuteman_errfree, readErrFree, _ALLOW_CHECK_MAC, oTableErrorDetail, _TRX_DATE)
+                    Dim result As Integer = objFileProcessing.File2DataTable(objDALFileDefine, fullFileName, fileTable, ft, sHeader, sFooter,
+                                                                         sMac, iLineCount, _ALLOW_CHECK_MAC, oTableErrorDetail, _TRX_DATE)
 
                     ' One timestamp per file is shared by FileProcessingTime, the result log and
                     ' the error rows' ProcessingTime.
@@ -308,7 +308,7 @@ Partial Public Class clsGWCITAD
 
                         ' Successes are rows read minus error rows, e.g. 10 read with 2 errors
                         ' gives 8.
-                        RecordProcess = readErrFree
+                        RecordProcess = iLineCount
                         Call Table2DB(fileTable, sDBColumnValidateList, AddressOf ValidateGWFromImport, objDALTable, objDALFileDefine, oTableErrorDetail)
                         ''-----------------------
                         RecordInsertDBError = oTableErrorDetail.Rows.Count

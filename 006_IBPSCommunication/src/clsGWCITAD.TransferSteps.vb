@@ -28,15 +28,15 @@ Partial Public Class clsGWCITAD
         iFileRecordOK = 0
         Dim dsFile As New Data.DataTable
         Dim dtFileDefineTable As DataTable
-        Dim sFileDesc As String, sFileProcessingTime As String, sFilecheckmac As String
+        Dim sHeader As String, sMac As String, sReFileName As String
         Dim strFileFullPath As String, strFileList() As String, strFilename As String
-        Dim sTransDate, sInputSource As String, iProcessID As Integer
+        Dim sFooter, sInputSource As String, iLineCount As Integer
         Dim PrimaryKeys() As String = {"RELATION_NO", "O_CI_CODE", "TRX_DATE", "TYPE_FLAG"}
         Dim PrimaryKeysResult() As String = {"FILE_NAME", "TRX_DATE", "LINEPOSITION", "ProcessingTime"}
-        sFileDesc = ""
-        sTransDate = ""
-        sFileProcessingTime = ""
-        iProcessID = 0
+        sHeader = ""
+        sFooter = ""
+        sMac = ""
+        iLineCount = 0
 
         ' With no folder there is nothing to import, so the function returns with no log entry.
         If Not System.IO.Directory.Exists(_PATH_FILE_OUTGOING_APP) Then
@@ -81,7 +81,7 @@ Partial Public Class clsGWCITAD
                     ' The file name is taken as the text after the last backslash.
                     strArr = strFileFullPath.Trim.Split("\"c)
                     strFilename = strArr(strArr.Length - 1).Trim
-                    sFilecheckmac = strFilename
+                    sReFileName = strFilename
                     strArr = Nothing
                     ' A file that vanished after listing ends the whole call, not just this file.
                     ' Later files wait for the next call.
@@ -92,10 +92,10 @@ Partial Public Class clsGWCITAD
                     End If
 
                     Dim dtFileTempData As New Data.DataTable
-                    sFileDesc = ""
-                    sTransDate = ""
-                    sFileProcessingTime = ""
-                    iProcessID = 0
+                    sHeader = ""
+                    sFooter = ""
+                    sMac = ""
+                    iLineCount = 0
                     System.Threading.Thread.Sleep(1)
                     oFileProcessing.ConvertTYpeFromFile = _CONVERT_OUTGOING_UNICODE
                     Dim iResult As Integer
@@ -103,10 +103,10 @@ Partial Public Class clsGWCITAD
                                                           strFileFullPath, _
                                                           dtFileTempData, _
                                                           dtFileDefineTable, _
-                                                          sFileDesc, _
-                                                          sTransDate, _
-                                                          sFileProcessingTime, _
-                                                          iProcessID, _
+                                                          sHeader, _
+                                                          sFooter, _
+                                                          sMac, _
+                                                          iLineCount, _
                                                           _ALLOW_CHECK_MAC, _
                                                           dsFile, _
                                                           _TRX_DATE)
@@ -156,7 +156,7 @@ Partial Public Class clsGWCITAD
                                     End If
                                 End If
                             Next
-                            iFileRecord = iProcessID
+                            iFileRecord = iLineCount
                             Table2DB(dtFileTempData, PrimaryKeys, AddressOf ValidateGWFromImport, objDALTable, objDALFileDefine, dsFile)
                             ' The accepted count is the row count of dsFile after Table2DB, and
                             ' the error count is the remainder. For example, 10 records with 7
@@ -183,9 +183,9 @@ Partial Public Class clsGWCITAD
                                 ' appended to the content and sent under code "1XXX". A value of
                                 ' up to 4 characters is passed as the code itself.
                                 If obj2String(dsFile.Rows(iCounter)("ErrorMsg")).Length > 4 Then
-                                    fcnCreateResponseFile(_TRX_DATE, sFilecheckmac, _PATH_FILE_OUTGOING_APP_RESPONSE, obj2String(dsFile.Rows(iCounter)("MsgContent")) & " " & obj2String(dsFile.Rows(iCounter)("ErrorMsg")), "1XXX")
+                                    fcnCreateResponseFile(_TRX_DATE, sReFileName, _PATH_FILE_OUTGOING_APP_RESPONSE, obj2String(dsFile.Rows(iCounter)("MsgContent")) & " " & obj2String(dsFile.Rows(iCounter)("ErrorMsg")), "1XXX")
                                 Else
-                                    fcnCreateResponseFile(_TRX_DATE, sFilecheckmac, _PATH_FILE_OUTGOING_APP_RESPONSE, obj2String(dsFile.Rows(iCounter)("MsgContent")), obj2String(dsFile.Rows(iCounter)("ErrorMsg")))
+                                    fcnCreateResponseFile(_TRX_DATE, sReFileName, _PATH_FILE_OUTGOING_APP_RESPONSE, obj2String(dsFile.Rows(iCounter)("MsgContent")), obj2String(dsFile.Rows(iCounter)("ErrorMsg")))
                                 End If
                             Next
                             ' Table2DB receives this table under the name FILEERRORDETAIL, keyed
@@ -203,7 +203,7 @@ Partial Public Class clsGWCITAD
                             ' On a parse failure, one response file carries the reader's error
                             ' message. The result log goes to the outgoing folder, not the
                             ' response folder.
-                            fcnCreateResponseFile(_TRX_DATE, sFilecheckmac, _PATH_FILE_OUTGOING_APP_RESPONSE, oFileProcessing.FileErrorCode.getErrorMsg, "1XXX")
+                            fcnCreateResponseFile(_TRX_DATE, sReFileName, _PATH_FILE_OUTGOING_APP_RESPONSE, oFileProcessing.FileErrorCode.getErrorMsg, "1XXX")
                             fcnWriteLogProcessResult(_PATH_FILE_OUTGOING_APP, objDALTable, strFilename, _TRX_DATE, "01", "01", 0, 0, 0, oFileProcessing.FileErrorCode.getErrorMsg, sCurDateTime)
                             fcnRemoveFileError(strFilename, _PATH_FILE_OUTGOING_APP, _PATH_FILE_OUTGOING_APP_ERR)
                             subWriteLog(New String() {"subImportFileGateway_Auto", oFileProcessing.FileErrorCode.getErrorMsg})
