@@ -191,8 +191,8 @@ Partial Public Class clsGWCITAD
         Dim type2read As String
         Dim FileNameGen As String
         Try
-            Dim ProcessingDate As String
-            Dim ProcessingTime As String
+            Dim sProcessingTime As String
+            Dim sFileName As String
             Dim fullFileName As String
             Dim tempStr() As String
 
@@ -233,11 +233,11 @@ Partial Public Class clsGWCITAD
                     RecordInsertDBError = 0
                     '----------------------------------------
                     fullFileName = allFiles(i).Trim
-                    ' ProcessingTime holds the bare file name, not a time. It is used as FILE_NAME
-                    ' and to move the file, while ProcessingDate holds the timestamp.
+                    ' sFileName holds the bare file name. It is used as FILE_NAME and to move the
+                    ' file, while sProcessingTime holds the timestamp.
                     tempStr = fullFileName.Trim.Split("\"c, Path.DirectorySeparatorChar)
-                    ProcessingTime = tempStr(tempStr.Length - 1).Trim
-                    FileNameGen = ProcessingTime
+                    sFileName = tempStr(tempStr.Length - 1).Trim
+                    FileNameGen = sFileName
                     tempStr = Nothing
                     '-------------------------------------------------------
                     If Not fcnCheckExitsFile(fullFileName) Then
@@ -256,7 +256,7 @@ Partial Public Class clsGWCITAD
 
                     ' One timestamp per file is shared by FileProcessingTime, the result log and
                     ' the error rows' ProcessingTime.
-                    ProcessingDate = Date.Now.ToString(C_DATETIMEFORMAT)
+                    sProcessingTime = Date.Now.ToString(C_DATETIMEFORMAT)
                     If result = 0 Then
 
 
@@ -264,8 +264,8 @@ Partial Public Class clsGWCITAD
 
                         Try
                         For ii As Integer = 0 To fileTable.Rows.Count - 1
-                            fileTable.Rows(ii)("FILE_NAME") = ProcessingTime
-                            fileTable.Rows(ii)("FileProcessingTime") = ProcessingDate
+                            fileTable.Rows(ii)("FILE_NAME") = sFileName
+                            fileTable.Rows(ii)("FileProcessingTime") = sProcessingTime
 
                             If type2read = "02" Then
                                 If fileTable.Columns.Contains("AMOUNT") Then
@@ -299,9 +299,9 @@ Partial Public Class clsGWCITAD
                         Catch ex As Exception
                             Call subWriteLog(New String() {"subImportFileGateway", ex.Message})
                             Call fcnCreateResponseFile(_TRX_DATE, FileNameGen, _PATH_FILE_OUTGOING_RESPONSE, ex.Message, "1XXX")
-                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, ProcessingTime, _TRX_DATE, "01", "01", _
-                                                                      0, 0, 0, ex.Message, ProcessingDate)
-                            Call fcnRemoveFileError(ProcessingTime, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
+                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, sFileName, _TRX_DATE, "01", "01", _
+                                                                      0, 0, 0, ex.Message, sProcessingTime)
+                            Call fcnRemoveFileError(sFileName, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
                             oTableErrorDetail.Clear()
                             Continue For
                         End Try
@@ -316,18 +316,18 @@ Partial Public Class clsGWCITAD
                         ' A result of "04" means some rows failed and "03" means all succeeded. A
                         ' file that fails to load is logged as "01" below.
                         If RecordInsertDBError > 0 Then
-                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, ProcessingTime, _TRX_DATE, "04", "01", _
-                                                                      RecordProcess, RecordInsertDBSucessed, RecordInsertDBError, "", ProcessingDate)
+                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, sFileName, _TRX_DATE, "04", "01", _
+                                                                      RecordProcess, RecordInsertDBSucessed, RecordInsertDBError, "", sProcessingTime)
                         Else
 
-                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, ProcessingTime, _TRX_DATE, "03", "01", _
-                                                                       RecordProcess, RecordInsertDBSucessed, RecordInsertDBError, "", ProcessingDate)
+                            Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, sFileName, _TRX_DATE, "03", "01", _
+                                                                       RecordProcess, RecordInsertDBSucessed, RecordInsertDBError, "", sProcessingTime)
 
                         End If
 
 
                         For ii As Integer = 0 To oTableErrorDetail.Rows.Count - 1
-                            oTableErrorDetail.Rows(ii)("FILE_NAME") = ProcessingTime
+                            oTableErrorDetail.Rows(ii)("FILE_NAME") = sFileName
 
                             ' DataColumnCollection.Contains ignores case, so the "CreatedOn" check
                             ' finds the "CREATEDON" column added here and it is added only once.
@@ -352,15 +352,15 @@ Partial Public Class clsGWCITAD
                         If Not oTableErrorDetail.Columns.Contains("ProcessingTime") Then TableAddColumn(oTableErrorDetail, "ProcessingTime", GetType(System.String), 14, True, "ProcessingTime")
 
                         For ii As Integer = 0 To oTableErrorDetail.Rows.Count - 1
-                            oTableErrorDetail.Rows(ii)("ProcessingTime") = ProcessingDate
+                            oTableErrorDetail.Rows(ii)("ProcessingTime") = sProcessingTime
                         Next
                         Call Table2DB(oTableErrorDetail, sDBColumnValidateStatusList, Nothing, objDALTable, objDALFileDefine, Nothing)
 
                     Else
                         Call fcnCreateResponseFile(_TRX_DATE, FileNameGen, _PATH_FILE_OUTGOING_RESPONSE, objFileProcessing.FileErrorCode.getErrorMsg, "1XXX")
-                        Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, ProcessingTime, _TRX_DATE, "01", "01", _
-                                                                      0, 0, 0, objFileProcessing.FileErrorCode.getErrorMsg, ProcessingDate)
-                        Call fcnRemoveFileError(ProcessingTime, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
+                        Call fcnWriteLogProcessResult(_PATH_FILE_OUTGOING, objDALTable, sFileName, _TRX_DATE, "01", "01", _
+                                                                      0, 0, 0, objFileProcessing.FileErrorCode.getErrorMsg, sProcessingTime)
+                        Call fcnRemoveFileError(sFileName, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
                         Call subWriteLog(New String() {"subImportFileGateway", objFileProcessing.FileErrorCode.getErrorMsg})
                     End If
 
@@ -375,7 +375,7 @@ Partial Public Class clsGWCITAD
                     End If
                     ' This runs for every file, after both the success branch and the error-folder
                     ' move.
-                    Call fcnRemoveFileToBackUp(ProcessingTime, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_BACKUP)
+                    Call fcnRemoveFileToBackUp(sFileName, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_BACKUP)
                 Next
             End If
             Return True
