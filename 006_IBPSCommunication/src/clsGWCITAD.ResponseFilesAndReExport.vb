@@ -230,7 +230,7 @@ Partial Public Class clsGWCITAD
     ''' </summary>
     Private Function BackDate(ByVal sTr_date As String, ByVal iBDate As Integer) As String
         Dim sBdate As String = ""
-        sBdate = DateTime.ParseExact(sTr_date, "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture).AddDays(-iBDate).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
+        sBdate = DateTime.ParseExact(sTr_date, C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture).AddDays(-iBDate).ToString(C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture)
         Return sBdate
 
     End Function
