@@ -229,9 +229,7 @@ Partial Public Class clsGWCITAD
     ''' 3 gives "20081115". A date not in yyyyMMdd form makes ParseExact throw.
     ''' </summary>
     Private Function BackDate(ByVal sTr_date As String, ByVal iBDate As Integer) As String
-        Dim sBdate As String = ""
-        sBdate = DateTime.ParseExact(sTr_date, C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture).AddDays(-iBDate).ToString(C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture)
-        Return sBdate
+        Return DateTime.ParseExact(sTr_date, C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture).AddDays(-iBDate).ToString(C_DATEFORMAT, System.Globalization.CultureInfo.InvariantCulture)
 
     End Function
     ''' <summary>
