@@ -298,12 +298,10 @@ Partial Public Class objCom
         Return sTemp
     End Function
     Public Shared Function fcnInsertSpace(ByVal sOriginal As String, ByVal iLength As Integer) As String
-        Dim result As String = ""
         Dim iByteCount As Integer
         iByteCount = Text.Encoding.UTF8.GetByteCount(sOriginal.Trim) ' Chuyen sang kieu ma hoa UTF8
         Dim RightStr As String = ""
-        result = sOriginal.Trim & RightStr.PadRight(Math.Max(0, iLength - iByteCount), " "c)
-        Return result
+        Return sOriginal.Trim & RightStr.PadRight(Math.Max(0, iLength - iByteCount), " "c)
     End Function
 
     Public Shared Function fcnMakeMessageMLNS(ByVal sMSG_KEY As String, ByVal objDAL As DAL) As String
