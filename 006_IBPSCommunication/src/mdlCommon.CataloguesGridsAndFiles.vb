@@ -16,7 +16,6 @@ Partial Module mdlCommon
     ''' SQL or ORA leaves the query empty.
     ''' </summary>
     Public Function fcnCreateDatatableHVFORMAT() As DataTable
-        Dim dt As New DataTable
         Dim strSql As String = ""
         Select Case DBType
             Case "SQL"
@@ -27,22 +26,19 @@ Partial Module mdlCommon
                         "FROM TBLTRANSACTIONMESSAGEFORMAT where HF <> 0 and HF is not null order by HF "
         End Select
 
-        dt = clsDAL.ExecQuery(strSql, "tbl")
-        Return dt
+        Return clsDAL.ExecQuery(strSql, "tbl")
     End Function
 #End Region
 #Region "Function create Datatable CI_List"
     Public Function fcnCreateDatatableCI_List() As DataTable
         Dim strSQL As String = "SELECT * FROM tblCI_List"
-        Dim dt As DataTable = clsDAL.ExecQuery(strSQL, "tbl")
-        Return dt
+        Return clsDAL.ExecQuery(strSQL, "tbl")
     End Function
 #End Region
 #Region "Function create Datatable File_Info"
     Public Function fcnCreateDatatableFile_Info() As DataTable
         Dim strSQL As String = "SELECT * FROM tblFile_Info"
-        Dim dt As DataTable = clsDAL.ExecQuery(strSQL, "tbl")
-        Return dt
+        Return clsDAL.ExecQuery(strSQL, "tbl")
     End Function
 #End Region
     '----------------------------------------------------------------
@@ -50,8 +46,7 @@ Partial Module mdlCommon
         Dim strSQL As String
         strSQL = "SELECT RESPONSE_CODE, DESCRIPTION_V, DESCRIPTION_E FROM TBLLISTRESPONSECODE"
 
-        Dim dt As DataTable = clsDAL.ExecQuery(strSQL, "tbl")
-        Return dt
+        Return clsDAL.ExecQuery(strSQL, "tbl")
     End Function
 #Region "Sub get Description RES_CODE "
     ''' <summary>

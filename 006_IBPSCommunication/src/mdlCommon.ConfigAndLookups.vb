@@ -178,11 +178,9 @@ Partial Module mdlCommon
     End Sub
 
     Public Function fcnGetSerial(ByVal sIKEY_FULL As String) As String
-        Dim result As String = ""
         ' A value without spaces is returned whole. Nothing makes Split throw.
         Dim tmp As String() = sIKEY_FULL.Split(" "c)
-        result = tmp(0)
-        Return result
+        Return tmp(0)
     End Function
 
     Public Sub subReadConfigInfo()
@@ -466,14 +464,12 @@ Partial Module mdlCommon
 
     Public Function fcnCreateDatatableService_List() As DataTable
         Dim sSelSQL As String
-        Dim dt As DataTable
 
         sSelSQL = "SELECT * FROM tblService_List"
 
         ' No connection check here. subReadConfigInfo connects before calling this, and other
         ' callers must do the same.
-        dt = clsDAL.ExecQuery(sSelSQL, "tbl")
-        Return dt
+        Return clsDAL.ExecQuery(sSelSQL, "tbl")
     End Function
 
 End Module
