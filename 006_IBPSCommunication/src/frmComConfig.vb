@@ -232,7 +232,7 @@ Partial Public Class frmComConfig
                     gDialup_User = strDIALUP_USER
                     gDialup_Password = strDIALUP_PASS
                     gMODEM_TYPE = strMODEM_TYPE
-                    gAuto_Connect = CInt(iTime_Auto.ToString)
+                    gAuto_Connect = iTime_Auto
                     If clsMess_Con Is Nothing = True Then
                         clsMess_Con = New objMESSAGE("CI")
                     End If
