@@ -284,9 +284,9 @@ Public Class clsFt_Defines
         ' Speeds are in bytes per second and kept as strings. LAN 10485760 = 10 × 1048576 (10
         ' MiB/s), ADSL 1048576 = 1 MiB/s, dial-up 524288 = 512 KiB/s. ADSL is a tenth of LAN, and
         ' dial-up is half of ADSL.
-        CONNECTION_SPEED_LAN = CStr(10485760)
-        CONNECTION_SPEED_ADSL = CStr(1048576)
-        CONNECTION_SPEED_DIALUP = CStr(524288)
+        CONNECTION_SPEED_LAN = "10485760"
+        CONNECTION_SPEED_ADSL = "1048576"
+        CONNECTION_SPEED_DIALUP = "524288"
         ' These values are key names in the tt_constant table, not the settings themselves. Each
         ' string equals its field name, so renaming a key in the table means changing the string
         ' here as well.
