@@ -755,7 +755,7 @@ Module mdlFtCiRpc
             ' Padding up to position + length - 1 ends the string exactly where the receiver field
             ' ends, so the file name starts at the next field. fcnAddSpace never cuts, so longer
             ' content pushes every later field to the right.
-            strDataInputBagFTM = fcnAddSpace(strDataInputBagFTM, CType(clsFT_Message.CTR_RECEIVER_POS + clsFT_Message.RECEIVER_LEN, Short) - 1, " ")
+            strDataInputBagFTM = fcnAddSpace(strDataInputBagFTM, clsFT_Message.CTR_RECEIVER_POS + clsFT_Message.RECEIVER_LEN - 1, " ")
             strDataInputBagFTM = strDataInputBagFTM & strFileName
             ' The loop runs from 0 to FULL_FILE_NAME_LEN inclusive, so FULL_FILE_NAME_LEN + 1
             ' spaces are added. The path field is sent blank, not as strFilePath.
@@ -763,7 +763,7 @@ Module mdlFtCiRpc
                 strDataInputBagFTM = strDataInputBagFTM & " "
             Next i16Loop
 
-            strDataInputBagFTM = fcnAddSpace(strDataInputBagFTM, CType(clsFT_Message.CTR_APPL_NAME_POS + clsFT_Message.APPL_NAME_LEN, Short) - 1, " ")
+            strDataInputBagFTM = fcnAddSpace(strDataInputBagFTM, clsFT_Message.CTR_APPL_NAME_POS + clsFT_Message.APPL_NAME_LEN - 1, " ")
             strDataInputBagFTM = strDataInputBagFTM & strBlockSize
 
             strLen = strDataInputBagFTM.Length
