@@ -175,7 +175,7 @@ Partial Public Class frmCommunication
             Dim tzi As New TimeZoneInfo(_TIME_ZONE_ID)
             If TimeZoneInfo.CurrentTimeZone.Id.ToUpper <> _TIME_ZONE_ID.ToUpper Then
                 TimeZoneInfo.CurrentTimeZone = tzi
-                subWriteLog("TelvoTix: Changed TimeZone. CurrentTimeZone: ", TimeZoneInfo.CurrentTimeZone.DisplayName.ToString)
+                subWriteLog("TelvoTix: Changed TimeZone. CurrentTimeZone: ", TimeZoneInfo.CurrentTimeZone.DisplayName)
 
             End If
         Catch ex As Exception

@@ -123,9 +123,9 @@ Partial Public Class frmCommunication
                             Dim dtToday As New DateTime(yyyy, mm, dd)
                             Today = dtToday
                         End If
-                        MessageBox.Show("CurrentTimeZone: " & TimeZoneInfo.CurrentTimeZone.DisplayName.ToString + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                        MessageBox.Show("CurrentTimeZone: " & TimeZoneInfo.CurrentTimeZone.DisplayName + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
                         If bWRITE_LOG Then
-                            subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC SetSystemTime CurrentTimeZone", TimeZoneInfo.CurrentTimeZone.DisplayName.ToString + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                            subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC SetSystemTime CurrentTimeZone", TimeZoneInfo.CurrentTimeZone.DisplayName + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
                         End If
                     End If
                 Catch ex As Exception
@@ -300,9 +300,9 @@ Partial Public Class frmCommunication
                             Dim dtToday As New DateTime(yyyy, mm, dd)
                             Today = dtToday
                         End If
-                        MessageBox.Show("CurrentTimeZone: " & TimeZoneInfo.CurrentTimeZone.DisplayName.ToString + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                        MessageBox.Show("CurrentTimeZone: " & TimeZoneInfo.CurrentTimeZone.DisplayName + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
                         If bWRITE_LOG Then
-                            subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC2 SetSystemTime CurrentTimeZone", TimeZoneInfo.CurrentTimeZone.DisplayName.ToString + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                            subWriteLog(LOG_DEFAULT_FILE, LOG_SOURCE_NAME_CLIENT, ClassName, "subConnectRPC2 SetSystemTime CurrentTimeZone", TimeZoneInfo.CurrentTimeZone.DisplayName + " DateTime: " + Now.ToString("yyyy/MM/dd HH:mm:ss"))
                         End If
                     End If
                 Catch ex As Exception
