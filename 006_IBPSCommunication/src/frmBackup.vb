@@ -214,7 +214,7 @@ Public Class frmBackup
         Dim sSQL As String = ""
         Dim sNewID As Int32 = 0
         Dim sID As String = ""
-        Dim blnData, blnResult As Boolean
+        Dim blnResult As Boolean
         Dim i As Integer
         Dim objData As DataTable
         blnResult = False
@@ -328,7 +328,7 @@ Public Class frmBackup
 #Region "Create Backup File Request"
     Public Sub subCreateFileRq(ByVal dtDateBK As DateTime, ByVal lngReqID As Long, ByVal m_objDAL As DBTools.DAL)
         Dim arrBackupTypes, arrTableList As ArrayList
-        Dim strPathDir, strPathFile, strCheckSumContent, strSQL, strTable, strFILE_HEADER, strFILE_DATA As String
+        Dim strPathDir, strPathFile, strSQL, strTable, strFILE_HEADER, strFILE_DATA As String
         strFILE_HEADER = ""
         Try
             Dim strFILE_NAME As Object = dtDateBK.ToString("yyyyMMdd") + Date.Now.ToString("HHmmss") + m_strPrefixFile
@@ -1930,7 +1930,6 @@ Public Class frmBackup
         Dim objDAL As DBTools.DAL = Nothing
         Dim objDALGW As DBTools.DAL = Nothing
 
-        Dim QDelSQLSrv, QDelGateway As String
         Dim FromDate, ToDate As String
 
         Dim ret As Boolean

@@ -27,20 +27,9 @@ Public Class frmDeleteData
         End Try
     End Sub
     Sub subDeleteData()
-        Dim ArrSQL(17), arrGtwSQL(8), tmpFile As String, ArrData As New ArrayList, i, j As Integer
-        Dim objDb, objDbGtw, objDBLoad As DBTools.DAL, fileDate As String, tmpPack As String, arrPack() As String
-        Dim tmp, tmpReTry, tmpSODK, RetryTime, tmpDate As String, arrSQL2 As String, tmpFileDetail As String
-        Dim arrHeader() As String, tmpHead As String
+        Dim ArrSQL(17), arrGtwSQL(8) As String, ArrData As New ArrayList, i As Integer
+        Dim objDb, objDbGtw As DBTools.DAL
         Dim result As Boolean
-        Dim arrTmp, tmpSQL, tmpSQL2, arrInsert(), tmpTmsg As String
-        Dim timeForInsert, timeForUpdate, timeForInsertTrailer, ArrTmp2(), arrField As String
-        Dim fileDirectory As String, tmpBatchID, tmpIBFT2003, tmpIBFT2012 As String
-        Dim arrDetail() As String, TmpT2012 As String, tmpT2006 As String, TmpT2007 As String
-        Dim tmpGw As String, tmpDeleteData As String
-        Dim tmpSearch As String, tmpGen, tmpMD5Key, oldTemp As String
-        Dim tmpScriptData, strTmpSQLData As String, gw As String
-        Dim tmpFrom, tmpTo As String
-        Dim exMessage As String
         Dim TmpDateFrom, TmpDateTo As String
         ' Both ends are formatted as yyyyMMdd, so comparing the strings orders them the same way
         ' as the dates; every range below includes both the From and the To day.

@@ -19,7 +19,6 @@ Partial Module mdlCommon
 
         Dim c As String, Code As String
         Dim i As Integer, kt As Boolean
-        Dim s As String
         Code = ""
         For i = 1 To Len(unistr)
             kt = False
