@@ -158,7 +158,7 @@ Public Class ftpFCE
             End If
 
             '        'thiet lap che do truyen file mode passive
-            Code = fceSetInteger(0, 12, 1)
+            Code = fceSetInteger(0, FCE_SET_PASSIVE, 1)
             If Code < 0 Then
                 subWriteLog("Loi thiet lap mode Passive : " & sFileName & " " & Code)
                 fcnGetFile = "48"
@@ -177,7 +177,7 @@ Public Class ftpFCE
                 Exit Function
             End If
             '        'kiem tra kich thuoc cua file nhan duoc
-            FileSize = fceGetInteger(0, 10)
+            FileSize = fceGetInteger(0, FCE_GET_FILE_BYTES_RCVD)
 
             ' Only the sign of this result is checked. A negative value is reported as "51".
             Code = fceGetLocalFSize(0, sFileName)
@@ -227,7 +227,7 @@ Public Class ftpFCE
             End If
             ' The log file is named after the file being fetched. It is set again after the second
             ' attach, so both connect attempts use the same name.
-            iRet = fceSetString(0, 20, sFileName & ".LOG")
+            iRet = fceSetString(0, FCE_SET_LOG_FILE, sFileName & ".LOG")
             If iRet < 0 Then
                 fcnFtpFile = "43"
                 subWriteLog(New String() {"Loi thiet lap log file: " & sFileName & " " & iRet})
@@ -251,7 +251,7 @@ Public Class ftpFCE
                     iRet = fceRelease()
                     Exit Function
                 End If
-                iRet = fceSetString(0, 20, sFileName & ".LOG")
+                iRet = fceSetString(0, FCE_SET_LOG_FILE, sFileName & ".LOG")
                 If iRet < 0 Then
                     fcnFtpFile = "43"
                     subWriteLog(New String() {"Loi thiet lap log file2: " & sFileName & " " & iRet})
@@ -302,7 +302,7 @@ Public Class ftpFCE
             End If
 
             'thiet lap che do truyen file mode passive
-            iRet = fceSetInteger(0, 12, 1)
+            iRet = fceSetInteger(0, FCE_SET_PASSIVE, 1)
             If iRet < 0 Then
                 subWriteLog(New String() {"Loi thiet lap mode Passive : " & sFileName & " " & iRet})
                 fcnFtpFile = "48"
@@ -321,7 +321,7 @@ Public Class ftpFCE
                 Exit Function
             End If
             'kiem tra kich thuoc cua file nhan duoc
-            FileSize = fceGetInteger(0, 10)
+            FileSize = fceGetInteger(0, FCE_GET_FILE_BYTES_RCVD)
 
             iRet = fceGetLocalFSize(0, sFileName)
             If iRet < 0 Then
