@@ -278,7 +278,7 @@ Public Module mdlIBPS_Tux
                 .DATA = ""
             End With
 
-            count = rcv_fml32.Foccur(co_fwfml32.DATA).ToString()
+            count = rcv_fml32.Foccur(co_fwfml32.DATA)
             j = -1
 
             ' With no DATA occurrence the fields stay empty and 0 is returned.
