@@ -419,7 +419,6 @@ Public Module mdlIBPS_Tux
     Private Function ibps_Get_msg_i(ByVal data As String, ByVal msg_len As Integer, ByVal i_ord As Integer, ByRef msgi As String) As Integer
         Dim sta As Integer
         Dim result As Integer = -1
-        Dim outvl As String
 
         ' This rejects blank data, a non-positive length, a negative index, and data whose length
         ' is not a whole multiple of msg_len.
@@ -434,8 +433,7 @@ Public Module mdlIBPS_Tux
         ' Mid is 1-based, so slice i starts at msg_len*i+1. E.g. msg_len 100 and i_ord 2 give
         ' chars 201-300.
         sta = msg_len * i_ord + 1
-        outvl = Mid(data, sta, msg_len)
-        msgi = outvl
+        msgi = Mid(data, sta, msg_len)
         result = 0
 
         Return result
@@ -1030,16 +1028,14 @@ Public Module mdlIBPS_Tux
         ' UTF-8 bytes are read back with the system code page, so one non-ASCII character may
         ' become several characters. ibps_StringToUTF8 goes the other way.
         Dim buffer() As Byte = System.Text.Encoding.UTF8.GetBytes(str)
-        Dim result As String = System.Text.Encoding.Default.GetString(buffer)
-        Return result
+        Return System.Text.Encoding.Default.GetString(buffer)
     End Function
 
     ' ***** doi mot chuoi tu char ve chuoi UTF8
     Public Function ibps_StringToUTF8(ByVal str As String) As String
         ' The string's system code-page bytes are decoded as UTF-8.
         Dim buffer() As Byte = System.Text.Encoding.Default.GetBytes(str)
-        Dim result As String = System.Text.Encoding.UTF8.GetString(buffer)
-        Return result
+        Return System.Text.Encoding.UTF8.GetString(buffer)
     End Function
 #End Region
 
