@@ -87,7 +87,7 @@ Public Class clsRelationNO
         Dim iIndex As Integer = 1
         Dim oMyDate As Date
         Dim iLoopVar As Integer
-        Dim sOutputDateTime As String = ""
+        Dim sOutput As String = ""
         Dim sTargetFormatArray As String()
         Dim sTargetFormat As String
         Try
@@ -106,7 +106,7 @@ Public Class clsRelationNO
                 Select Case Mid(sTargetFormatArray(iLoopVar), 1, 1).ToUpper
                     Case "V"
                         sTargetFormat = Right(sTargetFormatArray(iLoopVar), sTargetFormatArray(iLoopVar).Length - 1)
-                        sOutputDateTime &= sTargetFormat
+                        sOutput &= sTargetFormat
                     Case "N"
                         sTargetFormat = Right(sTargetFormatArray(iLoopVar), sTargetFormatArray(iLoopVar).Length - 1)
                         ' IsNumeric also accepts values like "-2" or "2.5". Val then supplies the
@@ -117,7 +117,7 @@ Public Class clsRelationNO
                         End If
                         ' Pads with zeros but never truncates, so "123456" under N3 stays
                         ' "123456".
-                        sOutputDateTime &= iSTT.ToString.PadLeft(Val(sTargetFormat), "0")
+                        sOutput &= iSTT.ToString.PadLeft(Val(sTargetFormat), "0")
                     Case "D"
                         sTargetFormat = Right(sTargetFormatArray(iLoopVar), sTargetFormatArray(iLoopVar).Length - 1)
                         If Not CheckValidDateTimeFormat(sTargetFormat) Then
@@ -126,7 +126,7 @@ Public Class clsRelationNO
                         End If
                         ' Formatted with the current thread culture, so month and day names follow
                         ' it.
-                        sOutputDateTime &= oMyDate.ToString(sTargetFormat)
+                        sOutput &= oMyDate.ToString(sTargetFormat)
                     Case "F"
                         sTargetFormat = Right(sTargetFormatArray(iLoopVar), sTargetFormatArray(iLoopVar).Length - 1)
                         If Not IsNumeric(sTargetFormat) Then
@@ -135,7 +135,7 @@ Public Class clsRelationNO
                         End If
                         ' Cuts the text to the width, then left-pads it with spaces, so the result
                         ' is always exactly that wide.
-                        sOutputDateTime &= Mid(sFreeText, 1, Val(sTargetFormat)).PadLeft(Val(sTargetFormat), " ")
+                        sOutput &= Mid(sFreeText, 1, Val(sTargetFormat)).PadLeft(Val(sTargetFormat), " ")
                 End Select
             Next
         Catch ex As Exception
@@ -143,7 +143,7 @@ Public Class clsRelationNO
             FileErrorCode.setErrorInfo("4009", "CheckStringFormat", ex.Message)
             Return ""
         End Try
-        Return sOutputDateTime
+        Return sOutput
     End Function
 
     ''' <summary>
