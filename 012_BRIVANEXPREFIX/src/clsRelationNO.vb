@@ -117,7 +117,7 @@ Public Class clsRelationNO
                         End If
                         ' Pads with zeros but never truncates, so "123456" under N3 stays
                         ' "123456".
-                        sOutput &= iSTT.ToString.PadLeft(Val(sTargetFormat), "0")
+                        sOutput &= iSTT.PadLeft(Val(sTargetFormat), "0")
                     Case "D"
                         sTargetFormat = Right(sTargetFormatArray(iLoopVar), sTargetFormatArray(iLoopVar).Length - 1)
                         If Not CheckValidDateTimeFormat(sTargetFormat) Then
@@ -179,7 +179,7 @@ Public Class clsRelationNO
                             FileErrorCode.setErrorInfo("4010", "MakeValueFromFormat", "Format: [" & sarrFormatItems(iLoopVar) & "]")
                             Return ""
                         End If
-                        sOutput &= i_strValue.ToString.PadLeft(Val(sFormatItem), "0")
+                        sOutput &= i_strValue.PadLeft(Val(sFormatItem), "0")
                     Case "D"
                         sFormatItem = Right(sarrFormatItems(iLoopVar), sarrFormatItems(iLoopVar).Length - 1)
                         If Not CheckValidDateTimeFormat(sFormatItem) Then
