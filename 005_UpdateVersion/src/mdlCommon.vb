@@ -243,7 +243,7 @@ Module mdlCommon
         clsDALGW.StartTransaction("T1")
         For i = 0 To arrSQL.Length - 1
             bolFlag = False
-            bolFlag = (arrSQL(i).ToString.ToLower.Contains("insert") Or arrSQL(i).ToString.ToLower.Contains("update"))
+            bolFlag = (arrSQL(i).ToLower.Contains("insert") Or arrSQL(i).ToLower.Contains("update"))
             If bolFlag Then
                 result = clsDALGW.ExecNonQuery(arrSQL(i), False)
                 arr.Add(result)
@@ -283,7 +283,7 @@ Module mdlCommon
         clsDAL.StartTransaction("T1")
         For i = 0 To arrSQL.Length - 1
             bolFlag = False
-            bolFlag = (arrSQL(i).ToString.ToLower.Contains("insert") Or arrSQL(i).ToString.ToLower.Contains("update"))
+            bolFlag = (arrSQL(i).ToLower.Contains("insert") Or arrSQL(i).ToLower.Contains("update"))
 
             If bolFlag Then
                 result = clsDAL.ExecNonQuery(arrSQL(i), False)
@@ -324,7 +324,7 @@ Module mdlCommon
         clsDAL.StartTransaction("T1")
         For i = 0 To arrSQL.Length - 1
             bolFlag = False
-            bolFlag = (arrSQL(i).ToString.ToLower.Contains("insert") Or arrSQL(i).ToString.ToLower.Contains("update"))
+            bolFlag = (arrSQL(i).ToLower.Contains("insert") Or arrSQL(i).ToLower.Contains("update"))
 
             If bolFlag Then
                 result = clsDAL.ExecNonQuery(arrSQL(i), False)
