@@ -501,11 +501,9 @@ Module mdlCommon
 
     Public Sub subSetLang()
         If gLang = "EN" Then
-            Dim clinfo24 As New CultureInfo("en-US")
-            Thread.CurrentThread.CurrentUICulture = clinfo24
+            Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
         Else
-            Dim clinfo24 As New CultureInfo("vi-VN")
-            Thread.CurrentThread.CurrentUICulture = clinfo24
+            Thread.CurrentThread.CurrentUICulture = New CultureInfo("vi-VN")
         End If
     End Sub
 
