@@ -408,21 +408,21 @@ Public Class DAL
             If _isConnected = False Then Connect()
             Select Case _DBType.ToUpper
                 Case "SQL"
-                    Dim oCmdSQL As New SqlDataAdapter
+                    Dim oAdapterSQL As New SqlDataAdapter
                     oCommandSQL.CommandText = sSQL
 
-                    oCmdSQL.SelectCommand = oCommandSQL
+                    oAdapterSQL.SelectCommand = oCommandSQL
 
                     If ExecQuery Is Nothing Then ExecQuery = New DataTable
 
-                    oCmdSQL.Fill(ExecQuery)
+                    oAdapterSQL.Fill(ExecQuery)
                     ExecQuery.TableName = sTableName
                 Case "ORA"
-                    Dim oCmdORA As New OracleDataAdapter
+                    Dim oAdapterORA As New OracleDataAdapter
                     oCommandORA.CommandText = sSQL
 
-                    oCmdORA.SelectCommand = oCommandORA
-                    oCmdORA.Fill(ExecQuery)
+                    oAdapterORA.SelectCommand = oCommandORA
+                    oAdapterORA.Fill(ExecQuery)
                     ExecQuery.TableName = sTableName
             End Select
         Catch ex As Exception
@@ -443,24 +443,24 @@ Public Class DAL
             If _isConnected = False Then Connect()
             Select Case _DBType.ToUpper
                 Case "SQL"
-                    Dim oCmdSQL As New SqlDataAdapter
+                    Dim oAdapterSQL As New SqlDataAdapter
                     For row As Integer = 0 To UBound(sSQL)
                         Dim DT As New DataTable
                         oCommandSQL.CommandText = sSQL(row)
-                        oCmdSQL.SelectCommand = oCommandSQL
-                        oCmdSQL.Fill(DT)
+                        oAdapterSQL.SelectCommand = oCommandSQL
+                        oAdapterSQL.Fill(DT)
                         ExecQueries.Tables.Add(DT.Copy)
                         ExecQueries.Tables(row).TableName = sTableName(row)
                         DT.Dispose()
                     Next
 
                 Case "ORA"
-                    Dim oCmdORA As New OracleDataAdapter
+                    Dim oAdapterORA As New OracleDataAdapter
                     For row As Integer = 0 To UBound(sSQL)
                         Dim DT As New DataTable
                         oCommandORA.CommandText = sSQL(row)
-                        oCmdORA.SelectCommand = oCommandORA
-                        oCmdORA.Fill(DT)
+                        oAdapterORA.SelectCommand = oCommandORA
+                        oAdapterORA.Fill(DT)
                         ExecQueries.Tables.Add(DT.Copy)
                         ExecQueries.Tables(row).TableName = sTableName(row)
                         DT.Dispose()
@@ -481,23 +481,23 @@ Public Class DAL
             If _isConnected = False Then Connect()
             Select Case _DBType.ToUpper
                 Case "SQL"
-                    Dim oCmdSQL As New SqlDataAdapter
+                    Dim oAdapterSQL As New SqlDataAdapter
                     For row As Integer = 0 To UBound(sSQL)
                         Dim DT As New DataTable
                         oCommandSQL.CommandText = sSQL(row)
-                        oCmdSQL.SelectCommand = oCommandSQL
-                        oCmdSQL.Fill(DT)
+                        oAdapterSQL.SelectCommand = oCommandSQL
+                        oAdapterSQL.Fill(DT)
                         ExecQueries.Tables.Add(DT.Copy)
                         DT.Dispose()
                     Next
 
                 Case "ORA"
-                    Dim oCmdORA As New OracleDataAdapter
+                    Dim oAdapterORA As New OracleDataAdapter
                     For row As Integer = 0 To UBound(sSQL)
                         Dim DT As New DataTable
                         oCommandORA.CommandText = sSQL(row)
-                        oCmdORA.SelectCommand = oCommandORA
-                        oCmdORA.Fill(DT)
+                        oAdapterORA.SelectCommand = oCommandORA
+                        oAdapterORA.Fill(DT)
                         ExecQueries.Tables.Add(DT.Copy)
                         DT.Dispose()
                     Next
