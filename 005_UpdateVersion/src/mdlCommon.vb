@@ -70,8 +70,8 @@ Module mdlCommon
 
     Public Sub subShowFormMessage(ByVal sMessage As String)
         ' Gọi form thông báo
-        Dim k As New FormCommon.FrmMessage
-        With k
+        Dim frm As New FormCommon.FrmMessage
+        With frm
             'Thông báo
             Call subSetText(.lblMessage, sMessage)
             .ShowDialog()
