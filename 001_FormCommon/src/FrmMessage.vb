@@ -2,10 +2,10 @@ Public Class FrmMessage
     Dim iCount As Integer
     Dim iInterval As Integer = 15
 
-    Public Sub setInterval(ByVal iInt As Integer)
+    Public Sub setInterval(ByVal iMilliseconds As Integer)
         ' Converts milliseconds into one-second ticks: 5000 becomes 5, and 2500 rounds to 2. A
         ' result below 1 never matches the tick count, so only the button closes the form.
-        iInterval = CInt(iInt / 1000)
+        iInterval = CInt(iMilliseconds / 1000)
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
