@@ -105,8 +105,7 @@ Public Class clsVersion
         ' False.
         Dim rtnStopProgram As Boolean = False
         Try
-            Dim parrProcess() As Process = Process.GetProcessesByName(Program_Name)
-            For Each pcs As Process In parrProcess
+            For Each pcs As Process In Process.GetProcessesByName(Program_Name)
                 pcs.Kill()
             Next
             rtnStopProgram = True
@@ -821,8 +820,7 @@ Public Class clsVersion
         Dim intI As Integer = -1
         Dim sPathFile As String = ""
         Try
-            Dim GetFile As FileInfo() = DInfo.GetFiles
-            For Each FileInfoC In GetFile
+            For Each FileInfoC In DInfo.GetFiles
                 sPathFile = sPath + "\" + FileInfoC.Name
 
                 intI += 1
