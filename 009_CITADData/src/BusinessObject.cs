@@ -86,12 +86,12 @@ namespace CITAD.Data
 
         public virtual T GetById(IdT id)
         {
-            return (T) NHibernateSession.Get<T>(id);
+            return NHibernateSession.Get<T>(id);
         }
 
         public virtual T LoadById(IdT id)
         {
-            return (T) NHibernateSession.Load<T>(id);
+            return NHibernateSession.Load<T>(id);
         }
 
         /// <summary>
