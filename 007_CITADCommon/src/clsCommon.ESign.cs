@@ -712,7 +712,7 @@ namespace CITAD.Common
         return (false);
       }
 
-      string strSubCERT = (string)objCERT_INFO_Info.CONTENTS;
+      string strSubCERT = objCERT_INFO_Info.CONTENTS;
 
       if (!fcnCheck_CERT_MAC(objCERT_INFO_Info.ID))
       {
