@@ -88,7 +88,7 @@ namespace CITAD.Core.Domain
                 }
 
                 // Null is never equal to an instance.
-                if (((object)obj == null))
+                if (obj == null)
                 {
                     return false;
                 }
