@@ -60,9 +60,7 @@ namespace CITAD.Data
 
         public virtual T GetById(IdT id, LockMode lockmode)
         {
-            T objResult = NHibernateSession.Get<T>(id, lockmode);
-
-            return objResult;
+            return NHibernateSession.Get<T>(id, lockmode);
         }
 
         /// <summary>
@@ -170,9 +168,7 @@ namespace CITAD.Data
 
             // Without an entity mapping, each element is an object[] for multi-column results or a
             // scalar for a single column.
-            IList l = NHibernateSession.CreateSQLQuery(strQuery).List();
-
-            return l;
+            return NHibernateSession.CreateSQLQuery(strQuery).List();
         }
 
         /// <summary>
