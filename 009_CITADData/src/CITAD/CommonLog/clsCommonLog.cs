@@ -21,13 +21,11 @@ namespace CITAD.CommonLog
         {
             try
             {
-                bool functionReturnValue = false;
                 // Writes UTF-16 text; with bAppend false any existing file content is replaced.
                 StreamWriter objWriter = new StreamWriter(sFilePath, bAppend, System.Text.Encoding.Unicode);
                 objWriter.WriteLine(sText);
                 objWriter.Close();
-                functionReturnValue = true;
-                return functionReturnValue;
+                return true;
             }
             catch (Exception ex)
             {
