@@ -52,16 +52,14 @@ namespace CITAD.PALMVEIN
         {
             bririria.palmvein.VeinUltils Vein = new bririria.palmvein.VeinUltils();
             Vein.ConnectionString = CITAD.Common.clsCommon.ConnectionStringPV();
-            int nReturn = Vein.CheckBranchAndSofwareUsingPalmVein();
-            return nReturn;
+            return Vein.CheckBranchAndSofwareUsingPalmVein();
         }
 
         public static int fcnCheckUserStatus(string UserID)
         {
             bririria.palmvein.VeinUltils Vein = new bririria.palmvein.VeinUltils();
             Vein.ConnectionString = CITAD.Common.clsCommon.ConnectionStringPV();
-            int nReturn = Vein.CheckUserStatus(UserID);
-            return nReturn;
+            return Vein.CheckUserStatus(UserID);
         }
     }
 }
