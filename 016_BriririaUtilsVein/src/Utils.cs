@@ -32,8 +32,8 @@ namespace Bririria.Utils.Vein
 
         public byte[] ConvertStringToByte(string strVeinData)
         {
-            int iLength = 2468 + 28;
-            int iLength2 = 2468;
+            int iLength = Data.PALMVEIN_LENGTH + 28;
+            int iLength2 = Data.PALMVEIN_LENGTH;
             byte[] bytetmp = new byte[iLength2];
             byte[] byteDecrypt = new byte[iLength];
             byte[] byte2 = new byte[iLength];
@@ -52,8 +52,8 @@ namespace Bririria.Utils.Vein
 
         public byte[] ConvertStringToByte1(string strVeinData)
         {
-            int iLength = 2468 + 28;
-            int iLength2 = 2468;
+            int iLength = Data.PALMVEIN_LENGTH + 28;
+            int iLength2 = Data.PALMVEIN_LENGTH;
             byte[] bytetmp = new byte[iLength2];
             byte[] byteDecrypt = new byte[iLength];
             byte[] byte2 = new byte[iLength];
@@ -90,7 +90,7 @@ namespace Bririria.Utils.Vein
 
         public byte[] VeinStringToByte(string strVeinData)
         {
-            int iLength = 2468;
+            int iLength = Data.PALMVEIN_LENGTH;
             byte[] byte2 = new byte[iLength];
             byte[] Byte1 = new byte[iLength * 2];
             Byte1 = StringToByte(strVeinData);
