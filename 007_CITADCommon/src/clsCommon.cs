@@ -674,11 +674,11 @@ namespace CITAD.Common
             // phân biệt ngôn ngữ Anh Việt
             if (lst.Count > 0)
             {
-                if (gLangCode == "en-US")
+                if (gLangCode == CitadLanguage.en)
                 {
                     strReturn = lst[0].NAME_E.ToString();
                 }
-                else if (gLangCode == "vi-VN")
+                else if (gLangCode == CitadLanguage.vn)
                 {
                     strReturn = lst[0].NAME_V.ToString();
                 }
@@ -732,11 +732,11 @@ namespace CITAD.Common
             List<TBLLISTRESPONSECODE> lst = objModul.GetByQueryString("FROM TBLLISTRESPONSECODE WHERE RESPONSE_CODE='" + fcnEscapeSql(sCode) + "'");
             if (lst.Count > 0)
             {
-                if (gLangCode == "en-US")
+                if (gLangCode == CitadLanguage.en)
                 {
                     strReturn = lst[0].DESCRIPTION_E;
                 }
-                else if (gLangCode == "vi-VN")
+                else if (gLangCode == CitadLanguage.vn)
                 {
                     strReturn = lst[0].DESCRIPTION_V;
                 }
