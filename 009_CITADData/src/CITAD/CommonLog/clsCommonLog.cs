@@ -46,16 +46,16 @@ namespace CITAD.CommonLog
             {
                 // Logs sits directly under the application base directory and is created if it
                 // does not exist.
-                sFilePath = (AppDomain.CurrentDomain.BaseDirectory.ToString().Trim()) + "\\Logs";
+                sFilePath = (AppDomain.CurrentDomain.BaseDirectory.Trim()) + "\\Logs";
 
                 if (!(System.IO.Directory.Exists(sFilePath)))
                     System.IO.Directory.CreateDirectory(sFilePath);
 
                 // Guarantees a trailing backslash so callers can append a file name, giving a path
                 // like C:\App\Logs\.
-                if (sFilePath.Substring(sFilePath.Length - 1, 1).ToString() != "\\")
+                if (sFilePath.Substring(sFilePath.Length - 1, 1) != "\\")
                 {
-                    sFilePath = sFilePath.ToString() + "\\";
+                    sFilePath = sFilePath + "\\";
                 }
                 return sFilePath;
             }
