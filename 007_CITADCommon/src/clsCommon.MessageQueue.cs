@@ -88,22 +88,22 @@ namespace CITAD.Common
                     // Only these names are matched without regard to case. O_RPC_ID and R_RPC_ID
                     // are compared exactly, so a lower-case code in the layout table falls through
                     // to the column lookup instead.
-                    if (strFIELD_CODE.ToString().ToUpper() == "SYSTEM_CODE")
+                    if (strFIELD_CODE.ToUpper() == "SYSTEM_CODE")
                         strMsg += fcnInsertSpace(SYSTEM_CODE.ToString(), intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TAD_ID")
+                    else if (strFIELD_CODE.ToUpper() == "TAD_ID")
                         strMsg += fcnInsertSpace(TAD_ID.ToString(), intFIELD_SIZE);
 
-                    else if (strFIELD_CODE.ToString().ToUpper() == "RESPOND_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "RESPOND_TIME")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "PROCESS_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "PROCESS_TIME")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString() == "O_RPC_ID")
+                    else if (strFIELD_CODE == "O_RPC_ID")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString() == "R_RPC_ID")
+                    else if (strFIELD_CODE == "R_RPC_ID")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TRX_DATE")
-                        strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString().Substring(0, 8).ToString(), intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TRX_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "TRX_DATE")
+                        strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString().Substring(0, 8), intFIELD_SIZE);
+                    else if (strFIELD_CODE.ToUpper() == "TRX_TIME")
                         strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString(), intFIELD_SIZE);
                     else
                     {
@@ -132,10 +132,10 @@ namespace CITAD.Common
 
                         // Only type "N" is zero-padded. Every other type, including an empty or
                         // null FIELD_TYPE, is space-padded.
-                        if (strFIELD_TYPE.ToString() != "N")
-                            strMsg += fcnInsertSpace(strValue.ToString(), intFIELD_SIZE);
+                        if (strFIELD_TYPE != "N")
+                            strMsg += fcnInsertSpace(strValue, intFIELD_SIZE);
                         else
-                            strMsg += fcnInsertZero(strValue.ToString(), intFIELD_SIZE);
+                            strMsg += fcnInsertZero(strValue, intFIELD_SIZE);
                     }
                 }
                 return strMsg;
@@ -214,22 +214,22 @@ namespace CITAD.Common
                         intFIELD_SIZE = Convert.ToInt32(dt.Rows[i]["FIELD_SIZE"]);
 
 
-                    if (strFIELD_CODE.ToString().ToUpper() == "SYSTEM_CODE")
+                    if (strFIELD_CODE.ToUpper() == "SYSTEM_CODE")
                         strMsg += fcnInsertSpace(SYSTEM_CODE.ToString(), intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TAD_ID")
+                    else if (strFIELD_CODE.ToUpper() == "TAD_ID")
                         strMsg += fcnInsertSpace(TAD_ID.ToString(), intFIELD_SIZE);
 
-                    else if (strFIELD_CODE.ToString().ToUpper() == "RESPOND_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "RESPOND_TIME")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "PROCESS_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "PROCESS_TIME")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString() == "O_RPC_ID")
+                    else if (strFIELD_CODE == "O_RPC_ID")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString() == "R_RPC_ID")
+                    else if (strFIELD_CODE == "R_RPC_ID")
                         strMsg += fcnInsertSpace("", intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TRX_DATE")
-                        strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString().Substring(0, 8).ToString(), intFIELD_SIZE);
-                    else if (strFIELD_CODE.ToString().ToUpper() == "TRX_TIME")
+                    else if (strFIELD_CODE.ToUpper() == "TRX_DATE")
+                        strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString().Substring(0, 8), intFIELD_SIZE);
+                    else if (strFIELD_CODE.ToUpper() == "TRX_TIME")
                         strMsg += fcnInsertSpace(dr["TRX_DATE"].ToString(), intFIELD_SIZE);
                     else
                     {
@@ -250,10 +250,10 @@ namespace CITAD.Common
                         else
                             strValue = "";
 
-                        if (strFIELD_TYPE.ToString() != "N")
-                            strMsg += fcnInsertSpace(strValue.ToString(), intFIELD_SIZE);
+                        if (strFIELD_TYPE != "N")
+                            strMsg += fcnInsertSpace(strValue, intFIELD_SIZE);
                         else
-                            strMsg += fcnInsertZero(strValue.ToString(), intFIELD_SIZE);
+                            strMsg += fcnInsertZero(strValue, intFIELD_SIZE);
                     }
                 }
                 return strMsg;
@@ -673,10 +673,10 @@ namespace CITAD.Common
                     // so an overlong value shifts every later field.
                     if (strValue.Length < intFIELD_SIZE)
                     {
-                        if (strFIELD_TYPE.ToString() != "N")
-                            msgContent += fcnInsertSpace(strValue.ToString(), intFIELD_SIZE);
+                        if (strFIELD_TYPE != "N")
+                            msgContent += fcnInsertSpace(strValue, intFIELD_SIZE);
                         else
-                            msgContent += fcnInsertZero(strValue.ToString(), intFIELD_SIZE);
+                            msgContent += fcnInsertZero(strValue, intFIELD_SIZE);
                     }
                     else
                     {
@@ -757,7 +757,7 @@ namespace CITAD.Common
                             break;
                         case "R_RPC_ID": strValue = fcnInsertSpace("", intFIELD_SIZE);
                             break;
-                        case "TRX_DATE": strValue = fcnInsertSpace(trx.TRX_DATE.ToString().Substring(0, 8).ToString(), intFIELD_SIZE);
+                        case "TRX_DATE": strValue = fcnInsertSpace(trx.TRX_DATE.ToString().Substring(0, 8), intFIELD_SIZE);
                             break;
                         case "TRX_TIME": strValue = fcnInsertSpace(trx.TRX_DATE, intFIELD_SIZE);
                             break;
@@ -785,10 +785,10 @@ namespace CITAD.Common
 
                     if (strValue.Length < intFIELD_SIZE)
                     {
-                        if (strFIELD_TYPE.ToString() != "N")
-                            msgContent += fcnInsertSpace(strValue.ToString(), intFIELD_SIZE);
+                        if (strFIELD_TYPE != "N")
+                            msgContent += fcnInsertSpace(strValue, intFIELD_SIZE);
                         else
-                            msgContent += fcnInsertZero(strValue.ToString(), intFIELD_SIZE);
+                            msgContent += fcnInsertZero(strValue, intFIELD_SIZE);
                     }
                     else
                     {
