@@ -432,7 +432,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                     strSQL = strSQL + " AND tblci.CI_CODE LIKE '%" + txtRCICode.Text.Trim().Replace("'", "''") + "%' ";
                 }
 
-                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
+                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
                 if (strTUT_ID_LIST.Length > 0)
                     strSQL = strSQL + " and tblserv.TRX_TYPE IN ('" + strTUT_ID_LIST + "') ";
 
@@ -581,7 +581,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                     strSQL = strSQL + " AND tblci.CI_CODE LIKE '%" + txtRCICode.Text.Trim().Replace("'", "''") + "%' ";
                 }
 
-                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
+                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
                 if (strTUT_ID_LIST.Length > 0)
                     strSQL = strSQL + " and tblserv.TRX_TYPE IN ('" + strTUT_ID_LIST + "') ";
 
@@ -729,7 +729,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                     strSQL = strSQL + " AND tblci.CI_CODE LIKE '%" + txtRCICode.Text.Trim().Replace("'", "''") + "%' ";
                 }
 
-                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
+                string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
                 if (strTUT_ID_LIST.Length > 0)
                     strSQL = strSQL + " and tblserv.TRX_TYPE IN ('" + strTUT_ID_LIST + "') ";
 
@@ -888,7 +888,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                         strSQL = strSQL + " AND tblci.CI_CODE LIKE '%" + txtRCICode.Text.Trim().Replace("'", "''") + "%' ";
                     }
 
-                    string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
+                    string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
                     if (strTUT_ID_LIST.Length > 0)
                         strSQL = strSQL + " and tblserv.TRX_TYPE IN ('" + strTUT_ID_LIST + "') ";
 
@@ -997,7 +997,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
                         strSQL = strSQL + " AND tblci.CI_CODE LIKE '%" + txtRCICode.Text.Trim().Replace("'", "''") + "%' ";
                     }
 
-                    string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
+                    string strTUT_ID_LIST = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','"); // func_Id 27: chuyen doi LV sang HV
                     if (strTUT_ID_LIST.Length > 0)
                         strSQL = strSQL + " and tblserv.TRX_TYPE IN ('" + strTUT_ID_LIST + "') ";
 

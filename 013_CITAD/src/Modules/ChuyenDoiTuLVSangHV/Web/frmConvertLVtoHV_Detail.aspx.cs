@@ -78,7 +78,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
             try
             {
                 clsDAL objDAL = new clsDAL();
-                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access(((string)(Session["gstrLoginID"])), 27);
+                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access(((string)(Session["gstrLoginID"])), (int)CitadMenuID.KiemTraLenhChuyenTien);
                 strTRX_TYPE = strTRX_TYPE.Replace(",", "','");
                 string strCol = (Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E");
 
@@ -990,7 +990,7 @@ namespace CITAD.Modules.ChuyenDoiTuLVSangHV.Web
         {
             try
             {
-                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access(((string)(Session["gstrLoginID"])), 27);
+                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access(((string)(Session["gstrLoginID"])), (int)CitadMenuID.KiemTraLenhChuyenTien);
                 if (strTRX_TYPE.Contains(i_strTRX_TYPE))
                     return true;
                 else

@@ -440,7 +440,7 @@ namespace CITAD.Modules.DuyetTraLoiTraSoatDen.Web
         /// </summary>
         private string fcnGetTrx_TypeIsAccess()
         {
-            string strTrx_StatusAccess = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 47);
+            string strTrx_StatusAccess = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.DuyetTraLoiTraSoatDen);
             if (strTrx_StatusAccess == null || strTrx_StatusAccess == "")
             {
                 return "''";

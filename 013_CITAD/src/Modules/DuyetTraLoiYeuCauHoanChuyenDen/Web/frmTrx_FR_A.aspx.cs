@@ -34,7 +34,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
         #region Method 
         private string fcnGetTrx_TypeIsAccess()
         {
-            string TrxTypeID = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 49);
+            string TrxTypeID = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.DuyetTraLoiYeuCauHoanChuyenDen);
             if (TrxTypeID == null && TrxTypeID == "")
             {
                 return "";

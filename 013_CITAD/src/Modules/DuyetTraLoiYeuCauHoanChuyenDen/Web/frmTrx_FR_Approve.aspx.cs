@@ -604,7 +604,7 @@ namespace CITAD.Modules.DuyetTraLoiYeuCauHoanChuyenDen.Web
                 hidMAC.Value = tblFund_RTurnXInfo.MAC;
 
                 # region CùNG PHONG
-                string strARTransType = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 49);// kiem soat nha cung phong
+                string strARTransType = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.DuyetTraLoiYeuCauHoanChuyenDen);// kiem soat nha cung phong
                 TBLSERVICE_LISTModule tblTRX_TYPEModule = new TBLSERVICE_LISTModule();
                 System.Collections.Generic.IList<TBLSERVICE_LIST> lstTRX_TYPE = tblTRX_TYPEModule.GetByQueryString("FROM TBLSERVICE_LIST WHERE TRX_TYPE IN (" + strARTransType + ")");
                 #endregion

@@ -270,7 +270,7 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 		{
 			// The allowed transaction-type list comes back comma-separated and is turned into a
 			// quoted SQL list, e.g. "A,B" becomes "'A','B'".
-			string strAccept_TrxType = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 54).Replace(",", "','") + "'";
+			string strAccept_TrxType = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.InGiayBao).Replace(",", "','") + "'";
 			
 			// The print and reprint menu items start disabled and are turned on only when the
 			// query returns rows.

@@ -313,7 +313,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     }
                 }
 
-                string strSTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((String)Session["gstrLoginID"], 28).Replace(",", "','");
+                string strSTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((String)Session["gstrLoginID"], (int)CitadMenuID.KiemSoatLenhChuyenTien).Replace(",", "','");
                 if (strSTRX_TYPE.Length > 0)
                 {
                     strSQL += " and tblserv.TRX_TYPE IN ('" + strSTRX_TYPE + "') ";
@@ -848,7 +848,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     String strFuncSubstring = (delc.DataBaseType == CITAD.Data.eDataBaseType.ORACLE ? "SUBSTR" : "SUBSTRING");
                     string strOrderString = CitadSortGrid.OrderString(delc.DataBaseType, ViewState);
 
-                    string strTrxTypeAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 43);
+                    string strTrxTypeAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemSoatLenhChuyenDen);
                     string strTrxTypePriLV = " AND tbl.TRX_TYPE IN ('" + strTrxTypeAccess.Replace(",", "','") + "') ";
 
                     string strCol = "";

@@ -300,7 +300,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
             try
             {
                 string strLoginID = (string)Session["gstrLoginID"];
-                string strMenuAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 28);
+                string strMenuAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemSoatLenhChuyenTien);
                 return strMenuAccess.Contains(i_strTRX_TYPE.ToString());
             }
             catch (Exception ex)

@@ -274,7 +274,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
                 string strQueryStringPortType ="";                
                 // The trx type restriction is always the first WHERE condition, which is why every
                 // later filter is appended with " AND ".
-                strQueryStringPortType = " WHERE TBLLETTER_MSG.TRX_TYPE IN (" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 36) + ")";                
+                strQueryStringPortType = " WHERE TBLLETTER_MSG.TRX_TYPE IN (" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.KiemSoatLenhTraSoat) + ")";                
                 strQueryString += strQueryStringPortType;
 
                 if (strTRX_STATUS_TYPE_QueryString.Length > 0)
@@ -358,7 +358,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
         /// </summary>
         private string fcnGetTrx_TypeIsAccess()
         {
-            string bg = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 36);
+            string bg = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.KiemSoatLenhTraSoat);
             if ((bg != null) && (bg != ""))
             {
                 TBLSERVICE_LISTModule mdlTrx_Type = new TBLSERVICE_LISTModule();

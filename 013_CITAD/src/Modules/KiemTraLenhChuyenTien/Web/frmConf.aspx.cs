@@ -218,7 +218,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
                     }
                 }
 
-                string strTrxType = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','");
+                string strTrxType = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','");
                 if (strTrxType.Length > 0)
                 {
                     strSQL += " and tblserv.TRX_TYPE IN ('" + strTrxType + "') ";

@@ -73,7 +73,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
             try
             {
                 clsDAL objdal = new clsDAL();
-                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27).Replace(",", "','");
+                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien).Replace(",", "','");
                 string NAME = Session["gstrLanguage"].ToString() == "vi-VN" ? "NAME_V" : "NAME_E";
                 string strSQL = "";
                 if (objdal.DataBaseType == eDataBaseType.MSSQL)
@@ -1199,7 +1199,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
         {
             try
             {
-                string strTrxTypeAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 27);
+                string strTrxTypeAccess = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.KiemTraLenhChuyenTien);
                 return strTrxTypeAccess.Contains(i_strTRX_TYPE);
             }
             catch (Exception ex)

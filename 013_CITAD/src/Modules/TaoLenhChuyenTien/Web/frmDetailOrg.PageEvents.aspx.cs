@@ -206,7 +206,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
             try
             {
                 string strLoginID = (string)Session["gstrLoginID"];
-                string strTRX_ALLOW = clsCommon.fcnGetTRX_TYPE_Access(strLoginID, 26);
+                string strTRX_ALLOW = clsCommon.fcnGetTRX_TYPE_Access(strLoginID, (int)CitadMenuID.TaoLenhChuyenTien);
                 return strTRX_ALLOW.Contains(i_strTRX_TYPE);
             }
             catch (Exception ex)

@@ -515,7 +515,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
                 // SQL literal list. For example, A,B becomes A','B, and line 488 turns that into
                 // ('A','B'). If the list is empty the clause becomes IN (''), and the drop-down is
                 // then left with no items.
-                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 26).Replace("'", "''").Replace(",", "','");
+                string strTRX_TYPE = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.TaoLenhChuyenTien).Replace("'", "''").Replace(",", "','");
                 // Only the exact value vi-VN selects the Vietnamese name column, and every other
                 // language falls back to NAME_E. Session["gstrLanguage"] must be set before this
                 // runs, otherwise ToString throws.

@@ -122,7 +122,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
                 // The allowed types arrive comma-separated. Replacing each comma with "','" and
                 // wrapping the result in quotes turns "A,B" into 'A','B' for the IN list.
-                string l_strTrxType = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], 26).Replace(",", "','");
+                string l_strTrxType = clsCommon.fcnGetTRX_TYPE_Access((string)Session["gstrLoginID"], (int)CitadMenuID.TaoLenhChuyenTien).Replace(",", "','");
                 l_strSQL += " AND tblserv.TRX_TYPE IN ('" + l_strTrxType + "') ";
 
                 // When neither rdbHV nor rdbLV is checked (rdbAll), no category condition is

@@ -516,7 +516,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
             try
             {
                 fdsInterbankMarket.Visible = false; 
-                string trxtypelist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 35);
+                string trxtypelist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhTraSoat);
                 ArrayList l_lisservcode = new ArrayList();
                 string l_strServcode = "";
                 TBLSERVICE_LISTModule l_mdlTBLSERVICE_LIST = new TBLSERVICE_LISTModule();
@@ -954,7 +954,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                     return;
                 }
                 //KIEM TRA THONG TIN SERIAL_NO_ORG, O_CI_ID_ORG ,TRX_TYPE_ORG, TRX_DATE_ORG
-                string trxtypelist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 35);
+                string trxtypelist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhTraSoat);
                 ArrayList l_lisservcode = new ArrayList();
                 string l_strServcode = "";
                 TBLSERVICE_LISTModule l_mdlTBLSERVICE_LIST = new TBLSERVICE_LISTModule();

@@ -192,7 +192,7 @@ namespace CITAD.Modules.TaoLenhTraSoat.Web
                     strService = "";
                 }
 
-                string strRole = " WHERE TBLLETTER_MSG.TRX_TYPE IN (" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 35) + ")"; //Transaction Access
+                string strRole = " WHERE TBLLETTER_MSG.TRX_TYPE IN (" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhTraSoat) + ")"; //Transaction Access
 
                 strQuery += strRole;
                 if (strTrxStatus.Length > 0) strQuery = strQuery + " AND " + strTrxStatus;   //Tinh Trang

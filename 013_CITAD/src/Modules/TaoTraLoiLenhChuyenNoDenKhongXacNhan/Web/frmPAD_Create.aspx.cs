@@ -230,7 +230,7 @@ namespace CITAD.Modules.TaoTraLoiLenhChuyenNoDenKhongXacNhan.Web
             {
                 case CitadDBAction.MODIFY:
                     {
-                        string arrService = clsCommon.fcnGetSERV_CODE_Access(Session["gstrLoginID"].ToString(), 44);
+                        string arrService = clsCommon.fcnGetSERV_CODE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoTraLoiLenhChuyenNoDen);
                         switch (i_strSERV_CODE_ORG)
                         {
                             case "HP":

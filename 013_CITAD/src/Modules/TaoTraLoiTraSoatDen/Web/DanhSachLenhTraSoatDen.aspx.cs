@@ -473,7 +473,7 @@ namespace CITAD.Modules.TaoTraLoiTraSoatDen.Web
         /// </summary>
         private string fcnGetTrx_TypeIsAccess()
         {
-            string strListTrx_Type_Access = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 46);
+            string strListTrx_Type_Access = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoTraLoiTraSoatDen);
             if (strListTrx_Type_Access == null || strListTrx_Type_Access == "")
             {
                 return "''";

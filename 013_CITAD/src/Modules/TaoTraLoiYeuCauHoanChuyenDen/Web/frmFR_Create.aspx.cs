@@ -228,7 +228,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                     btnPrint.Enabled = false;
                 }
 
-                string arrServ = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 48);
+                string arrServ = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoTraLoiYeuCauHoanChuyenDen);
                 TBLSERVICE_LISTModule objService = new TBLSERVICE_LISTModule();
                 IList<TBLSERVICE_LIST> lstServ = objService.GetByQueryString("FROM TBLSERVICE_LIST WHERE TRX_TYPE IN (" + arrServ + ")");
                 rdbAccept.Enabled = false;

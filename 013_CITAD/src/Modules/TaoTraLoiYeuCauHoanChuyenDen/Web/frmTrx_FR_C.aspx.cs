@@ -20,7 +20,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
         /// </summary>
         private string fcnGetTrx_TypeIsAccess()
         {
-            string str = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 48);
+            string str = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoTraLoiYeuCauHoanChuyenDen);
             if (str == null || str == "")
             {
                 return "''";

@@ -533,7 +533,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
         {
             cboDichVu.Items.Clear();
 
-            string strArrAcc = clsCommon.fcnGetSERV_CODE_Access(Session["gstrLoginID"].ToString(), 55);
+            string strArrAcc = clsCommon.fcnGetSERV_CODE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TraCuu);
             if (strArrAcc == "")
                 return;
             v_isHoiSo = v_isHoiSo || v_sDataCenter == "RPC";

@@ -167,7 +167,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
         {
             // Permitted types come back comma-separated and are turned into a quoted SQL list,
             // e.g. A,B becomes 'A','B'.
-            string strListTRX_TYPE = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 54).Replace(",", "','") + "'";
+            string strListTRX_TYPE = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.InGiayBao).Replace(",", "','") + "'";
             
             // Update label To 0
             grvTrxList.DataSource = null;

@@ -261,7 +261,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 }
 
                 // The result is not used further in this method.
-                string strPerTrx = global::CITAD.Common.clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 33);
+                string strPerTrx = global::CITAD.Common.clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhHoanChuyen);
                 TBLSERVICE_LIST objSV_LIST = new TBLSERVICE_LIST();
                 TBLSERVICE_LISTModule m_mdlSV_LIST = new TBLSERVICE_LISTModule();
 

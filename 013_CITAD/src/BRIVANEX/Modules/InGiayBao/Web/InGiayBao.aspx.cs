@@ -51,7 +51,7 @@ namespace BRIVANEX.Modules.InGiayBao.Web
 
         private void fncQuery(int intPageIndex)
         {
-            string str_TRX_TYPE = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 54).Replace(",", "','") + "'";
+            string str_TRX_TYPE = "'" + clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.InGiayBao).Replace(",", "','") + "'";
             Menu1.Items[1].Enabled = false;
             Menu1.Items[2].Enabled = false;
             grvInGiayBao.DataSource = null;

@@ -163,7 +163,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
                 string strMAC = "";
                 if (row["MAC"] != DBNull.Value)
                     strMAC = row["MAC"].ToString();
-                string strTRX_Type = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 33);
+                string strTRX_Type = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhHoanChuyen);
                 if (strTRX_Type == "" || strTRX_Type.IndexOf(row["TRX_TYPE"].ToString()) < 0)
                 {
                     btnPrint.Enabled = false;
@@ -798,7 +798,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
                             #region  "Ton tai lenh goc nhung khong ton tai lenh hoan chuyen"
                             TBLSERVICE_LIST objServiceList = new TBLSERVICE_LIST();
                             TBLSERVICE_LISTModule objServiceListModule = new TBLSERVICE_LISTModule();
-                            string strServlist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), 33);
+                            string strServlist = clsCommon.fcnGetTRX_TYPE_Access(Session["gstrLoginID"].ToString(), (int)CitadMenuID.TaoLenhHoanChuyen);
                             objServiceList = objServiceListModule.GetByUniqueField("ID", lcLenhChuyenTienGoc.TRX_TYPE);
                             if (Session["gstrLanguage"].ToString().ToUpper() == "VI-VN")
                                 lblSERV_NAME.Text = clsCommon.fcnGetServiceName(objServiceList.SERV_CODE, "vi-VN");
