@@ -218,7 +218,7 @@ namespace CITAD.Web
                 objTBLUSER_LOG.ACTION_TIME = System.DateTime.Now.ToString("yyyyMMddHHmmss");
                 objTBLUSER_LOG.USER_ID = strLoginID;
                 objTBLUSER_LOG.HDD_ID = intHDD_ID;
-                objTBLUSER_LOG.MENU_ID = 3; //log out
+                objTBLUSER_LOG.MENU_ID = (long)CitadMenuID.Logoff; //log out
                 objTBLUSER_LOG.ID = long.Parse(clsCommon.fcnCreateID("TBLUSER_LOG"));
                 //Thoi gian dang xuat
                 objTBLUSER_LOGModule.Save(objTBLUSER_LOG);

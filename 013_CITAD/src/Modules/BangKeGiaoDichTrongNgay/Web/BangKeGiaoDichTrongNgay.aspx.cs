@@ -2768,7 +2768,7 @@ namespace CITAD.Modules.BangKeGiaoDichTrongNgay.Web
         {
             try
             {
-                int intMenuID = 52;
+                int intMenuID = (int)CitadMenuID.BangKeGiaoDichTrongNgay;
                 string strMenuAccess = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!strMenuAccess.Contains("," + intMenuID + ","))
                 {

@@ -515,7 +515,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
         {
             try
             {
-                int intMenuId = 59;
+                int intMenuId = (int)CitadMenuID.CIGATEWAY;
 
                 // Commas around the list and the id make "59" match only a whole entry, so an
                 // access list of "159" does not grant it.

@@ -41,7 +41,7 @@ namespace CITAD.Modules.DanhSachNganHang.Web
         {
             try
             {
-                int MenuId = 5; //Danh sách ngân hàng
+                int MenuId = (int)CitadMenuID.BangMaNganHang; //Danh sách ngân hàng
                 // The access list is wrapped in commas and matched as ",id,". This way menu 5
                 // never matches 15 or 51: with "15,5" the text ",15,5," contains ",5,".
                 string AccessRight = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";

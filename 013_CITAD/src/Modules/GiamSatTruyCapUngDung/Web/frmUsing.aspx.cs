@@ -151,7 +151,7 @@ namespace CITAD.Modules.GiamSatTruyCapUngDung.Web
         {
             try
             {
-                int n_MenuID = 78;
+                int n_MenuID = (int)CitadMenuID.GiamSatTruyCapUngDung;
                 String strUserID = (String)Session["gstrLoginID"];
                 String strMenuAccess = CITAD.Common.clsCommon.fcnGetMenuAccess(strUserID);
                 strMenuAccess = "," + strMenuAccess + ",";

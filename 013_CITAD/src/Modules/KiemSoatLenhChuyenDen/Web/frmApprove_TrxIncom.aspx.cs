@@ -616,7 +616,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
         {
             try
             {
-                int intMenu_ID = 43;
+                int intMenu_ID = (int)CitadMenuID.KiemSoatLenhChuyenDen;
                 string strMenuAccess = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
 
                 if (!strMenuAccess.Contains("," + intMenu_ID + ","))

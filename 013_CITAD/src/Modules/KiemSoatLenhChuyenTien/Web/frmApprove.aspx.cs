@@ -691,7 +691,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         {
             try
             {
-                int intMenuID = 28;
+                int intMenuID = (int)CitadMenuID.KiemSoatLenhChuyenTien;
                 String strUserMenuAccess = "," + clsCommon.fcnGetMenuAccess((String)Session["gstrLoginID"]) + ",";
                 if (!(strUserMenuAccess.Contains("," + intMenuID + ",")))
                     Response.Redirect("~/Default.aspx");

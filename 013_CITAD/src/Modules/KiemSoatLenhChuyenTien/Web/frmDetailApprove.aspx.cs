@@ -1413,7 +1413,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
         {
             try
             {
-                int iMenuID = 28;
+                int iMenuID = (int)CitadMenuID.KiemSoatLenhChuyenTien;
                 string strMenuAccess = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!strMenuAccess.Contains("," + iMenuID + ","))
                 {

@@ -1338,7 +1338,7 @@ namespace CITAD.Modules.KiemTraLenhChuyenTien.Web
         {
             try
             {
-                int intMenuID = 27;
+                int intMenuID = (int)CitadMenuID.KiemTraLenhChuyenTien;
                 string strMenuAccess = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!strMenuAccess.Contains("," + intMenuID + ","))
                 {

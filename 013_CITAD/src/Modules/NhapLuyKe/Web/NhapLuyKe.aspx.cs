@@ -104,7 +104,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
             string Strresult;
             string strLogin = Session["gstrLoginID"].ToString();
-            int strMenuId = 12;
+            int strMenuId = (int)CitadMenuID.NhapLuyKe;
 
             Strresult = clsCommon.fcnGetActionRight(strLogin, strMenuId);
 
@@ -850,7 +850,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
             try
             {
-                int iMenuId = 12;
+                int iMenuId = (int)CitadMenuID.NhapLuyKe;
                 string strMenu = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!(strMenu.Contains("," + iMenuId + ",")))
                 {

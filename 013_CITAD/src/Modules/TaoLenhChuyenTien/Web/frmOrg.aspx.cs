@@ -196,7 +196,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
         {
             try
             {
-                int l_intMenu_ID = 26;
+                int l_intMenu_ID = (int)CitadMenuID.TaoLenhChuyenTien;
 
                 // The access list is wrapped in commas so that only a whole menu ID matches. The
                 // list "126,3" becomes ",126,3,", which does not contain ",26,".

@@ -61,7 +61,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
         {
             try
             {
-                int intAppMenuId = 21;
+                int intAppMenuId = (int)CitadMenuID.ThongKeTruyCapUngDung;
                 string Menu_id = "," +clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
 
                 if (!Menu_id.Contains("," + intAppMenuId + ","))
@@ -136,7 +136,7 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
         private void subSetButtons()
         {
             string users = Session["gstrLoginID"].ToString();
-            int intAppMenuId = 21;
+            int intAppMenuId = (int)CitadMenuID.ThongKeTruyCapUngDung;
             string RightAction = clsCommon.fcnGetActionRight(users, intAppMenuId);
 
             if (RightAction.IndexOf("QUERY") > -1   && RightAction.IndexOf("PRINT") < 0)

@@ -628,7 +628,7 @@ namespace CITAD.Modules.VanTinHanMucTongThe.Web
         {
             try
             {
-                int v_intMenuId = 39;
+                int v_intMenuId = (int)CitadMenuID.VanTinHanMucTongThe;
                 string strMenulist = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
                 if (!strMenulist.Contains("," + v_intMenuId + ","))
                 {

@@ -377,7 +377,7 @@ namespace CITAD.Modules.XacPelroroYeuToKiemTra.Web
             int sMenu_ID;
             // Menu 11 is the id checked both for the SAVE right and, in Page_PreLoad, for page
             // access.
-            sMenu_ID = 11;
+            sMenu_ID = (int)CitadMenuID.XacPelroroYeuToKiemTra;
             sAction = clsCommon.fcnGetActionRight(Session["gstrLoginID"].ToString(), sMenu_ID);
             if (sAction.IndexOf("SAVE") >= 0)
             {
@@ -407,7 +407,7 @@ namespace CITAD.Modules.XacPelroroYeuToKiemTra.Web
             try
             {
                 String strGetPermission = "";
-                int iMenu_ID = 11;
+                int iMenu_ID = (int)CitadMenuID.XacPelroroYeuToKiemTra;
                 // The list is wrapped in commas so that "11" matches only as a whole entry, not
                 // inside a value such as "111".
                 strGetPermission = "," + clsCommon.fcnGetMenuAccess((String)Session["gstrLoginID"]) + ",";
