@@ -53,7 +53,7 @@ Partial Class PCDetail
             strUser_ID = CStr(Session("gstrLoginID"))
             ' Rights are read for menu 16. Save is enabled only when the returned rights contain
             ' "EDIT", a case-sensitive substring match.
-            intMenu_ID = 16
+            intMenu_ID = CitadMenuID.MayThamGiaHeThong
             strRight = clsCommon.fcnGetActionRight(strUser_ID, intMenu_ID)
             If strRight.IndexOf("EDIT") > -1 Then
                 btnSave.Enabled = True

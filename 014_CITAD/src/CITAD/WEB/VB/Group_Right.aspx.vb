@@ -499,7 +499,7 @@ Partial Class Group_RIGHT
             Dim strArr As String
             strUsername = Session("gstrLoginID").ToString()
             ' This page is only open to users whose menu access includes menu 14.
-            intMenuID = 14
+            intMenuID = CitadMenuID.QuanLyNhomNguoiSuDung
             strArr = "," & clsCommon.fcnGetMenuAccess(strUsername) & ","
             ' The access list is wrapped in commas so that a whole ID is matched. For example,
             ' "3,114,22" becomes ",3,114,22," and does not contain ",14,".

@@ -121,7 +121,7 @@ Partial Class Trx_PAD_A
             End If
 
             'Lay cac loai giao dich ma User nay duoc phep truy cap
-            objSERV_CODE = clsCommon.fcnGetSERV_CODE_Access(Session.Item("gstrLoginID").ToString, 45)
+            objSERV_CODE = clsCommon.fcnGetSERV_CODE_Access(Session.Item("gstrLoginID").ToString, CitadMenuID.DuyetTraLoiLenhChuyenNoDen)
             strTRX_TYPE = clsCommon.fcnGetAccessTRX_TYPE(objSERV_CODE, Session.Item("gstrLoginID").ToString)
             strTRX_TYPE = strTRX_TYPE.Replace(",", "','")
 
