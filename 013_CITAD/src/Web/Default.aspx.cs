@@ -168,16 +168,16 @@ namespace CITAD.Web
                     strCountPROCESS = "";
                     strCountREFUSED = "";
                     strCountERROR = "";
-                    int strPROCESS = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 1 OR PROCESS = 4").Length;
-                    strCountPROCESS = strPROCESS.ToString();
+                    int intPROCESS = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 1 OR PROCESS = 4").Length;
+                    strCountPROCESS = intPROCESS.ToString();
 
                     if (bolType)
                     {
-                        int strREFUSED = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 2 OR PROCESS = 6").Length;
-                        strCountREFUSED = strREFUSED.ToString();
+                        int intREFUSED = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 2 OR PROCESS = 6").Length;
+                        strCountREFUSED = intREFUSED.ToString();
 
-                        int strERROR = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 3").Length;
-                        strCountERROR = strERROR.ToString();
+                        int intERROR = dstGiaoDichDi.Tables[0].Select(@"PROCESS = 3").Length;
+                        strCountERROR = intERROR.ToString();
                     }
                     else
                     {
@@ -376,29 +376,29 @@ namespace CITAD.Web
                     string strSub = "SUBSTRING"; // tao ra bien de chay cho day du
 
                     arrsGiaoDichDen.Add(dstGiaoDichDen.Tables[0].Rows.Count.ToString());
-                    int strNOPROCESSING = 0, strUNPROCESSING = 0;
+                    int intNOPROCESSING = 0, intUNPROCESSING = 0;
 
                     if (intTypeColumn == 3)
                     {
                         if (strTableName == clsCITAD.TBLTRANSACTIONMSG_ORG)
                         {
-                            strNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
+                            intNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
 
-                            strUNPROCESSING = dstGiaoDichDen.Tables[0].Select(@"PROCESS = 7 AND AUTHORIZED ='1'").Length;
+                            intUNPROCESSING = dstGiaoDichDen.Tables[0].Select(@"PROCESS = 7 AND AUTHORIZED ='1'").Length;
                         }
                         else
                         {
-                            strNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
+                            intNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
 
-                            strUNPROCESSING = dstGiaoDichDen.Tables[0].Select(@"PROCESS = 7").Length;
+                            intUNPROCESSING = dstGiaoDichDen.Tables[0].Select(@"PROCESS = 7").Length;
                         }
-                        arrsGiaoDichDen.Add(strNOPROCESSING.ToString());
-                        arrsGiaoDichDen.Add(strUNPROCESSING.ToString());
+                        arrsGiaoDichDen.Add(intNOPROCESSING.ToString());
+                        arrsGiaoDichDen.Add(intUNPROCESSING.ToString());
                     }
                     else if (intTypeColumn == 2)
                     {
-                        strNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
-                        arrsGiaoDichDen.Add(strNOPROCESSING.ToString());
+                        intNOPROCESSING = dstGiaoDichDen.Tables[0].Select(strSub + "(TRX_STATUS,6,1)='0'").Length;
+                        arrsGiaoDichDen.Add(intNOPROCESSING.ToString());
                         arrsGiaoDichDen.Add("");
                     }
                     else if (intTypeColumn == 1)

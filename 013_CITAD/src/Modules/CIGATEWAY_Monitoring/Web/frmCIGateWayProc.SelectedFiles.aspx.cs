@@ -569,19 +569,19 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 strAmt = Session["AMT_OutgoingProcessByDB"].ToString();
             }
 
-            int strTrxStatusIndex;
+            int intTrxStatusIndex;
             if (Session["TrxStatus_OutgoingProcessByDB"] != null)
             {
-                strTrxStatusIndex = int.Parse(Session["TrxStatus_OutgoingProcessByDB"].ToString());
+                intTrxStatusIndex = int.Parse(Session["TrxStatus_OutgoingProcessByDB"].ToString());
                 // Index 0 is the "All" entry inserted into the list, so the status row is at index
                 // minus 1. For example, a saved index of 3 reads row 2. The row comes from the
                 // same subGetParams call that fills the list further down, so both must keep the
                 // same codes and order.
-                if (strTrxStatusIndex > 0)
+                if (intTrxStatusIndex > 0)
                 {
-                    if (subGetParams("03", "", "'00','01','02','03','04'").Tables[0].Rows[strTrxStatusIndex - 1]["Status_code"] != null)
+                    if (subGetParams("03", "", "'00','01','02','03','04'").Tables[0].Rows[intTrxStatusIndex - 1]["Status_code"] != null)
                     {
-                        strStatus = subGetParams("03", "", "'00','01','02','03','04'").Tables[0].Rows[strTrxStatusIndex - 1]["Status_code"].ToString();
+                        strStatus = subGetParams("03", "", "'00','01','02','03','04'").Tables[0].Rows[intTrxStatusIndex - 1]["Status_code"].ToString();
                     }
                     else
                     {

@@ -931,7 +931,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                 string strSIGNING_TIME = "";
                 string strContent = "";
                 // -1: no user cert, -2: cert info modified
-                string intCER_STATUS = "1";
+                string strCER_STATUS = "1";
 
                 foreach (DataRow row in tblAppr.Rows)
                 {
@@ -942,7 +942,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     strESIGN = "";
                     strSIGNING_TIME = "";
                     strContent = "";
-                    intCER_STATUS = "1";
+                    strCER_STATUS = "1";
 
                     i++;
                     strMSG = row["MSG_KEY"].ToString() + "";
@@ -963,12 +963,12 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                         objCert = certModule.GetById(USER_ID);
                         if (objCert == null)
                         {
-                            intCER_STATUS = "-1";
+                            strCER_STATUS = "-1";
                             clsCommon.fcnWriteLogFile("subAutoAppr", "-1: Không tồn tại thông tin người ký");
                         }
                         if (objCert != null && !clsCommon.fcnCheck_CERT_MAC(objCert.ID))
                         {
-                            intCER_STATUS = "-2";
+                            strCER_STATUS = "-2";
                             clsCommon.fcnWriteLogFile("subAutoAppr", "-2: Thông tin người ký đã bị sửa đổi");
                         }
 
@@ -976,7 +976,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                         {
                             if (strESIGN.Length < 200)
                             {
-                                intCER_STATUS = "-3";
+                                strCER_STATUS = "-3";
                                 clsCommon.fcnWriteLogFile("subAutoAppr", "-3 Không có server time");
                             }
                             else
@@ -985,13 +985,13 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
 
                                 if (Decimal.Parse(objCert.TIME_REVOKED) < Decimal.Parse(Application["gstrCI_Date"].ToString() + strSIGNING_TIME))
                                 {
-                                    intCER_STATUS = "-4";
+                                    strCER_STATUS = "-4";
                                     clsCommon.fcnWriteLogFile("subAutoAppr", "-4 Chứng thư số hết hạn");
                                 }
                             }
                         }
 
-                        if (!objApproveBankTransaction.fcnApproveINCOME(strMSG, strMAC, strSerNo, Session["gstrLoginID"].ToString(), intCER_STATUS, out strErr, strContent)
+                        if (!objApproveBankTransaction.fcnApproveINCOME(strMSG, strMAC, strSerNo, Session["gstrLoginID"].ToString(), strCER_STATUS, out strErr, strContent)
                             || strErr != "")
                         {
                             arrMsgError.Add(strErr);

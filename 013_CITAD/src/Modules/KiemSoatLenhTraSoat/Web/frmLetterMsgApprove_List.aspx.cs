@@ -200,7 +200,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
                     MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), CITAD.Common.MessageBoxType.Warning);
                     return;
                 }
-                string intO_CI_ID;
+                string strO_CI_ID;
                 string strTRX_STATUS;
                 string strSerial_No;
                 string strQueryString;
@@ -209,7 +209,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
                 string strDateQueryString;
                 string strTRX_STATUS_TYPE_QueryString;
                 string strMSG_KEY_QueryString;
-                intO_CI_ID = Application["gstrCI_ID"].ToString();
+                strO_CI_ID = Application["gstrCI_ID"].ToString();
                 strTRX_STATUS = cboTrxStatus.SelectedItem.Value;
                 strSerial_No = txtSerialNo.Text.Trim();
                 strQueryString = "SELECT TBLTRANSACTIONMSG_ORG.MSG_KEY AS TRANS_MSG_KEY,TBLLETTER_MSG.MSG_KEY AS ID, TBLLETTER_MSG.MAC MAC, TBLTRANSACTIONMSG_ORG.RELATION_NO AS RELATION_NO, TBLLETTER_MSG.SERIAL_NO AS SERIAL_NO,";
@@ -300,7 +300,7 @@ namespace CITAD.Modules.KiemSoatLenhTraSoat.Web
                 }
                 // The list is always limited to messages from the current bank, whatever filters
                 // are chosen.
-                strQueryString = strQueryString + " AND TBLLETTER_MSG.O_CI_ID =" + intO_CI_ID;
+                strQueryString = strQueryString + " AND TBLLETTER_MSG.O_CI_ID =" + strO_CI_ID;
                 clsDAL objDAL = new clsDAL();
                 string strSort = CitadSortGrid.OrderString(objDAL.DataBaseType, ViewState);
                 if (strSort != "")

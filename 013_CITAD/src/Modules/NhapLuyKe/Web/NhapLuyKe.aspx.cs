@@ -104,9 +104,9 @@ namespace CITAD.Modules.NhapLuyKe.Web
 
             string Strresult;
             string strLogin = Session["gstrLoginID"].ToString();
-            int strMenuId = (int)CitadMenuID.NhapLuyKe;
+            int intMenuId = (int)CitadMenuID.NhapLuyKe;
 
-            Strresult = clsCommon.fcnGetActionRight(strLogin, strMenuId);
+            Strresult = clsCommon.fcnGetActionRight(strLogin, intMenuId);
 
             if (Strresult.IndexOf("SAVE") > -1)
             {
