@@ -1358,7 +1358,7 @@ namespace CITAD.Modules.BangKetQuaGiaoDichCuoiNgay
                 // The difference label is parsed back by dropping every ',' and '.', so this only
                 // gives the right figure while fcnFomatAmount emits whole amounts with separators
                 // and no decimal part; e.g. "1,250,000" becomes 1250000.
-                decimal SODU_DAUKY = Convert.ToDecimal(lblDifferent.Text.ToString().Replace(",", "").Replace(".", ""));
+                decimal SODU_DAUKY = Convert.ToDecimal(lblDifferent.Text.Replace(",", "").Replace(".", ""));
                 string ddd1 = "";
                 string dongso = "";
 

@@ -66,7 +66,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
             
             
             
-            subSelectRowInTrans(((LinkButton)dgvIncomingFileResult.Rows[dgvIncomingFileResult.SelectedIndex].Cells[1].FindControl("lblFILE_NAME")).Text.ToString(), "", dgvIncomingFileResult.PageIndex);
+            subSelectRowInTrans(((LinkButton)dgvIncomingFileResult.Rows[dgvIncomingFileResult.SelectedIndex].Cells[1].FindControl("lblFILE_NAME")).Text, "", dgvIncomingFileResult.PageIndex);
              
         }
 

@@ -277,7 +277,7 @@ namespace CITAD.Modules.GiamSatTruyCapUngDung.Web
                     if (chkOne.Checked)
                     {
                         Int64 iHDD_ID = Convert.ToInt64(grvUsing.DataKeys[iRow.RowIndex].Value.ToString());
-                        String strUserId = iRow.Cells[2].Text.ToString();
+                        String strUserId = iRow.Cells[2].Text;
 
                         TBLLOGIN.DomainObjectID objDomainObjectID = new TBLLOGIN.DomainObjectID(iHDD_ID, strUserId);
                         TBLLOGIN objTBLLOGIN = objTBLLOGINModule.GetById(objDomainObjectID);

@@ -1284,7 +1284,7 @@ namespace CITAD.Modules.KiemSoatLenhHoanChuyen.Web
             {
                 pValue[41] = txtTrx_Date_Org.Text.Trim().Substring(0, 10);
             
-                pValue[42] = txtTrx_Date_Org.Text.ToString();
+                pValue[42] = txtTrx_Date_Org.Text;
             }
             else
             {

@@ -209,7 +209,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
         {
             string strToDate = "";
             dtpDate.Text = Application["gstrCI_Date"].ToString().Substring(6, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(4, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(0, 4);
-            strToDate = dtpDate.Text.ToString();
+            strToDate = dtpDate.Text;
             string sDate = strToDate.Substring(6, 4) + strToDate.Substring(3, 2) + strToDate.Substring(0, 2);
             fncLoadData(sDate);
         }
@@ -276,7 +276,7 @@ namespace CITAD.Modules.NhapLuyKe.Web
                 MessageBox1.Show(strMessageBind);
                 return;
             }
-            strServiceID = dtpDate.Text.ToString();
+            strServiceID = dtpDate.Text;
             if (rdbYear.Checked == true)
             {
                 // Year mode passes the chosen day on as is; subAddNewNhapLuyKe works out the

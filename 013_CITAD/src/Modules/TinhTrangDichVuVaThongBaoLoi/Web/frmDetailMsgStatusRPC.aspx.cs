@@ -88,7 +88,7 @@ namespace CITAD.Modules.TinhTrangDichVuVaThongBaoLoi.Web
             l_objTBLLISTRESPONSECODE.BeginTransaction();
             try
             {
-                l_objTBLLISTRESPONSECODEModule.ID = txtResponseCode.Text.ToString().Trim();
+                l_objTBLLISTRESPONSECODEModule.ID = txtResponseCode.Text.Trim();
                 l_objTBLLISTRESPONSECODEModule.RESEND = chkResend.Checked ? "T" :"F";
                 l_objTBLLISTRESPONSECODEModule.AUTO_IQ = chkAuto_IQ.Checked ? "T" : "F";
                 l_objTBLLISTRESPONSECODEModule.DESCRIPTION_E = txtDescriptionEnglish.Text.Trim();

@@ -1491,7 +1491,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
             if (txtTrx_Date_Org.Text.Trim().Length >= 10)
             {
                 strHienthi[41] = txtTrx_Date_Org.Text.Trim().Substring(0, 10);
-                strHienthi[42] = txtTrx_Date_Org.Text.ToString();
+                strHienthi[42] = txtTrx_Date_Org.Text;
             }
             else
             {
