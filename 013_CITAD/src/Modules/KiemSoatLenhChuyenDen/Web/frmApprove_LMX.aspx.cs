@@ -55,7 +55,7 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                         fcnInitESIGN_FUNCTION_INCOME();
                     }
 
-                    hidMsg_Key.Value = m_objCITADSession.Item((int)0);
+                    hidMsg_Key.Value = m_objCITADSession.Item(0);
                     subObjectToForm(hidMsg_Key.Value);
 
                     if (m_objCITADSession.Count > 1)

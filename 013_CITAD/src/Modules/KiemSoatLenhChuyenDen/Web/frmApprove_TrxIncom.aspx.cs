@@ -1524,33 +1524,33 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                 if (objDataSet_Send.Tables[0].Rows.Count <= 0)
                 {
 
-                    Session["TypeApprInc"] = Session["TypeApprInc"] != null ? Session["TypeApprInc"] : (int)1;
+                    Session["TypeApprInc"] = Session["TypeApprInc"] != null ? Session["TypeApprInc"] : 1;
                     int intTypeApprInc = (int)Session["TypeApprInc"];
                     switch (intTypeApprInc)
                     {
                         case 1:
                             strSQLSelect = "TBLLETTER_MSG";
-                            Session["TypeApprInc"] = (int)2;
+                            Session["TypeApprInc"] = 2;
                             break;
                         case 2:
                             strSQLSelect = "TBLFUND_RETURN";
                             strCOLUMN_SELECT = " tbl.AMOUNT_ORG, tbl.SD_NAME_ORG, tbl.RV_NAME_ORG, tbl.SD_ACCNT_ORG, tbl.RV_ACCNT_ORG, ";
-                            Session["TypeApprInc"] = (int)3;
+                            Session["TypeApprInc"] = 3;
                             break;
                         case 3:
                             strSQLSelect = "TBLPRE_AUTH_DEBITX";
-                            Session["TypeApprInc"] = (int)4;
+                            Session["TypeApprInc"] = 4;
                             break;
                         case 4:
                             strSQLSelect = "TBLFUND_RETURNX";
-                            Session["TypeApprInc"] = (int)5;
+                            Session["TypeApprInc"] = 5;
                             break;
                         case 5:
                             strSQLSelect = "TBLLETTER_MSGX";
-                            Session["TypeApprInc"] = (int)1;
+                            Session["TypeApprInc"] = 1;
                             break;
                         default:
-                            Session["TypeApprInc"] = (int)1;
+                            Session["TypeApprInc"] = 1;
                             break;
                     }
 
