@@ -67,7 +67,7 @@ Partial Public Class PAD_Approve
             Dim objTBLTRANSACTIONMSG_ORG As New TBLTRANSACTIONMSG_ORG
             Dim lstrAuthDebitxOrg As New List(Of TBLTRANSACTIONMSG_ORG)
             '-------------------------------------------------------------------------------------------------------------------
-            objTBLPRE_AUTH_DEBITX = CType(mdlTBLPRE_AUTH_DEBITX.GetById(i_strMsgKey), TBLPRE_AUTH_DEBITX)
+            objTBLPRE_AUTH_DEBITX = mdlTBLPRE_AUTH_DEBITX.GetById(i_strMsgKey)
             If objTBLPRE_AUTH_DEBITX Is Nothing Then
                 MessageBox1.Show("TRXMSG4: " & fcnGetMessage("Trxmsg4"), MessageBoxType.Question)
                 subUpdateUI(CitadDBAction.INPUT)
@@ -141,7 +141,7 @@ Partial Public Class PAD_Approve
             End If
             '===============================================================================================================================================
             objTBLTRANSACTIONMSG_ORG = lstrAuthDebitxOrg.Item(0)
-            lobjTBLSERVICE_LIST = CType(mdlTBLSERVICE_LIST.GetById(objTBLTRANSACTIONMSG_ORG.TRX_TYPE), TBLSERVICE_LIST)
+            lobjTBLSERVICE_LIST = mdlTBLSERVICE_LIST.GetById(objTBLTRANSACTIONMSG_ORG.TRX_TYPE)
             txtTrx_Type.Text = lobjTBLSERVICE_LIST.SERV_CODE                ' Ma nghiep vu
             Select Case Session("gstrLanguage").ToString()
                 Case "en-US"
@@ -165,7 +165,7 @@ Partial Public Class PAD_Approve
             txtSD_Code.Text = objTBLTRANSACTIONMSG_ORG.SD_CODE
             txtSD_ADDR.Text = objTBLTRANSACTIONMSG_ORG.SD_ADDR
             txtSD_ACCNT.Text = objTBLTRANSACTIONMSG_ORG.SD_ACCNT
-            lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.O_INDIRECT_ID), TBLCI_LIST)
+            lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.O_INDIRECT_ID)
             txtO_Indirect_Code.Text = lobjTBLCI_LIST.CI_CODE             '  Ma ngan hang gian tiep gui
             lblO_Indirect_Name.Text = lobjTBLCI_LIST.CI_NAME                 '  Ten ngan hang gian tiep gui
             txtSD_Indentify.Text = objTBLTRANSACTIONMSG_ORG.SD_IDENTIFY               '  So pelroro danh
@@ -175,7 +175,7 @@ Partial Public Class PAD_Approve
             txtRV_Code.Text = objTBLTRANSACTIONMSG_ORG.RV_CODE
             txtRV_ADDR.Text = objTBLTRANSACTIONMSG_ORG.RV_ADDR                       '  Dia chi
             txtRV_ACCNT.Text = objTBLTRANSACTIONMSG_ORG.RV_ACCNT                   ' Tai khoan kiem soat tien gui
-            lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.R_INDIRECT_ID), TBLCI_LIST)
+            lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.R_INDIRECT_ID)
             txtR_Indirect_Code.Text = lobjTBLCI_LIST.CI_CODE           ' Ma ngan hang gian tiep nhan
             lblR_Indirect_Name.Text = lobjTBLCI_LIST.CI_NAME           '( Ten ngan hang GT nhan)
             txtRV_Indentify.Text = objTBLTRANSACTIONMSG_ORG.RV_IDENTIFY  '  So pelroro danh
@@ -194,7 +194,7 @@ Partial Public Class PAD_Approve
             txtFee_Flag.Text = objTBLTRANSACTIONMSG_ORG.FEE_FLAG        '  Engoai bang phi
             If objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.ToString & "" <> "" And _
                 objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.ToString & "" <> "0" Then
-                lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.FEE_CI_ID), TBLCI_LIST)
+                lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.FEE_CI_ID)
                 txtFeeCICode.Text = lobjTBLCI_LIST.CI_CODE              ' Ma ngan hang bo phi
                 lblFeeCIName.Text = lobjTBLCI_LIST.CI_NAME              ' Ten ngan hang bo phi
             End If
@@ -207,7 +207,7 @@ Partial Public Class PAD_Approve
             strSQL = strSQL & " WHERE SERIAL_NO_ORG = '" & Replace(objTBLTRANSACTIONMSG_ORG.SERIAL_NO, "'", "''") & "' "
             strSQL = strSQL & "     AND TRX_DATE_ORG = '" & Replace(objTBLTRANSACTIONMSG_ORG.TRX_DATE, "'", "''") & "' "
             strSQL = strSQL & "     AND O_CI_ID_ORG = " & objTBLTRANSACTIONMSG_ORG.O_CI_ID.ToString()
-            Dim lstrPRE_AUTH_DEBITX As List(Of TBLPRE_AUTH_DEBITX) = CType(mdlTBLPRE_AUTH_DEBITX.GetByQueryString(strSQL), List(Of TBLPRE_AUTH_DEBITX))
+            Dim lstrPRE_AUTH_DEBITX As List(Of TBLPRE_AUTH_DEBITX) = mdlTBLPRE_AUTH_DEBITX.GetByQueryString(strSQL)
             If lstrPRE_AUTH_DEBITX.Count = 0 Then
                 Select Case objTBLTRANSACTIONMSG_ORG.PROCESS.ToString()
                     Case "7"  'THONG BAO GOC CHO DUYET
@@ -217,23 +217,23 @@ Partial Public Class PAD_Approve
                 End Select
                 '---------------------------------------------------------------------------------------------------------------------------------
                 txtStatus.Text = clsCommon.fcnGetStatus_S_Trx(objTBLTRANSACTIONMSG_ORG.ID, "TBLTRANSACTIONMSG_ORG")         '  Yeu cau xac nhan
-                lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.O_CI_ID), TBLCI_LIST)
+                lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.O_CI_ID)
                 txtO_CI_Code.Text = lobjTBLCI_LIST.CI_CODE            ' Ma chi nhanh gui
                 lblO_CI_Name.Text = lobjTBLCI_LIST.CI_NAME            '(Ten Chi nhanh gui)
-                lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.R_CI_ID), TBLCI_LIST)
+                lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.R_CI_ID)
                 txtR_CI_Code.Text = lobjTBLCI_LIST.CI_CODE            ' Ma chi nhanh nhan
                 lblR_CI_Name.Text = lobjTBLCI_LIST.CI_NAME            '(Ten Chi nhanh nhan)
                 subUpdateUI(CitadDBAction.READ)               ' show ket qua nhung chua thao tac tra loi lan nao
                 Exit Sub
             End If
-            objAuth_DebitX = CType(lstrPRE_AUTH_DEBITX.Item(0), TBLPRE_AUTH_DEBITX)
+            objAuth_DebitX = lstrPRE_AUTH_DEBITX.Item(0)
             '---------------------------------------------------------------------------------------------------------------------------
             ' Kiem tra thong diep Duyet tra loi hay tu choi tra loi 
             '-------------------------------------------------------------------------------------------------------------------------
-            lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objAuth_DebitX.O_CI_ID), TBLCI_LIST)
+            lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objAuth_DebitX.O_CI_ID)
             txtO_CI_Code.Text = lobjTBLCI_LIST.CI_CODE          ' Ma chi nhanh gui
             lblO_CI_Name.Text = lobjTBLCI_LIST.CI_NAME          '(Ten Chi nhanh gui)
-            lobjTBLCI_LIST = CType(mdlTBLCI_LIST.GetById(objAuth_DebitX.R_CI_ID), TBLCI_LIST)
+            lobjTBLCI_LIST = mdlTBLCI_LIST.GetById(objAuth_DebitX.R_CI_ID)
             txtR_CI_Code.Text = lobjTBLCI_LIST.CI_CODE          ' Ma chi nhanh nhan
             lblR_CI_Name.Text = lobjTBLCI_LIST.CI_NAME          '(Ten Chi nhanh nhan)
             Select Case objAuth_DebitX.ID.Substring(0, 2)
@@ -364,7 +364,7 @@ Partial Public Class PAD_Approve
         strSQL = strSQL & " WHERE SERIAL_NO_ORG = '" & Replace(objOrg.SERIAL_NO, "'", "''") & "' "
         strSQL = strSQL & "     AND TRX_DATE_ORG = '" & Replace(objOrg.TRX_DATE, "'", "''") & "' "
         strSQL = strSQL & "     AND O_CI_ID_ORG = " & objOrg.O_CI_ID.ToString()
-        Dim lstrDebitx As List(Of TBLPRE_AUTH_DEBITX) = CType(mdlTBLPRE_AUTH_DEBITX.GetByQueryString(strSQL), List(Of TBLPRE_AUTH_DEBITX))
+        Dim lstrDebitx As List(Of TBLPRE_AUTH_DEBITX) = mdlTBLPRE_AUTH_DEBITX.GetByQueryString(strSQL)
         If lstrDebitx.Count = 0 Then
             Return ""
         End If
