@@ -1285,7 +1285,7 @@ Partial Class DetailCancel
             mstrFIELDs(20) = "dataSoTienBangChu"
             ' A non-numeric AMOUNT prints an empty amount in words rather than failing. Vietnamese
             ' uses the default wording with "đồng"; any other language uses "ENGLISH" with "VNĐ".
-            If IsNumeric(CType(objDS.Tables(0).Rows(0).Item("AMOUNT").ToString(), String)) Then
+            If IsNumeric(objDS.Tables(0).Rows(0).Item("AMOUNT").ToString()) Then
                 If Session("gstrlanguage") = "vi-VN" Then
                     mstrREPLACEs(20) = clsCommon.fcnFormatMoneyChar(NumberToChar.NumberToChar.fcnToChar(Decimal.Parse(objDS.Tables(0).Rows(0).Item("AMOUNT").ToString))) + " " + "đồng"
 

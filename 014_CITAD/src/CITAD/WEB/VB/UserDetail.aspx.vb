@@ -140,7 +140,7 @@ Public Class UserDetail
         Dim vKey As String = hidUserID.Value
         Dim vMOLAP_RECORD As Double
 
-        vMOLAP_RECORD = CType(clsCommon.fcnGetENVControl("PERIOD_TIME_CHANGE"), String)
+        vMOLAP_RECORD = clsCommon.fcnGetENVControl("PERIOD_TIME_CHANGE")
         Dim vRecordCount As Double = 0.0
         Try
             vRecordCount = CType(txtPERIOD.Text, Double)
@@ -595,14 +595,14 @@ Public Class UserDetail
 
                         If objListUserGroup.Count > 0 Then
                             Dim objUserGroup As New TBLUSER_GROUP
-                            Dim objUserGroupID As New TBLUSER_GROUP.DomainObjectID(strCurrentID, CType(lngGroupID, Int64))
+                            Dim objUserGroupID As New TBLUSER_GROUP.DomainObjectID(strCurrentID, lngGroupID)
 
                             objUserGroup.USED = "0"
                             objUserGroup = m_mdl_UserGroup.GetById(objUserGroupID)
                             m_mdl_UserGroup.SaveOrUpdate(objUserGroup)
                         Else
                             Dim objUserGroup As New TBLUSER_GROUP
-                            Dim objUserGroupID As New TBLUSER_GROUP.DomainObjectID(strCurrentID, CType(lngGroupID, Int64))
+                            Dim objUserGroupID As New TBLUSER_GROUP.DomainObjectID(strCurrentID, lngGroupID)
 
                             objUserGroup.USED = "0"
                             objUserGroup = New TBLUSER_GROUP(objUserGroupID)
