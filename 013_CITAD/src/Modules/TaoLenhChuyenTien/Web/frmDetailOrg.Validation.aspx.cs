@@ -1203,8 +1203,7 @@ namespace CITAD.Modules.TaoLenhChuyenTien.Web
 
                 #endregion // "Thong tin khac"
 
-                bool v_isReturn = o_arrErr.Count == 0 ? true : false;
-                return v_isReturn;
+                return o_arrErr.Count == 0 ? true : false;
             }
             catch (Exception ex)
             {

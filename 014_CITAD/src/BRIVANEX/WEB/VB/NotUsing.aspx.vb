@@ -427,8 +427,7 @@ Public Class NotUsing
             Dim day As String = txtdate.Substring(0, 2)
             Dim month As String = txtdate.Substring(3, 2)
             Dim year As String = txtdate.Substring(6, 4)
-            Dim date1 As String = year & month & day
-            Return date1
+            Return year & month & day
 
         Catch ex As Exception
             Throw ex

@@ -352,8 +352,7 @@ Partial Public Class PasswordExpire
     Public Function getdatesystem() As DateTime
         Try
             ' gstrCI_Date holds the business date as yyyyMMdd text. Any other format throws.
-            Dim dt As DateTime = DateTime.ParseExact(Application.Item("gstrCI_Date").ToString, "yyyyMMdd", New DateTimeFormatInfo())
-            Return dt
+            Return DateTime.ParseExact(Application.Item("gstrCI_Date").ToString, "yyyyMMdd", New DateTimeFormatInfo())
         Catch ex As Exception
             Throw ex
         End Try

@@ -699,8 +699,7 @@ namespace BRIVANEX.Modules.TaoLenhHoanChuyen.Web
 
         private string fcnFormatDateToString(string strDate)
         {
-            string strHour = Application["gstrCI_Date"].ToString().Substring(6, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(4, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(0, 4);
-            return strHour;
+            return Application["gstrCI_Date"].ToString().Substring(6, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(4, 2) + "/" + Application["gstrCI_Date"].ToString().Substring(0, 4);
         }
 
         private void prcViewTransaction(string strRelation_No)
