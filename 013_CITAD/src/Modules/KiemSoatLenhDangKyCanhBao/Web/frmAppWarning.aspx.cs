@@ -791,9 +791,9 @@ namespace CITAD.Modules.KiemSoatLenhDangKyCanhBao.Web
 
                     CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID id = new CITAD.Core.Domain.TBLMESSAGE_QUEUE.DomainObjectID(CurrentMSG_Key, strTRX_TYPE);
 
-                    CITAD.Core.Domain.TBLMESSAGE_QUEUE tblPokemon = msgQueueDAL.GetById(id);
+                    CITAD.Core.Domain.TBLMESSAGE_QUEUE objMsgQueue = msgQueueDAL.GetById(id);
 
-                    msgQueueDAL.Delete(tblPokemon);
+                    msgQueueDAL.Delete(objMsgQueue);
 
                     btnApprove.Enabled = false;
                     btnReject.Enabled = false;
