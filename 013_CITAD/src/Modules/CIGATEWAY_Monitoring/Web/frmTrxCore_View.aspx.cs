@@ -306,7 +306,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 this.txtRV_Name.Text = rowTrx["RV_NAME"].ToString();
                 // RV_CODE is looked up as a bank code. When no bank matches, the raw code is shown
                 // with no name.
-                if (rowTrx["RV_CODE"].ToString() + "" != "")
+                if (rowTrx["RV_CODE"].ToString() != "")
                 {
                     TBLCI_LISTModule _moduleCICODE1 = new TBLCI_LISTModule();
                     List<TBLCI_LIST> _listCICODE1 = _moduleCICODE1.GetByQueryString("FROM TBLCI_LIST WHERE CI_CODE = '" + rowTrx["RV_CODE"].ToString().Replace("'", "''") + "'");
@@ -350,7 +350,7 @@ namespace CITAD.Modules.CIGATEWAY_Monitoring.Web
                 // When OPERT2 is not a known TBLOPERATION2 code, it is read as an interbank market
                 // deal type, and REFERENCE is taken apart into the deal fields instead of being
                 // shown as-is.
-                if (rowTrx["OPERT2"].ToString() + "" != "")
+                if (rowTrx["OPERT2"].ToString() != "")
                 {
                     this.txtEIS_OP2.Text = rowTrx["OPERT2"].ToString();
                     TBLOPERATION2Module _module2 = new TBLOPERATION2Module();

@@ -348,7 +348,7 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                     txtRV_Name.Text = dstData.Tables[0].Rows[0]["RV_NAME"].ToString();
                     // RV_CODE is resolved against the bank list by CI_CODE. If no bank matches,
                     // the raw code is shown with no name.
-                    if (dstData.Tables[0].Rows[0]["RV_CODE"].ToString() + "" != "")
+                    if (dstData.Tables[0].Rows[0]["RV_CODE"].ToString() != "")
                     {
 
                         TBLCI_LISTModule mdlCI_LIST = new TBLCI_LISTModule();
@@ -382,13 +382,13 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                     txtContent.Text = dstData.Tables[0].Rows[0]["CONTENT"].ToString();
 
 
-                    if (dstData.Tables[0].Rows[0]["OPERT1"].ToString() + "" != "")
+                    if (dstData.Tables[0].Rows[0]["OPERT1"].ToString() != "")
                     {
                         txtEIS_OP1.Text = dstData.Tables[0].Rows[0]["OPERT1"].ToString();
                         lblEIS_OP1Name.Text = clsCommon.fcnGetOperationName(dstData.Tables[0].Rows[0]["OPERT1"].ToString(), 1);
                     }
 
-                    if (dstData.Tables[0].Rows[0]["OPERT2"].ToString() + "" != "")
+                    if (dstData.Tables[0].Rows[0]["OPERT2"].ToString() != "")
                     {
                         txtEIS_OP2.Text = dstData.Tables[0].Rows[0]["OPERT2"].ToString();
 
@@ -466,7 +466,7 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                     }
 
                     txtFee_Flag.Text = dstData.Tables[0].Rows[0]["FEE_FLAG"].ToString();
-                    if (dstData.Tables[0].Rows[0]["FEE_CI_ID"].ToString() + "" != "")
+                    if (dstData.Tables[0].Rows[0]["FEE_CI_ID"].ToString() != "")
                     {
                         objTBLCI_LIST = mdlCI_LIST.GetById(long.Parse(dstData.Tables[0].Rows[0]["FEE_CI_ID"].ToString()));
                         txtFee_CI_Code.Text = objTBLCI_LIST.CI_CODE;
@@ -822,7 +822,7 @@ namespace CITAD.Modules.HienThiNoiDungLenhChuyentien.Web
                     txtFee_Flag.Text = objTBLTRANSACTIONMSG_ORG.FEE_FLAG;
                     // FEE_CI_ID is nullable, and a null value turns into "" here, so the fee bank
                     // lookup is skipped.
-                    if (objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.ToString() + "" != "")
+                    if (objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.ToString() != "")
                     {
                         objTBLCI_LIST = mdlCI_LIST.GetById(objTBLTRANSACTIONMSG_ORG.FEE_CI_ID.Value);
                         txtFee_CI_Code.Text = objTBLCI_LIST.CI_CODE;

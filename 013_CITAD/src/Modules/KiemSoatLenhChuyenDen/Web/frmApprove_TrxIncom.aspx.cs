@@ -1041,8 +1041,8 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
                     {
                         strE_Sign = "";
                         strMessKey = "";
-                        strE_Sign = grvListTrx.DataKeys[grvrow.RowIndex]["E_SIGN"].ToString() + "";
-                        strMessKey = grvListTrx.DataKeys[grvrow.RowIndex]["MSG_KEY"].ToString() + "";
+                        strE_Sign = grvListTrx.DataKeys[grvrow.RowIndex]["E_SIGN"].ToString();
+                        strMessKey = grvListTrx.DataKeys[grvrow.RowIndex]["MSG_KEY"].ToString();
                         strCERT_ID = strE_Sign.Substring(186, 8);
                         string strSign = strE_Sign.Substring(0, 172);
                         string strESIGN_MESS = clsCommon.fcnMakeESIGN_CONTENT(strMessKey);
@@ -1629,8 +1629,8 @@ namespace CITAD.Modules.KiemSoatLenhChuyenDen.Web
 
                     iRow = iRow + 1;
 
-                    strMsg_key = dtRow["MSG_KEY"].ToString() + "";
-                    strSign = dtRow["E_SIGN"].ToString() + "";
+                    strMsg_key = dtRow["MSG_KEY"].ToString();
+                    strSign = dtRow["E_SIGN"].ToString();
                     strSERIAL_NO = dtRow["SERIAL_NO"].ToString();
                     strMAC = dtRow["MAC"].ToString();
 

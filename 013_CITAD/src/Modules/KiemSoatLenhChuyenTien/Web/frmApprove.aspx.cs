@@ -945,8 +945,8 @@ namespace CITAD.Modules.KiemSoatLenhChuyenTien.Web
                     strCER_STATUS = "1";
 
                     i++;
-                    strMSG = row["MSG_KEY"].ToString() + "";
-                    strESIGN = row["E_SIGN"].ToString() + "";
+                    strMSG = row["MSG_KEY"].ToString();
+                    strESIGN = row["E_SIGN"].ToString();
 
                     strSerNo = row["SERIAL_NO"].ToString();
                     strMAC = row["MAC"].ToString();

@@ -344,7 +344,7 @@ namespace CITAD.Web.Modules.HienThiNoiDungYeuCauHoanChuyen
                 txtRV_Name_Org.Text = dtbrow["RV_NAME_ORG"].ToString();
                 // When the receiver code is not found in TBLCI_LIST, the raw code is still shown
                 // with an empty name.
-                if (dtbrow["RV_CODE_ORG"].ToString() + "" != "")
+                if (dtbrow["RV_CODE_ORG"].ToString() != "")
                 {
                     TBLCI_LISTModule mdlCI_List = new global::CITAD.Data.TBLCI_LISTModule();
                     List<TBLCI_LIST> lstCI_List = mdlCI_List.GetByQueryString("FROM TBLCI_LIST WHERE CI_CODE = '" + dtbrow["RV_CODE_ORG"].ToString().Replace("'", "''") + "'");
