@@ -608,8 +608,8 @@ Public Class Audit
 
                 End If
             ElseIf i_strItemValue = "mnuPrint" Then
-                ' Print validates the date but has no length check, so a short date reaches the
-                ' Substring calls in fcnDieuKienLoc.
+                ' Print validates the date. fcnValidDate admits only dd/MM/yyyy, so the Substring
+                ' calls in fcnDieuKienLoc always get ten characters.
                 If clsCommon.fcnValidDate(txtngaygd.Text) Then
                     Call fcnPrint()
                     Call subSetControls()
