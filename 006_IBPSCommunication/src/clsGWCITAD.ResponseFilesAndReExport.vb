@@ -498,22 +498,18 @@ Partial Public Class clsGWCITAD
             subConnectDB(C_CICONFIGFILE, objDAL)
             Dim dt As DataTable = DB2Table("TBLTRANSACTIONMSG_ORG", "TRX_DATE='" & Replace(sTrx_Date.Trim, "'", "''") & "' and O_CI_ID = '" & Replace(sO_CI_ID.Trim, "'", "''") & "' and Serial_no = '" & Replace(sSerialNo, "'", "''") & "'", objDAL)
             If dt Is Nothing Then
-                If Not objDAL Is Nothing Then objDAL.Dispose()
                 Return -1
             End If
             If dt.Rows.Count = 0 Then
-                If Not objDAL Is Nothing Then objDAL.Dispose()
                 Return 0
-            End If
-            If Not objDAL Is Nothing Then
-                objDAL.Dispose()
             End If
             sRelationNo = obj2String(dt.Rows(0)("RELATION_NO"))
             Return dt.Rows.Count
         Catch ex As Exception
             Common.CommonUsing.subWriteLog("Gateway", "Serial2Relation", ex.Message)
-            If Not objDAL Is Nothing Then objDAL.Dispose()
             Throw ex
+        Finally
+            If Not objDAL Is Nothing Then objDAL.Dispose()
         End Try
 
     End Function
