@@ -239,6 +239,7 @@ Partial Public Class frmCommunication
                     Next
                     sErrCode = ""
                     bUpdateSucc = True
+                    sRecordCount = "N"
                     ' "00" means it decrypted but had no records, "01" means it decrypted with
                     ' records to load, and "02" means decryption failed. Any other code matches no
                     ' case, so the file stays in the download folder with its status unchanged.

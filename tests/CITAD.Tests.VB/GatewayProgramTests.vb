@@ -147,6 +147,38 @@ Public Class GatewayProgramTests
     End Sub
 
     <Fact>
+    Public Sub FileWithoutRecordsIsNotGivenTheCountOfTheFileBefore()
+        ' Two province-list files in one pass (subProcessFile): the one it meets first has a
+        ' record, the other only its header and trailer.
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sDir As String = CStr(Field("gFileDownloadDir"))
+        Directory.CreateDirectory(sDir)
+        Dim names() As String = {"A", "B"}.Select(Function(s) "RPRO12" & sDate & Now.ToString("HHmmss") & s & ".dat").ToArray()
+        For Each sName As String In names
+            File.WriteAllText(Path.Combine(sDir, sName), "")
+        Next
+        ' The order in which the pass lists them; the contents are written into them afterwards.
+        names = New DirectoryInfo(sDir).GetFiles().Select(Function(f) f.Name).ToArray()
+        Dim sId As String = "T" & Now.ToString("fff")
+        Try
+            For i As Integer = 0 To 1
+                Dim sHead As String = "01" & "00000001" & Space(12) & "01202001" & names(i).PadRight(25) & sDate & "0000000" & (1 - i)
+                m_server.PutFile(names(i), sHead, If(i = 0, New String() {sId & "Tinh thu nghiem".PadRight(50)}, New String() {}), "09" & sHead.Substring(2), "KEY" & sId)
+                File.WriteAllText(Path.Combine(sDir, names(i)), File.ReadAllText(Path.Combine(m_server.Dir, "ftp", names(i))))
+                Sql("INSERT INTO TBLFILE_LIST (TRX_FILE_NAME, FILE_STATUS, RECORD_COUNT, FILE_KEY) VALUES (:p0, '00', 'N', :p1)", names(i), "KEY" & sId)
+            Next
+            m_frm.subProcessFile()
+            Assert.Equal("1", Sql("SELECT RECORD_COUNT FROM TBLFILE_LIST WHERE TRX_FILE_NAME = :p0", names(0)))
+            Assert.Equal("N", Sql("SELECT RECORD_COUNT FROM TBLFILE_LIST WHERE TRX_FILE_NAME = :p0", names(1)))
+        Finally
+            Sql("DELETE FROM TBLPROVINCE_LIST WHERE PROVINCE_ID = :p0", sId)
+            For Each t As String In New String() {"TBLFILE_LIST", "TBLHEADERFILE", "TBLTRAILERFILE"}
+                Sql("DELETE FROM " & t & " WHERE TRX_FILE_NAME IN (:p0, :p1)", names(0), names(1))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UserBackupWithDeleteKeepsTheUsers()
         ' The user-administration backup with "delete after backup" saves TBLUSER but leaves it in
         ' place, as the older backup path does.
