@@ -191,6 +191,7 @@ Partial Public Class frmCommunication
             ' Sending starts only with an RPC connection, sending enabled and at least one queued
             ' message.
             If isConnectRPC And isProcessSend And dgvMsgQueue.RowCount > 0 Then
+                isProcessSend = False
                 mThreadProcessSend = New Thread(AddressOf subSendMessage)
                 mThreadProcessSend.Start()
             End If
