@@ -509,8 +509,9 @@ Partial Public Class objCom
 
                                     If strTableName = "TBLTRANSACTIONMSG_ORG" Then
 
-                                        dtDataTrx.Rows(0)("BALANCE_TIME") = strTrxTime
-                                        dtDataTrx.Rows(0)("RESPONSE_CODE") = strRspCode
+                                        ' The row takes the values as received, without the quotes doubled for SQL.
+                                        dtDataTrx.Rows(0)("BALANCE_TIME") = strTrxTime.Replace("''", "'")
+                                        dtDataTrx.Rows(0)("RESPONSE_CODE") = strRspCode.Replace("''", "'")
                                         dtDataTrx.Rows(0)("GTW_FLAG") = "0"
 
                                     End If

@@ -8,7 +8,8 @@ Imports IBPSCommunication
 ''' The seeded message layouts and file kinds (TBLTRANSACTIONMESSAGEFORMAT, TBLFILE_INFO) as the
 ''' gateway program's jobs read them: a letter is sent with its content, the files the central
 ''' server offers (a day's data file, a compare file with its totals, a warning file) end as rows,
-''' "Tạo lệnh" makes a citizen-budget message, and the Backup dialog backs up the kinds it lists and restores them.
+''' "Tạo lệnh" makes a citizen-budget message, a send result is stored with the MAC of its row,
+''' and the Backup dialog backs up the kinds it lists and restores them.
 ''' </summary>
 Partial Public Class GatewayProgramTests
 
@@ -76,6 +77,30 @@ Partial Public Class GatewayProgramTests
             Sql("DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0", sKey)
             Sql("DELETE FROM TBLLETTER_MSG WHERE MSG_KEY = :p0", sKey)
             Sql("DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", "LFO4" & sSerial)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResultWithAQuoteInItsResponseCodeIsStoredAndSealed()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sSerial As String = Now.ToString("HHmmssff")
+        Dim sKey As String = "LFO6" & sSerial
+        Sql("INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_STATUS, PROCESS) VALUES (:p0, '0200', '101001', :p1, :p2, 1202001, 1101014, '000000000000000', '8')", sKey, sDate, sSerial)
+        Sql("INSERT INTO TBLMESSAGE_QUEUE (MSG_KEY, TRX_TYPE, SERIAL_NO, TRX_DATE, PROCESS, PRIORITY, SQ, R_CI_ID) VALUES (:p0, '101001', :p1, :p2, 'S', 2, :p3, 1101014)", sKey, sSerial, sDate, sDate & "000001")
+        ' The reply as the central server returns it: type at 9, date at 19, sender at 53, response code at 66, serial at 84.
+        Dim sData As New StringBuilder(Space(200))
+        For Each f As Tuple(Of Integer, String) In {Tuple.Create(9, "101001"), Tuple.Create(19, sDate), Tuple.Create(53, "1202001 "), Tuple.Create(66, "1'00"), Tuple.Create(84, sSerial)}
+            sData.Remove(f.Item1 - 1, f.Item2.Length).Insert(f.Item1 - 1, f.Item2)
+        Next
+        Dim dtRet As New DataTable
+        dtRet.Columns.Add("DATA") : dtRet.Rows.Add(sData.ToString())
+        Try
+            objCom.subUpdateResultMsg(dtRet, CType(Field("clsDAL"), DBTools.DAL))
+            Assert.Equal("1'00", Sql("SELECT RESPONSE_CODE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", sKey))
+            Assert.Equal(objCom.fcnCreateMAC(objCom.fcnMakeMessage(sKey, CType(Field("clsDAL"), DBTools.DAL)) & "000000000000000" & "8"), Sql("SELECT MAC FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", sKey))
+        Finally
+            Sql("DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0", sKey)
+            Sql("DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = :p0", sKey)
         End Try
     End Sub
 
