@@ -73,6 +73,9 @@ Partial Public Class GatewayProgramTests
             Dim sSent As String = String.Join("", Directory.GetFiles(Path.Combine(m_server.Dir, "received"), "*_LM.call").Select(Function(f) File.ReadAllText(f)))
             Assert.Contains("101001" & sDate & "1202001 " & sSerial & "Kiem tra lenh " & sSerial, sSent)
             Assert.Equal("0000", Sql("SELECT RESPONSE_CODE FROM TBLLETTER_MSG WHERE MSG_KEY = :p0", sKey))
+            ' The original's participant codes, each by its own bank.
+            Dim row As DataRow = objCom.fcnGetDataTrx(sKey, CType(Field("clsDAL"), DBTools.DAL))
+            Assert.Equal("01202001/01101014", row("O_CI_CODE_ORG").ToString() & "/" & row("R_CI_CODE_ORG").ToString())
         Finally
             Sql("DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = :p0", sKey)
             Sql("DELETE FROM TBLLETTER_MSG WHERE MSG_KEY = :p0", sKey)
