@@ -126,8 +126,10 @@ Partial Public Class GatewayProgramTests
         Try
             Assert.Equal("1202001/2500000/1000", Sql("SELECT R_CI_ID || '/' || AMOUNT || '/' || RESPONSE_CODE FROM TBLHV_COMPARE WHERE TRX_FILE_NAME = :p0", sName))
             Assert.Equal("1/2500000", Sql("SELECT TRX_COUNT || '/' || AMOUNT FROM TBLHV_COMPARE_COLLECT WHERE TRX_FILE_NAME = :p0", sTotals))
+            ' An order with no original here is added to the messages in their own columns.
+            Assert.Equal("0200/201001", Sql("SELECT MSG_TYPE || '/' || TRX_TYPE FROM TBLTRANSACTIONMSG_ORG WHERE TRX_FILE_NAME = :p0", sName))
         Finally
-            Forget(sName, "TBLHV_COMPARE")
+            Forget(sName, "TBLHV_COMPARE", "TBLTRANSACTIONMSG_ORG")
             Forget(sTotals, "TBLHV_COMPARE_COLLECT")
         End Try
     End Sub
