@@ -148,7 +148,10 @@ namespace CITAD.Tests
             Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = '' WHERE MENU_ID = 80");
             try
             {
-                Assert.Contains("disabled", Regex.Match(m_objSite.Send("Modules/Config/Config.aspx", null), "<input[^>]*" + Regex.Escape(C_strSave) + "[^>]*>").Value);
+                string strPage = m_objSite.Send("Modules/Config/Config.aspx", null);
+                Assert.Contains("disabled", Regex.Match(strPage, "<input[^>]*" + Regex.Escape(C_strSave) + "[^>]*>").Value);
+                // The gateway's are not saved either: a save would try the database given and answer MORG130 (none listens there).
+                Assert.DoesNotContain("MORG130", m_objSite.Send("Modules/Config/Config.aspx", Form(strPage, Field + "txtDatabaseGTW=127.0.0.1:3399/CITADGW", Field + "btnSaveGTW=x")));
             }
             finally
             {

@@ -230,6 +230,7 @@ namespace CITAD.Web.Modules.Config
                     btnSave.Enabled = false;
                 else
                     btnSave.Enabled = true;
+                btnSaveGTW.Enabled = btnSave.Enabled;
             }
         }
 
@@ -249,6 +250,10 @@ namespace CITAD.Web.Modules.Config
 
         protected void btnSave_Click(object sender, EventArgs e)
         {
+            // The right is read again on the click, which reaches the server even from a
+            // disabled button.
+            subLoadButtons();
+            if (!btnSave.Enabled) return;
             if (cboDbType.SelectedIndex != 1)
             {
                 if (txtServer.Text == "")
@@ -263,6 +268,8 @@ namespace CITAD.Web.Modules.Config
 
         protected void btnSaveGTW_Click(object sender, EventArgs e)
         {
+            subLoadButtons();
+            if (!btnSaveGTW.Enabled) return;
             if (cboDbTypeGTW.SelectedIndex != 1)
             {
                 if (txtServerGTW.Text == "")
