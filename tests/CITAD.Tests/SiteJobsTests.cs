@@ -77,6 +77,29 @@ namespace CITAD.Tests
         }
 
         [Fact]
+        public void OperationTypeDetailsOpenedByTheirAddressKeepTheRightsOfTheirLists()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            foreach (int intMenu in new[] { 8, 9 })
+            {
+                string strPath = "Modules/LoaiNghiepVu/frmOperation" + (intMenu - 7) + "Detail.aspx", strPage;
+                string strRight = Scalar(CitadDb, "SELECT ACTION_RIGHT FROM TBLMENU_GROUP WHERE MENU_ID = @m", "@m", intMenu.ToString());
+                Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = 'EDIT|' WHERE MENU_ID = @m", "@m", intMenu.ToString());
+                try
+                {
+                    // A new code needs the NEW right; without the menu the page is not reached.
+                    Assert.Contains("disabled", Regex.Match(m_objSite.Send(strPath, null), "<input[^>]*name=\"" + Regex.Escape(Field) + "btnSave\"[^>]*>").Value);
+                    Exec(CitadDb, "UPDATE TBLMENU_GROUP SET USED = '0' WHERE MENU_ID = @m", "@m", intMenu.ToString());
+                    Assert.EndsWith("Default.aspx", m_objSite.Send(strPath, null, out strPage));
+                }
+                finally
+                {
+                    Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r, USED = '1' WHERE MENU_ID = @m", "@r", strRight, "@m", intMenu.ToString());
+                }
+            }
+        }
+
+        [Fact]
         public void CumulativeEntryAnswersAClearedDateAndAnAmountTypedWrong()
         {
             const string C_strPage = "Modules/NhapLuyKe/NhapLuyKe.aspx";

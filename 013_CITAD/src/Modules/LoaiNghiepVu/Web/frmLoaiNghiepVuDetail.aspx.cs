@@ -19,13 +19,31 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
         {
             if (!Page.IsPostBack)
             {
+                subSetAction();
                 if (Session[C_OperationID] != null)
                 {
-                    subSetAction();
                     hidOperationID.Value = (string)Session[C_OperationID];
                     subShowRecord(hidOperationID.Value);
                     Session.Remove(C_OperationID);
                 }
+            }
+        }
+
+        private void Page_PreLoad(object sender, EventArgs e)
+        {
+            // Check access
+            try
+            {
+                int intMaNghiepVu = 9;
+                string strMenuAccess = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
+                if (!strMenuAccess.Contains("," + intMaNghiepVu + ","))
+                {
+                    Response.Redirect("~/Default.aspx");
+                }
+            }
+            catch (Exception)
+            {
+                Response.Redirect("~/Default.aspx");
             }
         }
 
@@ -40,6 +58,12 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
             if (strAction.IndexOf("NEW") < 0)
             {
                 this.btnSave.Enabled = false;
+            }
+
+            // A stored code opens for editing, which takes the EDIT right in place of NEW.
+            if (Session[C_OperationID] == null)
+            {
+                return;
             }
 
             if (strAction.IndexOf("EDIT") < 0)

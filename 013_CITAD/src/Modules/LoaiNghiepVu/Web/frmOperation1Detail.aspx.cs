@@ -35,6 +35,8 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
             if (strRetVal.IndexOf("NEW") < 0) { this.btnSave.Enabled = false; }
             if (strRetVal.IndexOf("NEW") > -1) { this.btnSave.Enabled = true; }
 
+            // A stored code opens for editing, which takes the EDIT right in place of NEW.
+            if (Session[C_OperationID] == null) return;
             if (strRetVal.IndexOf("EDIT") < 0) { this.btnSave.Enabled = false; }
             if (strRetVal.IndexOf("EDIT") > -1) { this.btnSave.Enabled = true; }
         }
@@ -162,16 +164,33 @@ namespace CITAD.Modules.LoaiNghiepVu.Web
         {
             if (!Page.IsPostBack)
             {
+                subSetAction();
                 if (Session[C_OperationID] == null == false)
                 {
-                    subSetAction();
-
                     hidOperationID.Value = (string)Session[C_OperationID];
 
                     subShowRecord(hidOperationID.Value);
 
                     Session.Remove(C_OperationID);
                 }
+            }
+        }
+
+        private void Page_PreLoad(object sender, EventArgs e)
+        {
+            // Check access
+            try
+            {
+                int iFunctionID = 8;
+                string strAccessRight = "," + clsCommon.fcnGetMenuAccess((string)Session["gstrLoginID"]) + ",";
+                if (!strAccessRight.Contains("," + iFunctionID + ","))
+                {
+                    Response.Redirect("~/Default.aspx");
+                }
+            }
+            catch (Exception)
+            {
+                Response.Redirect("~/Default.aspx");
             }
         }
 
