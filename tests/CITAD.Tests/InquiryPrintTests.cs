@@ -43,6 +43,32 @@ namespace CITAD.Tests
         }
 
         [Fact]
+        public void PrintedLettersAreNotOfferedForPrintWithoutTheReprintRight()
+        {
+            string strSerial = (DateTime.Now.Ticks % 1000000).ToString("000000");
+            Environment.SetEnvironmentVariable("PRINT_TEST_SERIAL", strSerial);
+            for (int i = 1; i <= 2; i++) SaveSentTransfer(strSerial + "0" + i, GlobalDate(), "TS" + strSerial + i, 1101014, "0000", null);
+            DatabaseTests.Run(SaveLetters);
+            Exec(CitadDb, "UPDATE TBLTRANSACTIONMSG_ORG SET TRX_STATUS = '000000010011000' WHERE MSG_KEY LIKE @k", "@k", "LFO4" + strSerial + "%");
+            // The reprint right is menu 28, which the seed gives through the service rights.
+            const string C_strRight = "UPDATE TBLGROUP_RIGHT SET USED = @u WHERE RIGHT_ID IN (SELECT RIGHT_ID FROM TBLMENU_SERVICE WHERE MENU_ID = 28)";
+            Exec(CitadDb, C_strRight, "@u", "0");
+            try
+            {
+                SiteClient objSite = new SiteClient();
+                objSite.LogIn("admin", "citad123");
+                string strPage = objSite.Send(C_strPage, Form(objSite.Send(C_strPage, null), "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "Print=rdbPrinted", Field + "txtSoHieuGD=TS" + strSerial));
+                Assert.Contains("TS" + strSerial + "1", strPage);
+                // Neither Print (item 1) nor Reprint (2) is offered.
+                Assert.DoesNotMatch("__doPostBack\\(&#39;" + Regex.Escape(Field) + "Menu1&#39;,&#39;[12]&#39;\\)", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, C_strRight, "@u", "1");
+            }
+        }
+
+        [Fact]
         public void ReceivedLettersAreListedWithARelationNumberTyped()
         {
             SiteClient objSite = new SiteClient();

@@ -543,13 +543,13 @@ namespace CITAD.Modules.InYeuCauTraSoat.Web
 					else
 					{
 						// Reprint is enabled only for users whose menu access list contains 28.
-						// Print stays enabled in both views.
+						// Print prints these printed rows again too, so it takes the same right.
 						int intTemp = 28;
 						// Both sides are wrapped in commas so the match is on a whole entry:
 						// ",128," does not match ",28,".
 						String grantMenu = "," + clsCommon.fcnGetMenuAccess((String)Session["gstrLoginID"]) + ",";
 
-						Menu1.Items[1].Enabled = true;
+						Menu1.Items[1].Enabled = grantMenu.Contains("," + intTemp + ",");
 						Menu1.Items[2].Enabled = grantMenu.Contains("," + intTemp + ",");
 					}
 
