@@ -1,4 +1,5 @@
 using System;
+using System.Text.RegularExpressions;
 using Xunit;
 using static CITAD.Tests.SiteClient;
 
@@ -31,6 +32,41 @@ namespace CITAD.Tests
             Assert.Contains("Dbmsg22", strPage);
 
             Assert.Contains("Giao dịch đi", new SiteClient().LogIn(strUser, "newpass99"));
+        }
+
+        [Fact]
+        public void NewGroupIsDeletedThroughTheList()
+        {
+            Assert.Equal("0", DeleteNewGroup(null));
+        }
+
+        /// <summary>
+        /// Admin ticks a new group with no users on Modules/TaoNhomNguoiSuDung/GroupList.aspx and
+        /// confirms its deletion, the group menu's rights set to the ones given (null: as seeded);
+        /// returns how many rows of the group are left.
+        /// </summary>
+        private static string DeleteNewGroup(string i_strRight)
+        {
+            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx";
+            SiteClient objSite = new SiteClient();
+            objSite.LogIn("admin", "citad123");
+            string strRight = Scalar(CitadDb, "SELECT ACTION_RIGHT FROM TBLMENU_GROUP WHERE MENU_ID = 14");
+            Exec(CitadDb, "DELETE FROM TBLGROUP WHERE GROUP_ID = 9901");
+            Exec(CitadDb, "INSERT INTO TBLGROUP (GROUP_ID, GROUP_NAME, IS_LOCKED) VALUES (9901, 'NHOMXOA', '0')");
+            Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r WHERE MENU_ID = 14", "@r", i_strRight ?? strRight);
+            try
+            {
+                string strPage = objSite.Send(C_strList, null);
+                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>NHOMXOA<", RegexOptions.Singleline);
+                Assert.True(m.Success);
+                objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", Field + "btnOKDelete=x"));
+                return Scalar(CitadDb, "SELECT COUNT(*) FROM TBLGROUP WHERE GROUP_ID = 9901");
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r WHERE MENU_ID = 14", "@r", strRight);
+                Exec(CitadDb, "DELETE FROM TBLGROUP WHERE GROUP_ID = 9901");
+            }
         }
     }
 }

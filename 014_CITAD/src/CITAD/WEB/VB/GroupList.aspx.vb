@@ -437,7 +437,7 @@ Partial Class GroupList
                     v_strUSER_ID = v_lstTBLUSER(v_index).ID.ToString
                     v_objTBLUSER_GROUP1 = New Global.CITAD.Core.Domain.TBLUSER_GROUP.DomainObjectID(v_strUSER_ID, v_intGroupID)
                     v_objTBLUSER_GROUP2 = v_objTBLUSER_GROUP.GetById(v_objTBLUSER_GROUP1)
-                    v_objTBLUSER_GROUP.Delete(v_objTBLUSER_GROUP2)
+                    If (Not v_objTBLUSER_GROUP2 Is Nothing) Then v_objTBLUSER_GROUP.Delete(v_objTBLUSER_GROUP2)
                 Next
             End If
 
