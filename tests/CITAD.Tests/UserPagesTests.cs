@@ -40,6 +40,12 @@ namespace CITAD.Tests
             Assert.Equal("0", DeleteNewGroup(null));
         }
 
+        [Fact]
+        public void GroupIsNotDeletedWithoutTheDeleteRight()
+        {
+            Assert.Equal("1", DeleteNewGroup("NEW|EDIT|"));
+        }
+
         /// <summary>
         /// Admin ticks a new group with no users on Modules/TaoNhomNguoiSuDung/GroupList.aspx and
         /// confirms its deletion, the group menu's rights set to the ones given (null: as seeded);

@@ -502,6 +502,7 @@ Partial Class GroupList
         Dim v_lstTBLUSER_GROUP As Generic.List(Of Global.CITAD.Core.Domain.TBLUSER_GROUP)
         Dim v_objTBLUSER_GROUPModule As TBLUSER_GROUPModule
 
+        If Not Menu1.Items(CInt(MENU_ITEM.DELETE)).Enabled Then Exit Sub
         Try
             m_objCITADSession.Clear()
             v_arrGroupNameError = New System.Collections.ArrayList()
