@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.IO;
 using System.Resources;
 using CITAD.Common;
@@ -110,6 +111,31 @@ namespace CITAD.Tests
             finally
             {
                 SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY = @k", "@k", C_strKey);
+            }
+        }
+
+        [Fact]
+        public void LetterOfATransferReadsTheTransfersBanksByTheirOwnCodes()
+        {
+            Assert.Equal("01202001/01101014", DatabaseTests.Run(ReadLetter));
+        }
+
+        /// <summary>A letter on a transfer from 1202001 to 1101014, read back by its key.</summary>
+        private static void ReadLetter()
+        {
+            const string C_strKey = "LMO6LETTER0001";
+            SiteClient.Exec(SiteClient.CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID) VALUES ('LFO4LETTER0001', '101001', '20260101', 'LE000001', 1202001, 1101014)");
+            SiteClient.Exec(SiteClient.CitadDb, "INSERT INTO TBLLETTER_MSG (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, TRX_TYPE_ORG, TRX_DATE_ORG, SERIAL_NO_ORG, O_CI_ID_ORG) " +
+                "VALUES (@k, '106001', '20260101', 'LE000001', 1202001, 1101014, '101001', '20260101', 'LE000001', 1202001)", "@k", C_strKey);
+            try
+            {
+                DataRow dr = clsCommon.fcnGetDataTrx(C_strKey);
+                AppDomain.CurrentDomain.SetData("result", dr["O_CI_CODE_ORG"] + "/" + dr["R_CI_CODE_ORG"]);
+            }
+            finally
+            {
+                SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLLETTER_MSG WHERE MSG_KEY = @k", "@k", C_strKey);
+                SiteClient.Exec(SiteClient.CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = 'LFO4LETTER0001'");
             }
         }
 
