@@ -2,8 +2,9 @@ Imports System.Data.OracleClient
 Imports Common.CommonUsing
 
 ''' <summary>
-''' Every method shares one connection and one command, so CommandText, Transaction and parameters
-''' left by one call carry into the next. Connect must run before any query.
+''' Every method shares one connection and one command, so CommandText and Transaction left by one
+''' call carry into the next; each query method first sets the command back to plain text with no
+''' parameters. Connect must run before any query.
 ''' </summary>
 Public Class Oracle
     Private WithEvents oConnection As New OracleConnection
@@ -78,6 +79,8 @@ Public Class Oracle
         Dim i_RecordsEffect As Integer = -1
 
         Try
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     StartTransaction()
@@ -113,6 +116,8 @@ Public Class Oracle
         Dim i_RecordsEffect As Integer = -1
 
         Try
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     StartTransaction()
@@ -144,6 +149,8 @@ Public Class Oracle
 
         Try
 
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     StartTransaction()
@@ -183,6 +190,8 @@ Public Class Oracle
         Dim i_RecordsEffect As Integer = -1
 
         Try
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     StartTransaction()
@@ -220,6 +229,8 @@ Public Class Oracle
             Dim oAdapter As New OracleDataAdapter
             Dim oTable As New DataTable
 
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             oCommand.CommandText = sSQL
             oAdapter.SelectCommand = oCommand
             oAdapter.Fill(oTable)
@@ -239,6 +250,8 @@ Public Class Oracle
             Dim oDataSet As New DataSet
             Dim i As Integer
 
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             For i = 0 To (UBound(sSQL))
                 Dim oTable As New DataTable
 
@@ -266,6 +279,8 @@ Public Class Oracle
             Dim i As Integer
 
             Dim oTable As DataTable
+            oCommand.CommandType = CommandType.Text
+            oCommand.Parameters.Clear()
             For i = 0 To (UBound(sSQL))
                 oTable = New DataTable
 
@@ -296,7 +311,7 @@ Public Class Oracle
 
             oCommand.CommandText = sStoredProcedureName
             ' The procedure is not run here. The StoredProcedure command type and the added
-            ' parameters stay on the shared command for every later call.
+            ' parameters stay on the shared command until the next query method clears them.
             oCommand.CommandType = CommandType.StoredProcedure
 
             For i = 0 To UBound(sSplitParametter)

@@ -58,6 +58,16 @@ Public Class DBToolsDALTests
     End Sub
 
     <Fact>
+    Public Sub OracleTextQueryRunsAfterStoredProcedureSetUp()
+        Dim dal As DBTools.DAL = NewDAL()
+        Dim ora As New DBTools.Oracle With {.DatabaseName = dal.DatabaseName, .UserName = dal.UserName, .Password = dal.Password}
+        ora.Connect()
+        ora.ExecStoredProcedure("P_ANY", "P1", "1", "1")
+        Assert.Equal("01202001", ora.ExecQuery("SELECT CI_CODE FROM TBLCI_LIST WHERE CI_ID = 1202001").Rows(0)(0).ToString())
+        ora.Disconnect()
+    End Sub
+
+    <Fact>
     Public Sub SqlTypeInLowerCaseGetsTheSqlServerConnectionString()
         Dim dal As New DBTools.DAL("sql")
         dal.ServerName = "DBSRV"
