@@ -357,6 +357,8 @@ Public Class MicrosoftSQLServer
         Dim blnRes As Boolean = False
         Dim Records As Integer = -1
         Try
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     Call StartTransaction()
@@ -397,6 +399,8 @@ Public Class MicrosoftSQLServer
 
         Dim Records As Integer = -1
         Try
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     Call StartTransaction()
@@ -425,6 +429,8 @@ Public Class MicrosoftSQLServer
         Dim blnRes As Boolean = False
         Dim Records As Integer = -1
         Try
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     Call StartTransaction()
@@ -469,6 +475,8 @@ Public Class MicrosoftSQLServer
         'thuc thi cua queries trc do 
         Dim Records As Integer = -1
         Try
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             If isUseCommit Then
                 Try
                     Call StartTransaction()
@@ -505,6 +513,8 @@ Public Class MicrosoftSQLServer
             Dim dataTable As DataTable
             dataAdapter = New SqlDataAdapter
             dataTable = New DataTable
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             Me.oCommand.CommandText = sSQL
             dataAdapter.SelectCommand = Me.oCommand
             dataAdapter.Fill(dataTable)
@@ -522,6 +532,8 @@ Public Class MicrosoftSQLServer
             dataAdapter = New SqlDataAdapter
             dataset = New DataSet
             Dim i As Integer
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             For i = 0 To UBound(sSQL)
                 Dim tbl As New DataTable
                 Me.oCommand.CommandText = sSQL(i)
@@ -544,6 +556,8 @@ Public Class MicrosoftSQLServer
             dataAdapter = New SqlDataAdapter
             dataset = New DataSet
             Dim i As Integer
+            Me.oCommand.CommandType = CommandType.Text
+            Me.oCommand.Parameters.Clear()
             For i = 0 To UBound(sSQL)
                 Dim tbl As New DataTable
                 Me.oCommand.CommandText = sSQL(i)
