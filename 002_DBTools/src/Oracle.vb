@@ -316,10 +316,10 @@ Public Class Oracle
 
             For i = 0 To UBound(sSplitParametter)
                 ' The three lists are matched by position. The type is the numeric OracleType
-                ' value, and each value string is used both as the parameter size (via CInt) and
-                ' as its value, so values must be integers. For example, "A|B", "x|y", "5|12"
-                ' gives A with size 5 and value "5". Lists shorter than the names list throw.
-                oCommand.Parameters.Add(New OracleParameter(sSplitParametter(i), CType(CInt(Val(sSplitVar(i))), OracleType), CInt(sSplitValue(i)))).Value = sSplitValue(i)
+                ' value, and each value string gives the parameter its value and, by its length,
+                ' its size. For example, "A|B", "x|y", "5|12" gives A with size 1 and value "5".
+                ' Lists shorter than the names list throw.
+                oCommand.Parameters.Add(New OracleParameter(sSplitParametter(i), CType(CInt(Val(sSplitVar(i))), OracleType), Len(sSplitValue(i)))).Value = sSplitValue(i)
             Next
             Return True
         Catch ex As Exception

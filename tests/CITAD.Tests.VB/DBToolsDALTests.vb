@@ -68,6 +68,11 @@ Public Class DBToolsDALTests
     End Sub
 
     <Fact>
+    Public Sub OracleStoredProcedureTakesATextValue()
+        Assert.True(New DBTools.Oracle().ExecStoredProcedure("P_ANY", "P1", "1", "ABC"))
+    End Sub
+
+    <Fact>
     Public Sub SqlTypeInLowerCaseGetsTheSqlServerConnectionString()
         Dim dal As New DBTools.DAL("sql")
         dal.ServerName = "DBSRV"
