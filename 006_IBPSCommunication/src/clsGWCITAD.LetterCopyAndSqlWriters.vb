@@ -190,7 +190,8 @@ Partial Public Class clsGWCITAD
     End Sub
 
     ''' <summary>
-    ''' Same flow as DB2DB_LETTER, but without the tblletter_msg MAC refresh after commit.
+    ''' Same flow as DB2DB_LETTER, but without the tblletter_msg MAC refresh after commit, and a
+    ''' missing target row is not inserted when ValidateFunction2 failed.
     ''' </summary>
     Private Sub DB2DB_LETTERX2GW(ByVal sTableName1 As String, _
                                   ByVal sPrimarykey1() As String, _
@@ -280,8 +281,10 @@ Partial Public Class clsGWCITAD
                             Else
                                 iResult = 0
                             End If
-                        Else
+                        ElseIf bResult2 Then
                             iResult = 1 'insert
+                        Else
+                            iResult = 0
                         End If
 
                         If Not ValidateFunction1 Is Nothing Then

@@ -321,7 +321,11 @@ Partial Public Class clsGWCITAD
                                 bIsCheckExised = 0 'update error: khi ghi log phai ghi acction la 2 chu ko phai la 0
                             End If
                         Else
-                            bIsCheckExised = 1 'add new
+                            If bValidateRow2 = True Then
+                                bIsCheckExised = 1 'add new
+                            Else
+                                bIsCheckExised = 0
+                            End If
                         End If
 
                         If Not ValidateFunction1 Is Nothing Then

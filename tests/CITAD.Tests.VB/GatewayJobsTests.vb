@@ -73,6 +73,23 @@ Public Class GatewayJobsTests
     End Sub
 
     <Fact>
+    Public Sub ReplyThatCannotBeSealedForTheGatewayStaysInCitad()
+        ' An approved reply to the bank that names no date of the letter it answers: the gateway
+        ' row can't be made, so none is written and the reply waits, not flagged as passed on.
+        Dim sKey As String = "LX" & Now.ToString("HHmmssfff")
+        Sql(m_db, "INSERT INTO TBLLETTER_MSGX (MSG_KEY, TRX_TYPE, TRX_DATE, SERIAL_NO, O_CI_ID, R_CI_ID, RESPONSE_CODE, TRX_STATUS, PROCESS, GTW_FLAG, MAC, LET_O_CI_ID, LET_SERIAL_NO, LET_TRX_TYPE) " &
+            "VALUES (:p0, '106002', :p1, :p2, 1301001, 1202001, '1000', '110001000000100', 7, '0', 'M', 1202001, '00000001', '106001')", sKey, Field("gTRX_DATE"), sKey.Substring(3))
+        Try
+            m_frm.subLetterCI2Core()
+            Assert.Equal(0, CInt(Sql(m_dbGW, "SELECT COUNT(*) FROM TBLLETTERMSGX_GTW WHERE SERIAL_NO = :p0", sKey.Substring(3))))
+            Assert.Equal("0", Sql(m_db, "SELECT GTW_FLAG FROM TBLLETTER_MSGX WHERE MSG_KEY = :p0", sKey))
+        Finally
+            Sql(m_db, "DELETE FROM TBLLETTER_MSGX WHERE MSG_KEY = :p0", sKey)
+            Sql(m_dbGW, "DELETE FROM TBLLETTERMSGX_GTW WHERE SERIAL_NO = :p0", sKey.Substring(3))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CoreFileJobIsFreeAgainAfterAFailedRun()
         ' A bank code too short for the branch test makes the run throw; the next tick must still
         ' find the job free.
