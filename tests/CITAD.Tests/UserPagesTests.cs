@@ -34,6 +34,32 @@ namespace CITAD.Tests
             Assert.Contains("Giao dịch đi", new SiteClient().LogIn(strUser, "newpass99"));
         }
 
+        /// <summary>
+        /// The password expiry list (Modules/ThongKeHetHanMatKhau/PasswordExpire.aspx, day count 0)
+        /// holds a user whose period, begun on the last day of the month before the working date,
+        /// ran out the day before that date, and not one whose period runs out on that date.
+        /// </summary>
+        [Fact]
+        public void PasswordExpiryListCountsThePeriodInDaysAcrossTheMonthEnd()
+        {
+            DateTime dtDate = DateTime.ParseExact(GlobalDate(), "yyyyMMdd", null);
+            Exec(CitadDb, "DELETE FROM TBLUSER WHERE USER_ID IN ('hethan1', 'hethan2')");
+            Exec(CitadDb, "INSERT INTO TBLUSER (USER_ID, USER_NAME, PERIOD_TIME_CHANGE, LAST_TIME_CHANGE, IS_LOCKED) VALUES ('hethan1', 'HET HAN', @p1, @d, '0'), ('hethan2', 'CON HAN', @p2, @d, '0')",
+                "@p1", (dtDate.Day - 1).ToString(), "@p2", dtDate.Day.ToString(), "@d", dtDate.AddDays(-dtDate.Day).ToString("yyyyMMdd") + "100000");
+            try
+            {
+                SiteClient objSite = new SiteClient();
+                objSite.LogIn("admin", "citad123");
+                string strPage = objSite.Send("Modules/ThongKeHetHanMatKhau/PasswordExpire.aspx", null);
+                Assert.Contains("USER_ID=\"hethan1\"", strPage);
+                Assert.DoesNotContain("USER_ID=\"hethan2\"", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLUSER WHERE USER_ID IN ('hethan1', 'hethan2')");
+            }
+        }
+
         [Fact]
         public void NewGroupIsDeletedThroughTheList()
         {

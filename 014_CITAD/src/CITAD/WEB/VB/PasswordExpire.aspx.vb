@@ -170,18 +170,19 @@ Partial Public Class PasswordExpire
                 Dim datesystem As DateTime = getdatesystem()
                 Dim n As Long = CLng(txtngay.Text)
 
-                ' The cut-off is the business date written as a yyyyMMdd number with the day count
-                ' added straight to that number. With a day count of 7, the cut-off is that
-                ' eight-digit number plus 7.
-                Dim cn As Long = Convert.ToInt64(datesystem.ToString("yyyyMMdd")) + n
+                ' The cut-off is the business date plus the day count, written as a yyyyMMdd
+                ' number. With a day count of 7, it is the date a week after the business date.
+                Dim cn As Long = Convert.ToInt64(datesystem.AddDays(n).ToString("yyyyMMdd"))
                 Dim obj As New clsDAL
                 Dim strSql As String = ""
                 If obj.DataBaseType = eDataBaseType.MSSQL Then
 
 
                     ' Keeps users whose first eight characters of LAST_TIME_CHANGE, read as a
-                    ' number, plus PERIOD_TIME_CHANGE fall below the cut-off. Only the SQL2000 and
-                    ' Oracle9i types set a statement here.
+                    ' number, plus PERIOD_TIME_CHANGE fall below the cut-off. That sum is never
+                    ' above the expiry date as a number, so every expired user is kept, and also
+                    ' some whose period runs past a month end; the loop below drops those. Only the
+                    ' SQL2000 and Oracle9i types set a statement here.
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE cast(SUBSTRING(TBLUSER.LAST_TIME_CHANGE,1,8) as bigint) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
                 If obj.DataBaseType = eDataBaseType.ORACLE Then
@@ -189,6 +190,10 @@ Partial Public Class PasswordExpire
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE TO_NUMBER(SUBSTR(TBLUSER.LAST_TIME_CHANGE,1,8) ) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
                 dstPasswordExpire = objPasswordExpire.fcnExecQuery(strSql)
+                For Each r As DataRow In dstPasswordExpire.Tables(0).Select()
+                    If clsCommon.fcnDateExact(r("LAST_TIME_CHANGE").ToString()).AddDays(CDbl(r("PERIOD_TIME_CHANGE"))) >= datesystem.AddDays(n) Then r.Delete()
+                Next
+                dstPasswordExpire.AcceptChanges()
             Else
                 MessageBox1.Show("MORG123: " & clsCommon.fcnGetMessage("MORG123"), MessageBoxType.Warning)
             End If
@@ -328,7 +333,7 @@ Partial Public Class PasswordExpire
             If txtngay.Text <> "" Then
                 Dim n As Long = CLng(txtngay.Text)
 
-                Dim cn As Long = Convert.ToInt64(datesystem.ToString("yyyyMMdd")) + n
+                Dim cn As Long = Convert.ToInt64(datesystem.AddDays(n).ToString("yyyyMMdd"))
                 Dim obj As New clsDAL
                 Dim strSql As String = ""
                 If obj.DataBaseType = eDataBaseType.MSSQL Then
@@ -341,6 +346,10 @@ Partial Public Class PasswordExpire
                     strSql = "SELECT TBLUSER.USER_NAME,TBLUSER.USER_ID,TBLUSER.DESCRIPTION, TBLUSER.IS_LOCKED,TBLUSER.LAST_TIME_CHANGE,TBLUSER.PERIOD_TIME_CHANGE FROM TBLUSER WHERE TO_NUMBER(SUBSTR(TBLUSER.LAST_TIME_CHANGE,1,8) ) + PERIOD_TIME_CHANGE < '" & cn & "'  "
                 End If
                 dstPasswordExpire = objPasswordExpire.fcnExecQuery(strSql)
+                For Each r As DataRow In dstPasswordExpire.Tables(0).Select()
+                    If clsCommon.fcnDateExact(r("LAST_TIME_CHANGE").ToString()).AddDays(CDbl(r("PERIOD_TIME_CHANGE"))) >= datesystem.AddDays(n) Then r.Delete()
+                Next
+                dstPasswordExpire.AcceptChanges()
 
             End If
             Return dstPasswordExpire
