@@ -73,6 +73,42 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// The service rights of a group, saved on Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx
+        /// while the database refuses the change (a trigger stands in for its error), are answered
+        /// with the error message, not with the message that they were saved.
+        /// </summary>
+        [Fact]
+        public void GroupServiceRightsThatTheDatabaseRefusesAreNotReportedSaved()
+        {
+            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx", C_strRight = "Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx";
+            SiteClient objSite = new SiteClient();
+            objSite.LogIn("admin", "citad123");
+            Exec(CitadDb, "DELETE FROM TBLGROUP_RIGHT WHERE GROUP_ID = 9902");
+            Exec(CitadDb, "DELETE FROM TBLGROUP WHERE GROUP_ID = 9902");
+            Exec(CitadDb, "INSERT INTO TBLGROUP (GROUP_ID, GROUP_NAME, IS_LOCKED) VALUES (9902, 'NHOMQUYEN', '0')");
+            Exec(CitadDb, "INSERT INTO TBLGROUP_RIGHT (RIGHT_ID, GROUP_ID, USED) VALUES (2601, 9902, '1')");
+            Exec(CitadDb, "CREATE OR REPLACE TRIGGER TRG_GROUP_RIGHT_REFUSED BEFORE UPDATE ON TBLGROUP_RIGHT FOR EACH ROW SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'refused'");
+            try
+            {
+                // The group's Permission (menu item 4), then the service menu 26 in the rights tree, then Save (item 1).
+                string strPage = objSite.Send(C_strList, null);
+                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>NHOMQUYEN<", RegexOptions.Singleline);
+                strPage = objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
+                m = Regex.Match(strPage, "(sel\\|[0-9_]+)&#39;\\)\">Tao lenh chuyen tien<");
+                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "tvwPermission", "__EVENTARGUMENT=" + m.Groups[1].Value));
+                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=1"));
+                Assert.Contains("MSG001", strPage);
+                Assert.DoesNotContain("Hmsg6", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DROP TRIGGER IF EXISTS TRG_GROUP_RIGHT_REFUSED");
+                Exec(CitadDb, "DELETE FROM TBLGROUP_RIGHT WHERE GROUP_ID = 9902");
+                Exec(CitadDb, "DELETE FROM TBLGROUP WHERE GROUP_ID = 9902");
+            }
+        }
+
+        /// <summary>
         /// Admin ticks a new group with no users on Modules/TaoNhomNguoiSuDung/GroupList.aspx and
         /// confirms its deletion, the group menu's rights set to the ones given (null: as seeded);
         /// returns how many rows of the group are left.

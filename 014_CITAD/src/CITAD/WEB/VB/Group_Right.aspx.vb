@@ -343,6 +343,7 @@ Partial Class Group_RIGHT
             End If
         Catch ex As Exception
             Call clsCommon.fcnWriteLogFile("PhanQuyenChoNhomNguoiSuDung.subSaveData", ex.Message)
+            MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), Global.CITAD.Common.MessageBoxType.Error)
         End Try
     End Sub
 
@@ -353,7 +354,7 @@ Partial Class Group_RIGHT
             Dim intRightID As Integer
             Dim colGroupRight As List(Of TBLGROUP_RIGHT)
             ' All rows are written in one transaction, so one failed row leaves none of the
-            ' changes. Errors are logged here and not rethrown to the caller.
+            ' changes. Errors are logged here and rethrown, so the caller shows no success.
             m_mdlGroupRight.BeginTransaction()
             For Each row In dgvUse.Rows
                 ' The grid rows come from a join on TBLGROUP_RIGHT for this group, so a matching
@@ -386,6 +387,7 @@ Partial Class Group_RIGHT
             End If
 
             Call clsCommon.fcnWriteLogFile("PhanQuyenChoNhomNguoiSuDung.subUpdateGroupRight", ex.Message)
+            Throw New Exception(ex.Message)
         End Try
     End Sub
 
@@ -451,6 +453,7 @@ Partial Class Group_RIGHT
 
             m_mdlMenuGroup.Rollback()
             Call clsCommon.fcnWriteLogFile("PhanQuyenChoNhomNguoiSuDung.subUpdateMenuGroup", ex.Message)
+            Throw New Exception(ex.Message)
         End Try
     End Sub
 
