@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Net;
 using System.Text;
+using System.Text.RegularExpressions;
 using CITAD.Data;
 using Xunit;
 using static CITAD.Tests.SiteClient;
@@ -61,6 +62,30 @@ namespace CITAD.Tests
             strPage = m_objSite.Send(C_strCancel, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No", Field + "txtRelation_No=HT" + strSerial));
             m_objSite.Send(C_strCancel, Form(strPage, Field + "btnSave=x", Field + "txtCancel_Reasion=HUY " + strSerial));
             Assert.Equal("101006:admin:HUY " + strSerial, DatabaseTests.Run(FindCancel));
+        }
+
+        /// <summary>
+        /// A cancel request ticked on Modules/KiemSoatLenhHuyGiaoDich/AppCancel.aspx and approved,
+        /// then approved again from the same page (sent twice), is refused the second time with
+        /// the message that names its serial number.
+        /// </summary>
+        [Fact]
+        public void CancelApprovedTwiceFromTheListNamesTheRefusal()
+        {
+            const string C_strList = "Modules/KiemSoatLenhHuyGiaoDich/AppCancel.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strSerial = (DateTime.Now.Ticks % 100000000).ToString("00000000");
+            SaveSentTransfer(strSerial, GlobalDate(), "HT" + strSerial, 1301001, "????", "admin");
+            string strPage = m_objSite.Send(C_strCancel, null);
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No", Field + "txtRelation_No=HT" + strSerial));
+            m_objSite.Send(C_strCancel, Form(strPage, Field + "btnSave=x", Field + "txtCancel_Reasion=HUY " + strSerial));
+
+            strPage = m_objSite.Send(C_strList, null);
+            Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>HT" + strSerial + "<.*?<td>(\\d+)</td>", RegexOptions.Singleline);
+            Assert.True(m.Success, "the cancel is listed");
+            string strApprove = Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=1");
+            m_objSite.Send(C_strList, strApprove);
+            Assert.Contains("<li>" + m.Groups[2].Value + " (", m_objSite.Send(C_strList, strApprove));
         }
 
         private static void FindCancel()

@@ -159,6 +159,7 @@ Public Class AppCancel
             End If
         Next
         If arrLog.Count > 0 Then
+            MessageBox1.Show(arrLog, MessageBoxType.Error)
         End If
 
     End Sub
