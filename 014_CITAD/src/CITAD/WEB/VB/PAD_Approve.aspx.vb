@@ -57,6 +57,7 @@ Partial Public Class PAD_Approve
                 subShowRecord(i_strMSG_KEY_ORG)
             End If
         Catch ex As Exception
+            Throw ex
         End Try
     End Sub
     '================================================================ XU LY  TRA LOI  ==============================================================

@@ -250,7 +250,7 @@ Partial Class Trx_PAD_A
 
             If arrError.Count > 0 Then MessageBox1.Show(arrError)
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Sub
 
