@@ -269,6 +269,14 @@ namespace CITAD.Tests
         }
 
         [Fact]
+        public void UserLogQueryOnATimeOfHoursAndMinutesAnswersWithAMessage()
+        {
+            const string C_strUserLog = "Modules/ThongKeTruyCapUngDung/frmUserLog.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            Assert.Contains("VMSG20", Menu(C_strUserLog, m_objSite.Send(C_strUserLog, null), "mnToolBar", 1, Field + "txtTimeFrom=10:30"));
+        }
+
+        [Fact]
         public void GatewayMonitoringPrintShowsNoRowsOfTheReportBefore()
         {
             const string C_strUserLog = "Modules/ThongKeTruyCapUngDung/frmUserLog.aspx";

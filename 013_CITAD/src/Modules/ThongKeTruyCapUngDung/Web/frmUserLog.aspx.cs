@@ -265,9 +265,17 @@ namespace CITAD.Modules.ThongKeTruyCapUngDung.Web
             {
                 long hour, second, minute;
 
-                hour = Convert.ToInt64(v_sTime.Substring(0, 2));
-                minute = Convert.ToInt64(v_sTime.Substring(3, 2));
-                second = Convert.ToInt64(v_sTime.Substring(6, 2));
+                try
+                {
+                    hour = Convert.ToInt64(v_sTime.Substring(0, 2));
+                    minute = Convert.ToInt64(v_sTime.Substring(3, 2));
+                    second = Convert.ToInt64(v_sTime.Substring(6, 2));
+                }
+                catch (System.Exception)
+                {
+                    MessageBox1.Show("VMSG20: " + clsCommon.fcnGetMessage("Vmsg20"), MessageBoxType.Error);
+                    return false;
+                }
 
                 if (hour < 24 && minute < 60 && second < 60)
                 {
