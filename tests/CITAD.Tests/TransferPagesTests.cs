@@ -47,6 +47,32 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// On the transaction lookup of a head office, with its box ticked, switching to incoming
+        /// puts the code of the branch chosen (not its ID) into the receiving bank's box.
+        /// </summary>
+        [Fact]
+        public void LookupOfAHeadOfficeSwitchedToIncomingShowsTheBranchCode()
+        {
+            const string C_strLookup = "Modules/TraCuuDuLieu/frmLookUp_Trx.aspx";
+            string strType = Scalar(CitadDb, "SELECT CI_TYPE FROM TBLCI_LIST WHERE CI_ID = 1202001");
+            Exec(CitadDb, "UPDATE TBLCI_LIST SET CI_TYPE = 'H' WHERE CI_ID = 1202001");
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = m_objSite.Send(C_strLookup, null);
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, "__EVENTTARGET=" + Field + "rdbDuLieuRPC", Field + "DataCenter=rdbDuLieuRPC"));
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, "__EVENTTARGET=" + Field + "chkHoiSo", Field + "chkHoiSo=on"));
+                // A ticked box is posted as a browser posts it ("on").
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, "__EVENTTARGET=" + Field + "rdbDen", Field + "DiDen=rdbDen", Field + "chkHoiSo=on"));
+                Assert.Equal("01202001", Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtR_CI_CODE\"[^>]*>").Value, "value"));
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLCI_LIST SET CI_TYPE = @t WHERE CI_ID = 1202001", "@t", strType);
+            }
+        }
+
+        /// <summary>
         /// A cancel request for a transfer sent today, typed into
         /// Modules/TaoLenhHuyGiaoDich/DetailCancel.aspx and saved, lands in TBLCANCEL_TRX as a
         /// low value cancel (the user's LC service covers the LF order).

@@ -2337,7 +2337,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             {
                 if (chkHoiSo.Checked)
                 {
-                    txtO_CI_CODE.Text = cboBranchList.SelectedItem.Value.ToString();
+                    txtO_CI_CODE.Text = cboBranchList.SelectedItem.Text;
                 }
                 else
                 {
@@ -2348,7 +2348,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
             {
                 if (chkHoiSo.Checked)
                 {
-                    txtR_CI_CODE.Text = cboBranchList.SelectedItem.Value.ToString();
+                    txtR_CI_CODE.Text = cboBranchList.SelectedItem.Text;
                 }
                 else
                 {
