@@ -189,6 +189,46 @@ namespace CITAD.Tests
             }
         }
 
+        /// <summary>One click on Inquiry of the overall limit page writes one audit row for the new inquiry.</summary>
+        [Fact]
+        public void OverallLimitInquiryIsAuditedOnce()
+        {
+            const string C_strPage = "Modules/VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnInquiry=x"));
+            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerialNo\"[^>]*>").Value, "value");
+            Assert.False(string.IsNullOrEmpty(strSerial), "the new inquiry is shown");
+            Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLTRANSACTIONMSG_AUDIT WHERE SERIAL_NO = @s AND TRX_DATE = @d", "@s", strSerial, "@d", GlobalDate()));
+        }
+
+        /// <summary>
+        /// A warning registration that another session holds at the moment is not deleted: the page
+        /// says so (MSG001) and keeps showing it; once it is free, Delete removes it.
+        /// </summary>
+        [Fact]
+        public void WarningRegistrationThatCannotBeDeletedIsReported()
+        {
+            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
+            strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000"));
+            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
+            using (MySqlConnection con = new MySqlConnection(CitadDb))
+            {
+                con.Open();
+                using (MySqlTransaction t = con.BeginTransaction())
+                using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s FOR UPDATE", con, t))
+                {
+                    cmd.Parameters.AddWithValue("@s", strSerial);
+                    cmd.ExecuteScalar();
+                    strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnDelete=x"));
+                    Assert.Contains("MSG001", strPage);
+                }
+            }
+            m_objSite.Send(C_strPage, Form(strPage, Field + "btnDelete=x"));
+            Assert.Equal("0", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial));
+        }
+
         [Fact]
         public void VisitOfAMenuPageIsLogged()
         {

@@ -679,9 +679,6 @@ namespace CITAD.Modules.VanTinHanMucTongThe.Web
             {
                 //Tiến hành lưu 1 transaction mới
                 subCreateINQ_Overall_Limit();
-                subCreateTransMsg_Audit();
-                v_mdlINQ_OVERALL_LIMIT.Commit();
-                subCreateMsg_Queue();
 
                 string v_strMsg_Key_Next = m_objCITADSession.Item(m_objCITADSession.Count - 1);
                 TBLINQ_OVERALL_LIMIT l_TBLINQ_OVERALL_LIMIT = v_mdlINQ_OVERALL_LIMIT.GetById(v_strMsg_Key_Next);
