@@ -35,6 +35,26 @@ namespace CITAD.Tests
             Assert.DoesNotContain("NGAN HANG THU " + strID, Query(strID));
         }
 
+        /// <summary>Grid size, key provider and language typed into frmENV_CONTROL.aspx (opened by its address) are saved.</summary>
+        [Fact]
+        public void EnvironmentSettingsTypedAreSaved()
+        {
+            const string C_strPath = "Modules/ThongTinHeThongNganHang/frmENV_CONTROL.aspx";
+            const string C_strSQL = "SELECT GROUP_CONCAT(VALUE ORDER BY TYPE SEPARATOR '|') FROM TBLENV_CONTROL WHERE TYPE IN ('GRID_SIZE', 'IKEY_PROVIDER', 'LANGUAGE')";
+            string[] arrBefore = Scalar(CitadDb, C_strSQL).Split('|');
+            m_objSite.LogIn("admin", "citad123");
+            try
+            {
+                m_objSite.Send(C_strPath, Form(m_objSite.Send(C_strPath, null), Field + "txtGRID_SIZE=15", Field + "txtIKEY_PROVIDER=THU", Field + "txtLANGUAGE=en", Field + "btnSave=x"));
+                Assert.Equal("15|THU|EN", Scalar(CitadDb, C_strSQL));
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLENV_CONTROL SET VALUE = CASE TYPE WHEN 'GRID_SIZE' THEN @g WHEN 'IKEY_PROVIDER' THEN @i ELSE @l END WHERE TYPE IN ('GRID_SIZE', 'IKEY_PROVIDER', 'LANGUAGE')",
+                    "@g", arrBefore[0], "@i", arrBefore[1], "@l", arrBefore[2]);
+            }
+        }
+
         /// <summary>The bank list searched for the code.</summary>
         private string Query(string i_strCode)
         {

@@ -43,7 +43,6 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
         private void subSave()
         {
             TBLENV_CONTROLModule objENV_CONTROLModule = new TBLENV_CONTROLModule();
-            TBLENV_CONTROL objENV_CONTROL = new TBLENV_CONTROL();
 
             objENV_CONTROLModule.BeginTransaction();
 
@@ -51,48 +50,53 @@ namespace CITAD.Web.Modules.ThongTinHeThongNganHang
             {
                 if (subIsValidForm())
                 {
-                    if (objENV_CONTROL.ID == "BANK_ID")
+                    foreach (string strID in new string[] { "GRID_SIZE", "IKEY_PROVIDER", "LANGUAGE" })
                     {
-                        objENV_CONTROL.VALUE = "0";
+                        TBLENV_CONTROL objENV_CONTROL = objENV_CONTROLModule.GetById(strID);
 
-                        switch (objENV_CONTROL.VALUE.Substring(2, 3))
+                        if (objENV_CONTROL.ID == "BANK_ID")
                         {
-                            case "614":
-                            case "903":
-                                break;
-                            default:
-                                switch (objENV_CONTROL.ID == "APPR_AUTO")
-                                {
-                                    case true:
-                                        objENV_CONTROL.VALUE = "0";
-                                        break;
-                                }
+                            objENV_CONTROL.VALUE = "0";
+
+                            switch (objENV_CONTROL.VALUE.Substring(2, 3))
+                            {
+                                case "614":
+                                case "903":
+                                    break;
+                                default:
+                                    switch (objENV_CONTROL.ID == "APPR_AUTO")
+                                    {
+                                        case true:
+                                            objENV_CONTROL.VALUE = "0";
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+
+                        switch (objENV_CONTROL.ID == "GRID_SIZE")
+                        {
+                            case true:
+                                objENV_CONTROL.VALUE = txtGRID_SIZE.Text.Trim();
                                 break;
                         }
-                    }
 
-                    switch (objENV_CONTROL.ID == "GRID_SIZE")
-                    {
-                        case true:
-                            objENV_CONTROL.VALUE = txtGRID_SIZE.Text.Trim();
-                            break;
-                    }
+                        switch (objENV_CONTROL.ID == "IKEY_PROVIDER")
+                        {
+                            case true:
+                                objENV_CONTROL.VALUE = txtIKEY_PROVIDER.Text.Trim();
+                                break;
+                        }
 
-                    switch (objENV_CONTROL.ID == "IKEY_PROVIDER")
-                    {
-                        case true:
-                            objENV_CONTROL.VALUE = txtIKEY_PROVIDER.Text.Trim();
-                            break;
-                    }
+                        switch (objENV_CONTROL.ID == "LANGUAGE")
+                        {
+                            case true:
+                                objENV_CONTROL.VALUE = txtLANGUAGE.Text.Trim().ToUpper();
+                                break;
+                        }
 
-                    switch (objENV_CONTROL.ID == "LANGUAGE")
-                    {
-                        case true:
-                            objENV_CONTROL.VALUE = txtLANGUAGE.Text.Trim().ToUpper();
-                            break;
+                        objENV_CONTROLModule.Update(objENV_CONTROL);
                     }
-
-                    objENV_CONTROLModule.Update(objENV_CONTROL);
                     objENV_CONTROLModule.Commit();
                 }
                 else
