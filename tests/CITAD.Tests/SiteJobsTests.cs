@@ -6,6 +6,7 @@ using System.Threading;
 using CITAD.Common;
 using CITAD.Core.Domain;
 using CITAD.Data;
+using MySqlConnector;
 using Xunit;
 using static CITAD.Tests.SiteClient;
 

@@ -445,6 +445,8 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                 catch (Exception ex)
                 {
                     mdlWarning.Rollback();
+                    MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
+                    return;
                 }
 
 
