@@ -1,8 +1,10 @@
 using System;
 using System.Net;
 using System.Text.RegularExpressions;
+using CITAD.Common;
 using CITAD.Core.Domain;
 using CITAD.Data;
+using MySqlConnector;
 using Xunit;
 using static CITAD.Tests.SiteClient;
 
@@ -82,6 +84,35 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// A reply to a low value fund return request received today, opened from the list of
+        /// Modules/TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C.aspx, that is not written because another
+        /// session holds the request at the moment, is reported (MSG001).
+        /// </summary>
+        [Fact]
+        public void FundReturnReplyThatIsNotWrittenIsReported()
+        {
+            const string C_strList = "Modules/TaoTraLoiYeuCauHoanChuyenDen/frmTrx_FR_C.aspx", C_strCreate = "Modules/TaoTraLoiYeuCauHoanChuyenDen/frmFR_Create.aspx";
+            string strSerial = (DateTime.Now.Ticks % 10000000).ToString("0000000");
+            Environment.SetEnvironmentVariable("FR_REPLY_TEST", "LR4" + strSerial + "|" + strSerial + "|" + GlobalDate());
+            DatabaseTests.Run(SaveFundReturnRequest);
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strList, null);
+            strPage = m_objSite.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=0", Field + "txtSerial_No=" + strSerial));
+            strPage = m_objSite.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "grvListTrx", "__EVENTARGUMENT=Select$0"));
+            using (MySqlConnection con = new MySqlConnection(CitadDb))
+            {
+                con.Open();
+                using (MySqlTransaction t = con.BeginTransaction())
+                using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLFUND_RETURN WHERE MSG_KEY = @k FOR UPDATE", con, t))
+                {
+                    cmd.Parameters.AddWithValue("@k", "LR4" + strSerial);
+                    cmd.ExecuteScalar();
+                    Assert.Contains("MSG001", m_objSite.Send(C_strCreate, Form(strPage, Field + "btnReply=x", Field + "Reply=rdbAccept")));
+                }
+            }
+        }
+
+        /// <summary>
         /// The transfer typed into Modules/TaoLenhHoanChuyen/frmFundReturnCreate.aspx shows its
         /// receiver's code in the receiver's box.
         /// </summary>
@@ -128,6 +159,22 @@ namespace CITAD.Tests
             }
             strPage = objApprover.Send(C_strApprove, Form(strPage, Field + "btnPrevios=x"));
             Assert.Equal(arrSerial[0], Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No_Org\"[^>]*>").Value, "value"));
+        }
+
+        /// <summary>A low value fund return request (key|serial|date of FR_REPLY_TEST) from bank 01101014 to this bank, approved on receipt, with its MAC.</summary>
+        private static void SaveFundReturnRequest()
+        {
+            string[] arrValue = Environment.GetEnvironmentVariable("FR_REPLY_TEST").Split('|');
+            TBLFUND_RETURN objFR = new TBLFUND_RETURN(arrValue[0]);
+            objFR.MSG_TYPE = "0200"; objFR.TRX_TYPE = "109001"; objFR.SERIAL_NO = arrValue[1]; objFR.TRX_DATE = arrValue[2]; objFR.SD_TIME = arrValue[2] + "100000";
+            objFR.O_CI_ID = 1101014; objFR.R_CI_ID = 1202001; objFR.O_CI_ID_ORG = 1202001; objFR.R_CI_ID_ORG = 1101014; objFR.AMOUNT_ORG = "1000000";
+            objFR.SERIAL_NO_ORG = arrValue[1]; objFR.TRX_STATUS = "000001000000000"; objFR.PROCESS = 7; objFR.RETURN_REASON = "HOAN CHUYEN";
+            TBLFUND_RETURNModule objModule = new TBLFUND_RETURNModule();
+            objModule.BeginTransaction();
+            objModule.Save(objFR);
+            objModule.Flush();
+            objFR.MAC = clsCommon.fcnCreateMAC(clsCommon.fcnMakeMessage(objFR.ID), objFR.TRX_STATUS, 7, null, null);
+            objModule.Commit();
         }
 
         private static void FindLetter()

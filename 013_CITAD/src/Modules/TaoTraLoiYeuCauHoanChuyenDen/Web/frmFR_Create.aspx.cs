@@ -838,6 +838,8 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                     catch (Exception ex)
                     {
                         moduleFRX.Rollback();
+                        clsCommon.fcnWriteLogFile("TaoTraLoiYeuCauHoanChuyen.frmFR_Create.prcAddOrUpdate", ex.Message);
+                        MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
                     }
                 }
                 else//Update
@@ -1009,6 +1011,7 @@ namespace CITAD.Modules.TaoTraLoiYeuCauHoanChuyenDen.Web
                     {
                         moduleFRX.Rollback();
                         clsCommon.fcnWriteLogFile("TaoTraLoiYeuCauHoanChuyen.frmFR_Create.prcAddOrUpdate", ex.Message);
+                        MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
                     }
                 }
             }
