@@ -110,8 +110,16 @@ namespace CITAD.Tests
             Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>HT" + strSerial + "<.*?<td>(\\d+)</td>", RegexOptions.Singleline);
             Assert.True(m.Success, "the cancel is listed");
             string strApprove = Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=1");
-            m_objSite.Send(C_strList, strApprove);
-            Assert.Contains("<li>" + m.Groups[2].Value + " (", m_objSite.Send(C_strList, strApprove));
+            try
+            {
+                m_objSite.Send(C_strList, strApprove);
+                Assert.Contains("<li>" + m.Groups[2].Value + " (", m_objSite.Send(C_strList, strApprove));
+            }
+            finally
+            {
+                // The approved cancel's message would go first in the gateway's queue.
+                Exec(CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE MSG_KEY IN (SELECT MSG_KEY FROM TBLCANCEL_TRX WHERE SERIAL_NO_ORG = @s)", "@s", strSerial);
+            }
         }
 
         private static void FindCancel()
