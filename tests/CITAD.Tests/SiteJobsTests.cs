@@ -199,7 +199,15 @@ namespace CITAD.Tests
             string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnInquiry=x"));
             string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerialNo\"[^>]*>").Value, "value");
             Assert.False(string.IsNullOrEmpty(strSerial), "the new inquiry is shown");
-            Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLTRANSACTIONMSG_AUDIT WHERE SERIAL_NO = @s AND TRX_DATE = @d", "@s", strSerial, "@d", GlobalDate()));
+            try
+            {
+                Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLTRANSACTIONMSG_AUDIT WHERE SERIAL_NO = @s AND TRX_DATE = @d", "@s", strSerial, "@d", GlobalDate()));
+            }
+            finally
+            {
+                // The inquiry's message would go first in the gateway's queue.
+                Exec(CitadDb, "DELETE FROM TBLMESSAGE_QUEUE WHERE SERIAL_NO = @s AND TRX_DATE = @d", "@s", strSerial, "@d", GlobalDate());
+            }
         }
 
         /// <summary>
