@@ -78,8 +78,8 @@ Partial Public Class clsGWCITAD
                     iFileRecordOK = 0
                     iFileRecordError = 0
                     strFileFullPath = strFileList(i).Trim
-                    ' The file name is taken as the text after the last backslash.
-                    strArr = strFileFullPath.Trim.Split("\"c)
+                    ' The file name is taken as the text after the last backslash or separator.
+                    strArr = strFileFullPath.Trim.Split("\"c, System.IO.Path.DirectorySeparatorChar)
                     strFilename = strArr(strArr.Length - 1).Trim
                     sReFileName = strFilename
                     strArr = Nothing

@@ -55,6 +55,31 @@ Public Class GatewayJobsTests
     End Sub
 
     <Fact>
+    Public Sub CoreFileOfTheAutomaticImportGoesToTheBackupFolder()
+        ' A bank whose core system also drops its files in GTW/OUTGOING_APP, read by the automatic
+        ' import that the same job runs after the plain one.
+        Dim sCode As Object = Field("gBANK_CODE")
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sRel As String = "GA" & Now.ToString("HHmmssfff")
+        Dim sName As String = "CIOCS" & sDate & Now.ToString("mmss")
+        Dim sApp As String = Path.Combine(m_sDir, "GTW", "OUTGOING_APP")
+        DropCoreFile(sName, sDate, sRel)
+        File.Move(Path.Combine(m_sDir, "GTW", "OUTGOING", sName), Path.Combine(sApp, sName))
+        tModule.GetField("gBANK_CODE", ANY).SetValue(Nothing, "79614001")
+        Try
+            m_frm.subCore2CI()
+            ' Read once, the file leaves the folder for the backup folder of the day, and its
+            ' result is logged under its name.
+            Assert.False(File.Exists(Path.Combine(sApp, sName)))
+            Assert.True(File.Exists(Path.Combine(sApp, "BACKUP", sDate, sName)))
+            Assert.Equal("03", Sql(m_dbGW, "SELECT FILE_STATUS FROM TBLFILES_GTW WHERE FILE_NAME = :p0", sName))
+        Finally
+            tModule.GetField("gBANK_CODE", ANY).SetValue(Nothing, sCode)
+            DeleteCoreOrder(sName, sRel)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OrderCitadAlreadyHoldsIsRejectedWithItsCodeInTheErrorDetail()
         Dim sDate As String = CStr(Field("gTRX_DATE"))
         Dim sRel As String = "GW" & Now.ToString("HHmmssfff")
