@@ -109,6 +109,38 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// On Modules/TaoNguoiSuDung/UserList.aspx, users queried by a part of their ID and then
+        /// paged through show the next page of those users only.
+        /// </summary>
+        [Fact]
+        public void UserListFilteredByIdKeepsTheFilterOnTheNextPage()
+        {
+            const string C_strList = "Modules/TaoNguoiSuDung/UserList.aspx";
+            int intSize = int.Parse(Scalar(CitadDb, "SELECT VALUE FROM TBLENV_CONTROL WHERE TYPE = 'GRID_SIZE'"));
+            Exec(CitadDb, "DELETE FROM TBLUSER WHERE USER_ID LIKE 'loctrang%'");
+            for (int i = 0; i <= intSize; i++)
+            {
+                Exec(CitadDb, "INSERT INTO TBLUSER (USER_ID, USER_NAME, PERIOD_TIME_CHANGE, LAST_TIME_CHANGE, IS_LOCKED) VALUES (@u, 'LOC TRANG', '30', '20240101100000', '0')",
+                    "@u", "loctrang" + i.ToString("00"));
+            }
+            try
+            {
+                SiteClient objSite = new SiteClient();
+                objSite.LogIn("admin", "citad123");
+                string strPage = objSite.Send(C_strList, null);
+                // Query (menu item 4) with the ID text, then the grid's second page.
+                strPage = objSite.Send(C_strList, Form(strPage, Field + "txtUserID=loctrang", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
+                strPage = objSite.Send(C_strList, Form(strPage, "__EVENTTARGET=" + Field + "dgvUser", "__EVENTARGUMENT=Page$2"));
+                Assert.Single(Regex.Matches(strPage, "name=\"[^\"]*\\$chkOne\""));
+                Assert.Contains(">loctrang", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLUSER WHERE USER_ID LIKE 'loctrang%'");
+            }
+        }
+
+        /// <summary>
         /// Admin ticks a new group with no users on Modules/TaoNhomNguoiSuDung/GroupList.aspx and
         /// confirms its deletion, the group menu's rights set to the ones given (null: as seeded);
         /// returns how many rows of the group are left.

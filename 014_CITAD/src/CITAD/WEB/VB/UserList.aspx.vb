@@ -195,9 +195,15 @@ Partial Class UserList
     'Purpose: Change page event
     '-------------------------------------------------------------------------------------------------------------------------------
     Protected Sub dgvUser_PageIndexChanging(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewPageEventArgs)
-        ' This rebinds from fncLoadGridUser, which queries every user regardless of the ID text
-        ' and status radios.
-        fncLoadGridUser(e.NewPageIndex)
+        ' Without ID text and with all statuses this rebinds from fncLoadGridUser, as
+        ' rdbTatCa_CheckedChanged does. Otherwise it rebinds from subIquiry, so the ID text and
+        ' status radios still filter the new page.
+        If txtUserID.Text = "" And rdbTatCa.Checked Then
+            fncLoadGridUser(e.NewPageIndex)
+        Else
+            dgvUser.PageIndex = e.NewPageIndex
+            subIquiry()
+        End If
         subSetButtons()
     End Sub
 
