@@ -122,6 +122,29 @@ namespace CITAD.Tests
             }
         }
 
+        /// <summary>
+        /// On Modules/TaoLenhHuyGiaoDich/DetailCancel.aspx, after a cancel request was saved (and so
+        /// listed), a sent transfer without one looked up in new state and then Previous shows the
+        /// listed request and its position.
+        /// </summary>
+        [Fact]
+        public void PreviousFromATransferWithoutCancelShowsTheListedCancel()
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strSerial = (DateTime.Now.Ticks % 100000000).ToString("00000000");
+            string strOther = ((DateTime.Now.Ticks + 1) % 100000000).ToString("00000000");
+            SaveSentTransfer(strSerial, GlobalDate(), "HT" + strSerial, 1301001, "????", "admin");
+            SaveSentTransfer(strOther, GlobalDate(), "HT" + strOther, 1301001, "????", "admin");
+            string strPage = m_objSite.Send(C_strCancel, null);
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No", Field + "txtRelation_No=HT" + strSerial));
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, Field + "btnSave=x", Field + "txtCancel_Reasion=HUY " + strSerial));
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, Field + "btnNew=x"));
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, "__EVENTTARGET=" + Field + "txtRelation_No", Field + "txtRelation_No=HT" + strOther));
+            strPage = m_objSite.Send(C_strCancel, Form(strPage, Field + "btnPrevios=x"));
+            Assert.Equal("HT" + strSerial, Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtRelation_No\"[^>]*>").Value, "value"));
+            Assert.Equal("1 / 1", Regex.Match(strPage, "id=\"[^\"]*lblTongSo\"[^>]*>([^<]*)<").Groups[1].Value);
+        }
+
         private static void FindCancel()
         {
             string strResult = "";

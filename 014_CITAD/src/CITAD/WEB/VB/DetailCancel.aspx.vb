@@ -1905,13 +1905,15 @@ Partial Class DetailCancel
         '--- Kiem tra UI truoc khi move
         Select Case Session("iStatus").ToString
             Case "2"
-                ' In new state the cancel key is blank. It is set to the last list entry's key so
-                ' that moving starts from the end of the list.
+                ' In new state the cancel key is blank. Both keys are set to the last list entry's
+                ' keys so that moving starts from the end of the list (subPrev looks up the order
+                ' key).
                 thisData = New String() {"", ""}
                 al = Session("TaoLenhHuyGiaoDich_MsgKey")
                 If Not al Is Nothing Then
                     thisData = al(al.Count - 1)
                     hidMsg_Key_TBLCANCEL_TRX.Value = thisData(1)
+                    hidMsg_Key_TBLTRANSACTIONMSG_ORG.Value = thisData(0)
                 End If
 
         End Select
