@@ -228,6 +228,7 @@ Partial Public Class clsGWCITAD
 
                 flagImportSTP = 0
                 For i As Integer = 0 To allFiles.Length - 1
+                    Try
                     RecordProcess = 0
                     RecordInsertDBSucessed = 0
                     RecordInsertDBError = 0
@@ -363,6 +364,9 @@ Partial Public Class clsGWCITAD
                         Call fcnRemoveFileError(sFileName, _PATH_FILE_OUTGOING, _PATH_FILE_OUTGOING_ERR)
                         Call subWriteLog(New String() {"subImportFileGateway", objFileProcessing.FileErrorCode.getErrorMsg})
                     End If
+                    Catch exFile As Exception
+                        Call subWriteLog(New String() {"subImportFileGateway Exception", exFile.Message})
+                    End Try
 
                     If Not fileTable Is Nothing Then
                         fileTable.Rows.Clear()
@@ -380,8 +384,8 @@ Partial Public Class clsGWCITAD
             End If
             Return True
         Catch ex As Exception
-            ' An exception ends the loop, and the file being processed skips the move at the end
-            ' of the loop.
+            ' An exception outside the files, such as reading the definitions, ends the run here. One
+            ' in a file is logged in the loop, and that file is still moved to backup.
             Call subWriteLog(New String() {"subImportFileGateway Exception", ex.Message})
         End Try
     End Function

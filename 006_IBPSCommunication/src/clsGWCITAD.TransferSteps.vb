@@ -16,8 +16,8 @@ Partial Public Class clsGWCITAD
 
     ''' <summary>
     ''' This imports every file in the outgoing folder, writes response files and result logs, then
-    ''' moves each file to backup. The result is False on every path, including success, so it
-    ''' carries no success signal.
+    ''' moves each file to backup. An error in one file is logged, that file is still moved to
+    ''' backup and the next file is read. The result is True once the folder has been read.
     ''' </summary>
     Private Function subImportFileGateway_Auto(ByVal objDALFileDefine As DAL, ByVal objDALTable As DAL) As Boolean
         'Neu thu muc rong thi thoat thu tuc
@@ -74,6 +74,7 @@ Partial Public Class clsGWCITAD
                 ' This is set as soon as any file is present, even if every file later fails.
                 flagImportSTP = 1
                 For i = 0 To strFileList.Length - 1
+                    Try
                     iFileRecord = 0
                     iFileRecordOK = 0
                     iFileRecordError = 0
@@ -211,6 +212,9 @@ Partial Public Class clsGWCITAD
                     If Not dtFileTempData Is Nothing Then
                         dtFileTempData.Rows.Clear()
                     End If
+                    Catch exFile As Exception
+                        subWriteLog(New String() {"subImportFileGateway_Auto Exception", exFile.Message})
+                    End Try
                     ' dsFile is shared by every file in the loop and passed into File2DataTable
                     ' and Table2DB. It must be emptied here, or the next file's count and error
                     ' rows would include this file's rows.
@@ -220,6 +224,7 @@ Partial Public Class clsGWCITAD
                     fcnRemoveFileToBackUp(strFilename, _PATH_FILE_OUTGOING_APP, _PATH_FILE_OUTGOING_APP_BACKUP)
                 Next
             End If
+            subImportFileGateway_Auto = True
         Catch ex As Exception
             subWriteLog(New String() {"subImportFileGateway_Auto Exception", ex.Message})
         End Try
