@@ -145,6 +145,35 @@ namespace CITAD.Tests
             Assert.Equal("1 / 1", Regex.Match(strPage, "id=\"[^\"]*lblTongSo\"[^>]*>([^<]*)<").Groups[1].Value);
         }
 
+        /// <summary>
+        /// Modules/DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx queried by the serial
+        /// number of an incoming debit order lists the order with its accepted reply.
+        /// </summary>
+        [Fact]
+        public void DebitReplyListQueriedBySerialNumberListsTheOrder()
+        {
+            const string C_strList = "Modules/DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx";
+            string strDate = GlobalDate();
+            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, RELATION_NO, O_CI_ID, R_CI_ID, O_INDIRECT_ID, R_INDIRECT_ID, AMOUNT, CURRENCY, AUTHORIZED, TRX_STATUS, PROCESS) "
+                + "VALUES ('PAI4PADS01', '0200', '105001', '99400001', @d, 'PADS01', 1301001, 1202001, 1301001, 1202001, '1000', 'VND', '1', '000000000000000', 9)", "@d", strDate);
+            Exec(CitadDb, "INSERT INTO TBLPRE_AUTH_DEBITX (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, O_CI_ID_ORG, SERIAL_NO_ORG, TRX_DATE_ORG, TRX_STATUS, PROCESS, MAC) "
+                + "VALUES ('LAO4PADS01', '0200', '105003', '99400002', @d, 1202001, 1301001, 1301001, '99400001', @d, '000000000000000', 3, 'M')", "@d", strDate);
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = m_objSite.Send(C_strList, null);
+                // Query (menu item 3) with the serial number.
+                strPage = m_objSite.Send(C_strList, Form(strPage, Field + "txtSerial_No=99400001", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=3"));
+                Assert.DoesNotContain("MSG001", strPage);
+                Assert.Contains(">PADS01<", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLPRE_AUTH_DEBITX WHERE MSG_KEY = 'LAO4PADS01'");
+                Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = 'PAI4PADS01'");
+            }
+        }
+
         private static void FindCancel()
         {
             string strResult = "";

@@ -112,7 +112,7 @@ Partial Class Trx_PAD_A
 
             If txtSerial_No.Text.Trim <> "" Then
                 ' Single quotes are doubled so the value stays inside the SQL literal.
-                strQuery &= " AND SERIAL_NO = '" & txtSerial_No.Text.Trim.Replace("'", "''") & "' "
+                strQuery &= " AND O.SERIAL_NO = '" & txtSerial_No.Text.Trim.Replace("'", "''") & "' "
             End If
 
             'Kiem tra ma CI Owner neu co
