@@ -339,9 +339,9 @@ Partial Public Class clsGWCITAD
             If System.IO.Directory.Exists(pathOut + "\" + _TRX_DATE) = False Then
                 System.IO.Directory.CreateDirectory((pathOut + "\" + _TRX_DATE).Replace("\"c, System.IO.Path.DirectorySeparatorChar))
             End If
-            ' The "hh" pattern is the 12-hour clock, so a file created at 15:04:05 is stored as
-            ' ...030405.
-            strCreate_Time = Format(System.IO.File.GetCreationTime(pathOut & "\" & _TRX_DATE & "\" & strFileName.Trim), "yyyyMMddhhmmss")
+            ' The "HH" pattern is the 24-hour clock, so a file created at 15:04:05 is stored as
+            ' ...150405.
+            strCreate_Time = Format(System.IO.File.GetCreationTime(pathOut & "\" & _TRX_DATE & "\" & strFileName.Trim), "yyyyMMddHHmmss")
             ' Without an explicit ProcessingTime the file's creation time is used. Repeat calls
             ' for the same file therefore find and update the same row.
             If ProcessingTime = "" Then ProcessingTime = strCreate_Time

@@ -127,4 +127,33 @@ Public Class GatewayJobsTests
             tModule.GetField("gBANK_CODE", ANY).SetValue(Nothing, sCode)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ExportedFileIsLoggedWithItsAfternoonTime()
+        ' The core system's files kept in one folder both ways (the gateway settings dialog), an
+        ' order for the bank waiting in the gateway table, and the clock in the afternoon.
+        Dim gw As clsGWCITAD = CType(Field("objGWCITAD"), clsGWCITAD)
+        gw._PATH_FILE_OUTGOING = gw._PATH_FILE_INCOMING
+        Dim sZone As String = Environment.GetEnvironmentVariable("TZ")
+        Dim iHours As Integer = 15 - DateTime.UtcNow.Hour
+        If iHours > 14 Then iHours -= 24
+        Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(iHours > 0, "-", "+") & Math.Abs(iHours))
+        System.TimeZoneInfo.ClearCachedData()
+        Dim sDate As String = CStr(Field("gTRX_DATE"))
+        Dim sRel As String = "GW" & Now.ToString("HHmmssfff")
+        Sql(m_dbGW, "INSERT INTO TBLTRANSACTIONMSG_GTW (TRX_DATE, TRX_TYPE, SERIAL_NO, RELATION_NO, O_CI_CODE, R_CI_CODE, O_INDIRECT_CODE, R_INDIRECT_CODE, CURRENCY, AMOUNT, CHECK_CODE, TYPE_FLAG) " &
+            "VALUES (:p0, '201001', :p1, :p2, '01301001', :p3, '01301001', :p3, 'VND', '150000', '05', '0')", sDate, sRel.Substring(3), sRel, Field("gBANK_CODE"))
+        Try
+            m_frm.subExportGW2Core()
+            Dim sName As String = CStr(Sql(m_dbGW, "SELECT FILE_NAME FROM TBLTRANSACTIONMSG_GTW WHERE RELATION_NO = :p0", sRel))
+            Dim sFile As String = Path.Combine(gw._PATH_FILE_INCOMING, sDate, sName)
+            Assert.True(File.Exists(sFile))
+            Assert.Equal(File.GetCreationTime(sFile).ToString("yyyyMMddHHmmss"), Sql(m_dbGW, "SELECT CREATE_TIME FROM TBLFILES_GTW WHERE FILE_NAME = :p0", sName))
+        Finally
+            Environment.SetEnvironmentVariable("TZ", sZone)
+            System.TimeZoneInfo.ClearCachedData()
+            Sql(m_dbGW, "DELETE FROM TBLFILES_GTW WHERE FILE_NAME = (SELECT FILE_NAME FROM TBLTRANSACTIONMSG_GTW WHERE RELATION_NO = :p0)", sRel)
+            Sql(m_dbGW, "DELETE FROM TBLTRANSACTIONMSG_GTW WHERE RELATION_NO = :p0", sRel)
+        End Try
+    End Sub
 End Class
