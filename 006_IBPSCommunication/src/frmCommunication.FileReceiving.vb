@@ -66,7 +66,9 @@ Partial Public Class frmCommunication
 
                 Else
 
-                    ' With nothing offered for download, the FTP connection is closed.
+                    ' With nothing offered for download, the grid is emptied and the FTP connection
+                    ' is closed.
+                    subClearRowDataGridViewCallback(dgvFileQueue)
                     If Not gFTP_FCE Is Nothing Then
                         gFTP_FCE.DisConnect()
                     End If
