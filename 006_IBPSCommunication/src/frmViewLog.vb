@@ -121,6 +121,8 @@ Public Class frmViewLog
         Try
             Dim dir As New DirectoryInfo(txtPath.Text)
             If dir.Exists Then
+                ' dtResult has no columns until subForm_Load has filled it.
+                If dtResult.Columns.Count = 0 Then dtResult.Columns.AddRange(New DataColumn() {New DataColumn("Year"), New DataColumn("Month"), New DataColumn("FileName")})
                 For Each F As FileInfo In dir.GetFiles("*.log")
                     Dim nRow As DataRow = dtResult.NewRow
                     nRow("FileName") = F.Name
