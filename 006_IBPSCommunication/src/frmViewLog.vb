@@ -156,7 +156,7 @@ Public Class frmViewLog
                     arlMonth.Clear()
                     For j As Integer = 0 To dtResult.Rows.Count - 1
                         If arlMonth.Contains(dtResult.Rows(j)("Month").ToString) = False Then
-                            If dtResult.Rows(j)("Year").ToString = dtResult.Rows(i)("Year").ToString Then
+                            If dtResult.Rows(j)("Year").ToString = arlYear(i).ToString Then
                                 arlMonth.Add(dtResult.Rows(j)("Month").ToString)
                                 If gLang = "VN" Then
                                     TreeView1.Nodes(i).Nodes.Add(dtResult.Rows(j)("Month").ToString)
