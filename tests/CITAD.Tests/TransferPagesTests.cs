@@ -174,6 +174,38 @@ namespace CITAD.Tests
             }
         }
 
+        /// <summary>
+        /// On the transaction lookup, a high value order found at the RPC under the interbank
+        /// service (LNH), ticked and opened with Details, is shown on the detail page.
+        /// </summary>
+        [Fact]
+        public void LookupAtTheRpcOfAnInterbankOrderOpensItsDetails()
+        {
+            const string C_strLookup = "Modules/TraCuuDuLieu/frmLookUp_Trx.aspx";
+            string strSerial = (DateTime.Now.Ticks % 100000000).ToString("00000000");
+            Exec(CitadDb, "INSERT INTO TBLHV_COMPARE (O_CI_ID, SERIAL_NO, TRX_DATE, TRX_TYPE, RESPONSE_CODE, R_CI_ID, O_INDIRECT_ID, R_INDIRECT_ID, AMOUNT, CURRENCY, OPERT2, RELATION_NO)"
+                + " VALUES (1202001, @s, @d, '201001', '1000', 1301001, 1202001, 1301001, '2500000', 'VND', '901', @s)", "@s", strSerial, "@d", GlobalDate());
+            // Named as an operation, the code is shown by its name rather than parsed out of the reference.
+            Exec(CitadDb, "INSERT INTO TBLOPERATION2 (OPERT2, NAME) VALUES ('901', 'Cho vay lien ngan hang')");
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = m_objSite.Send(C_strLookup, null);
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, "__EVENTTARGET=" + Field + "rdbDuLieuRPC", Field + "DataCenter=rdbDuLieuRPC"));
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, Field + "cboDichVu=LNH", Field + "cboTinhTrang=STMSG15_Value",
+                    "__EVENTTARGET=" + Field + "mnuItem", "__EVENTARGUMENT=0"));
+                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>" + strSerial + "<", RegexOptions.Singleline);
+                Assert.True(m.Success, "the order is listed");
+                strPage = m_objSite.Send(C_strLookup, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "mnuItem", "__EVENTARGUMENT=1"));
+                Assert.Equal(strSerial, Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value"));
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLHV_COMPARE WHERE SERIAL_NO = @s", "@s", strSerial);
+                Exec(CitadDb, "DELETE FROM TBLOPERATION2 WHERE OPERT2 = '901'");
+            }
+        }
+
         private static void FindCancel()
         {
             string strResult = "";

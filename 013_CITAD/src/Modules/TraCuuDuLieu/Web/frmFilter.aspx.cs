@@ -230,7 +230,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                     if (chkHoiSo.Checked)
                     {
 
-                        if (cboDichVu.SelectedValue == "HF" || cboDichVu.SelectedValue == "HP")
+                        if (cboDichVu.SelectedValue == "HF" || cboDichVu.SelectedValue == "HP" || cboDichVu.SelectedValue == "LNH")
                         {
                             if (rdbDi.Checked)
                             {
@@ -282,7 +282,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                         }
                         else if (rdbDuLieuRPC.Checked)
                         {
-                            if (cboDichVu.SelectedValue == "HF" || cboDichVu.SelectedValue == "HP")
+                            if (cboDichVu.SelectedValue == "HF" || cboDichVu.SelectedValue == "HP" || cboDichVu.SelectedValue == "LNH")
                             {
                                 if (rdbDi.Checked)
                                 {
