@@ -339,5 +339,31 @@ namespace CITAD.Tests
             Assert.Contains("rptCIGATEWAY_Monitoring", strPage);
             Assert.DoesNotContain("ACTION_TIME", strPage);
         }
+
+        /// <summary>
+        /// A new warning registration that cannot be saved (no service WR to take its type from)
+        /// is reported (MSG001); once the service is back, Save saves it as a new registration.
+        /// </summary>
+        [Fact]
+        public void WarningRegistrationWhoseInsertFailsIsReportedAndSavedAnewLater()
+        {
+            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
+            string strSave = Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000");
+            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
+            Exec(CitadDb, "UPDATE TBLSERVICE_LIST SET SERV_CODE = 'W_' WHERE SERV_CODE = 'WR'");
+            try
+            {
+                Assert.Contains("MSG001", m_objSite.Send(C_strPage, strSave));
+            }
+            finally
+            {
+                Exec(CitadDb, "UPDATE TBLSERVICE_LIST SET SERV_CODE = 'WR' WHERE SERV_CODE = 'W_'");
+            }
+            m_objSite.Send(C_strPage, strSave);
+            Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial));
+            Exec(CitadDb, "DELETE FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial);
+        }
     }
 }

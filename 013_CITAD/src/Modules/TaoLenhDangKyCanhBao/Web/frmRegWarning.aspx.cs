@@ -613,6 +613,9 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                     catch (Exception ex)
                     {
                         mdlWarning.Rollback();
+                        Session.Remove("txtMsg_key");
+                        CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhDangKyCanhBao.frmRegWarning.aspx", ex.Message);
+                        MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
                         return;
                     }
                 }
