@@ -365,5 +365,37 @@ namespace CITAD.Tests
             Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial));
             Exec(CitadDb, "DELETE FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial);
         }
+
+        /// <summary>
+        /// An edit of a warning registration that another session holds at the moment is not
+        /// saved, and the page says so (MSG001).
+        /// </summary>
+        [Fact]
+        public void WarningRegistrationWhoseEditFailsIsReported()
+        {
+            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
+            strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000"));
+            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
+            try
+            {
+                using (MySqlConnection con = new MySqlConnection(CitadDb))
+                {
+                    con.Open();
+                    using (MySqlTransaction t = con.BeginTransaction())
+                    using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s FOR UPDATE", con, t))
+                    {
+                        cmd.Parameters.AddWithValue("@s", strSerial);
+                        cmd.ExecuteScalar();
+                        Assert.Contains("MSG001", m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3500000")));
+                    }
+                }
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial);
+            }
+        }
     }
 }

@@ -682,9 +682,11 @@ namespace CITAD.Modules.TaoLenhDangKyCanhBao.Web
                     txtStatus.Text = CITAD.Common.clsCommon.fcnGetStatus_S_Trx(theRegWarningForUpdate.ID, "TBLREG_WARNING_BALANCE");
 
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
                     mdlWarning.Rollback();
+                    CITAD.Common.clsCommon.fcnWriteLogFile("TaoLenhDangKyCanhBao.frmRegWarning.aspx", ex.Message);
+                    MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), MessageBoxType.Error);
                 }
             }
             catch (Exception ex)
