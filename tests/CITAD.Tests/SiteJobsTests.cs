@@ -397,5 +397,26 @@ namespace CITAD.Tests
                 Exec(CitadDb, "DELETE FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial);
             }
         }
+
+        /// <summary>
+        /// An overall limit inquiry that cannot be saved (the key it is given is taken) is
+        /// reported (MSG001) instead of the page failing.
+        /// </summary>
+        [Fact]
+        public void OverallLimitInquiryThatCannotBeSavedIsReported()
+        {
+            const string C_strPage = "Modules/VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx";
+            m_objSite.LogIn("admin", "citad123");
+            string strKey = "OIO" + GlobalDate().Substring(3, 1) + (long.Parse(Scalar(CitadDb, "SELECT COALESCE(MAX(CURRENTKEY), 0) FROM TBLGENKEY")) + 1).ToString("00000000");
+            Exec(CitadDb, "INSERT INTO TBLINQ_OVERALL_LIMIT (MSG_KEY) VALUES (@k)", "@k", strKey);
+            try
+            {
+                Assert.Contains("MSG001", m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnInquiry=x")));
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLINQ_OVERALL_LIMIT WHERE MSG_KEY = @k", "@k", strKey);
+            }
+        }
     }
 }

@@ -227,6 +227,7 @@ namespace CITAD.Modules.VanTinHanMucTongThe.Web
             catch (Exception)
             {
                 v_mdlINQ_OVERALL_LIMIT.Rollback();
+                throw;
             }
         }
         #endregion
@@ -688,7 +689,8 @@ namespace CITAD.Modules.VanTinHanMucTongThe.Web
             }
             catch (Exception ex)
             {
-                throw new Exception(ex.Message);
+                clsCommon.fcnWriteLogFile("VanTinHanMucTongThe.frmINQ_Overall_Limit.btnInquiry_Click", ex.Message);
+                MessageBox1.Show("MSG001: " + clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Info);
             }
         }
         #endregion
