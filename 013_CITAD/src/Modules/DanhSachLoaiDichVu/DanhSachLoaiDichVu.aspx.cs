@@ -29,7 +29,7 @@ namespace CITAD.Modules.DanhSachLoaiDichVu
             {
                 // The name column follows the session language. Any value other than Vietnamese
                 // uses the English name.
-                if (Session["gstrLanguage"] == "vi-VN")
+                if ((string)Session["gstrLanguage"] == "vi-VN")
                 {
                     // Only these six service codes are offered in this picker.
                     grvLoaiDichVu.DataSource = (oDal.fcnExecQuery("SELECT SERV_CODE, NAME_V as TenDV from TBLSERVICE_LIST WHERE SERV_CODE in ('LF','HF','HP','PA','LN','HN')")).Tables[0];
