@@ -174,6 +174,29 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// Saves, as the gateway writes them, an incoming debit order of 1,000 VND (key PAI4PAD + id,
+        /// relation number PAD + id, serial number i_strSerial + "01") from 1301001 to this bank, and
+        /// this bank's accepted reply to it waiting for approval (key LAO4PAD + id, serial number
+        /// i_strSerial + "02").
+        /// </summary>
+        internal static void SaveDebitOrderWithReply(string i_strId, string i_strSerial)
+        {
+            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, RELATION_NO, O_CI_ID, R_CI_ID, O_INDIRECT_ID, R_INDIRECT_ID, AMOUNT, CURRENCY, AUTHORIZED, TRX_STATUS, PROCESS) "
+                + "VALUES (@k, '0200', '105001', @s, @d, @r, 1301001, 1202001, 1301001, 1202001, '1000', 'VND', '1', '000000000000000', 9)",
+                "@k", "PAI4PAD" + i_strId, "@s", i_strSerial + "01", "@d", GlobalDate(), "@r", "PAD" + i_strId);
+            Exec(CitadDb, "INSERT INTO TBLPRE_AUTH_DEBITX (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, O_CI_ID_ORG, SERIAL_NO_ORG, TRX_DATE_ORG, TRX_STATUS, PROCESS, MAC) "
+                + "VALUES (@k, '0200', '105003', @s, @d, 1202001, 1301001, 1301001, @o, @d, '000000000000000', 3, 'M')",
+                "@k", "LAO4PAD" + i_strId, "@s", i_strSerial + "02", "@d", GlobalDate(), "@o", i_strSerial + "01");
+        }
+
+        /// <summary>Deletes what SaveDebitOrderWithReply saved under the id.</summary>
+        internal static void DeleteDebitOrderWithReply(string i_strId)
+        {
+            Exec(CitadDb, "DELETE FROM TBLPRE_AUTH_DEBITX WHERE MSG_KEY = @k", "@k", "LAO4PAD" + i_strId);
+            Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = @k", "@k", "PAI4PAD" + i_strId);
+        }
+
+        /// <summary>
         /// Saves through 009's module (DatabaseTests.Run) an outgoing transfer of 1,500,000 VND that
         /// this bank (1202001) sent on the date to the bank given, with key LFO4 + serial number.
         /// </summary>

@@ -161,11 +161,7 @@ namespace CITAD.Tests
         public void ReplyApprovedAfterTheCertificateWasRevokedIsAnswered()
         {
             const string C_strList = "Modules/DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx";
-            string strDate = GlobalDate();
-            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, RELATION_NO, O_CI_ID, R_CI_ID, O_INDIRECT_ID, R_INDIRECT_ID, AMOUNT, CURRENCY, AUTHORIZED, TRX_STATUS, PROCESS) "
-                + "VALUES ('PAI4PADA01', '0200', '105001', '99200001', @d, 'PADA01', 1301001, 1202001, 1301001, 1202001, '1000', 'VND', '1', '000000000000000', 9)", "@d", strDate);
-            Exec(CitadDb, "INSERT INTO TBLPRE_AUTH_DEBITX (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, O_CI_ID_ORG, SERIAL_NO_ORG, TRX_DATE_ORG, TRX_STATUS, PROCESS, MAC) "
-                + "VALUES ('LAO4PADA01', '0200', '105003', '99200002', @d, 1202001, 1301001, 1301001, '99200001', @d, '000000000000000', 3, 'M')", "@d", strDate);
+            SaveDebitOrderWithReply("A01", "992000");
             Exec(CitadDb, "INSERT INTO TBLCERT_INFO (SERIAL_NUMBER, APPROVER_ID, CI_CODE, CERT_TYPE, CERT_STATUS, TIME_REVOKED, CONTENTS, TIME_EXPIRY, MAC) "
                 + "VALUES ('PADCERT01', 'admin', '01202001', 'S', '00', '0', 'C', '20991231', @m)", "@m", clsCommon.fcnCreateMAC("01202001adminPADCERT01S000C20991231"));
             Exec(CitadDb, "UPDATE TBLENV_CONTROL SET VALUE = '1' WHERE TYPE = 'USE_ESIGN'");
@@ -185,8 +181,7 @@ namespace CITAD.Tests
             {
                 Exec(CitadDb, "UPDATE TBLENV_CONTROL SET VALUE = '0' WHERE TYPE = 'USE_ESIGN'");
                 Exec(CitadDb, "DELETE FROM TBLCERT_INFO WHERE SERIAL_NUMBER = 'PADCERT01'");
-                Exec(CitadDb, "DELETE FROM TBLPRE_AUTH_DEBITX WHERE MSG_KEY = 'LAO4PADA01'");
-                Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = 'PAI4PADA01'");
+                DeleteDebitOrderWithReply("A01");
             }
         }
 

@@ -153,11 +153,7 @@ namespace CITAD.Tests
         public void DebitReplyListQueriedBySerialNumberListsTheOrder()
         {
             const string C_strList = "Modules/DuyetTraLoiLenhChuyenNoDenKhongXacNhan/Trx_PAD_A.aspx";
-            string strDate = GlobalDate();
-            Exec(CitadDb, "INSERT INTO TBLTRANSACTIONMSG_ORG (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, RELATION_NO, O_CI_ID, R_CI_ID, O_INDIRECT_ID, R_INDIRECT_ID, AMOUNT, CURRENCY, AUTHORIZED, TRX_STATUS, PROCESS) "
-                + "VALUES ('PAI4PADS01', '0200', '105001', '99400001', @d, 'PADS01', 1301001, 1202001, 1301001, 1202001, '1000', 'VND', '1', '000000000000000', 9)", "@d", strDate);
-            Exec(CitadDb, "INSERT INTO TBLPRE_AUTH_DEBITX (MSG_KEY, MSG_TYPE, TRX_TYPE, SERIAL_NO, TRX_DATE, O_CI_ID, R_CI_ID, O_CI_ID_ORG, SERIAL_NO_ORG, TRX_DATE_ORG, TRX_STATUS, PROCESS, MAC) "
-                + "VALUES ('LAO4PADS01', '0200', '105003', '99400002', @d, 1202001, 1301001, 1301001, '99400001', @d, '000000000000000', 3, 'M')", "@d", strDate);
+            SaveDebitOrderWithReply("S01", "994000");
             try
             {
                 m_objSite.LogIn("admin", "citad123");
@@ -169,8 +165,7 @@ namespace CITAD.Tests
             }
             finally
             {
-                Exec(CitadDb, "DELETE FROM TBLPRE_AUTH_DEBITX WHERE MSG_KEY = 'LAO4PADS01'");
-                Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = 'PAI4PADS01'");
+                DeleteDebitOrderWithReply("S01");
             }
         }
 
