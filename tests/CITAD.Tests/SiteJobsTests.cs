@@ -205,6 +205,34 @@ namespace CITAD.Tests
             }
         }
 
+        private const string C_strRegWarning = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
+
+        /// <summary>Admin saves a new warning registration; returns the page and its serial number.</summary>
+        private string SaveNewWarningRegistration(out string o_strSerial)
+        {
+            m_objSite.LogIn("admin", "citad123");
+            string strPage = m_objSite.Send(C_strRegWarning, Form(m_objSite.Send(C_strRegWarning, null), Field + "btnNew=x"));
+            strPage = m_objSite.Send(C_strRegWarning, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000"));
+            o_strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
+            return strPage;
+        }
+
+        /// <summary>Posts the page back with the fields given while another session holds the registration's row.</summary>
+        private string SendWhileWarningRegistrationLocked(string i_strSerial, string i_strPage, params string[] i_arrFields)
+        {
+            using (MySqlConnection con = new MySqlConnection(CitadDb))
+            {
+                con.Open();
+                using (MySqlTransaction t = con.BeginTransaction())
+                using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s FOR UPDATE", con, t))
+                {
+                    cmd.Parameters.AddWithValue("@s", i_strSerial);
+                    cmd.ExecuteScalar();
+                    return m_objSite.Send(C_strRegWarning, Form(i_strPage, i_arrFields));
+                }
+            }
+        }
+
         /// <summary>
         /// A warning registration that another session holds at the moment is not deleted: the page
         /// says so (MSG001) and keeps showing it; once it is free, Delete removes it.
@@ -212,24 +240,11 @@ namespace CITAD.Tests
         [Fact]
         public void WarningRegistrationThatCannotBeDeletedIsReported()
         {
-            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
-            m_objSite.LogIn("admin", "citad123");
-            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
-            strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000"));
-            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
-            using (MySqlConnection con = new MySqlConnection(CitadDb))
-            {
-                con.Open();
-                using (MySqlTransaction t = con.BeginTransaction())
-                using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s FOR UPDATE", con, t))
-                {
-                    cmd.Parameters.AddWithValue("@s", strSerial);
-                    cmd.ExecuteScalar();
-                    strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnDelete=x"));
-                    Assert.Contains("MSG001", strPage);
-                }
-            }
-            m_objSite.Send(C_strPage, Form(strPage, Field + "btnDelete=x"));
+            string strSerial;
+            string strPage = SaveNewWarningRegistration(out strSerial);
+            strPage = SendWhileWarningRegistrationLocked(strSerial, strPage, Field + "btnDelete=x");
+            Assert.Contains("MSG001", strPage);
+            m_objSite.Send(C_strRegWarning, Form(strPage, Field + "btnDelete=x"));
             Assert.Equal("0", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial));
         }
 
@@ -342,21 +357,20 @@ namespace CITAD.Tests
         [Fact]
         public void WarningRegistrationWhoseInsertFailsIsReportedAndSavedAnewLater()
         {
-            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
             m_objSite.LogIn("admin", "citad123");
-            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
+            string strPage = m_objSite.Send(C_strRegWarning, Form(m_objSite.Send(C_strRegWarning, null), Field + "btnNew=x"));
             string strSave = Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000");
             string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
             Exec(CitadDb, "UPDATE TBLSERVICE_LIST SET SERV_CODE = 'W_' WHERE SERV_CODE = 'WR'");
             try
             {
-                Assert.Contains("MSG001", m_objSite.Send(C_strPage, strSave));
+                Assert.Contains("MSG001", m_objSite.Send(C_strRegWarning, strSave));
             }
             finally
             {
                 Exec(CitadDb, "UPDATE TBLSERVICE_LIST SET SERV_CODE = 'WR' WHERE SERV_CODE = 'W_'");
             }
-            m_objSite.Send(C_strPage, strSave);
+            m_objSite.Send(C_strRegWarning, strSave);
             Assert.Equal("1", Scalar(CitadDb, "SELECT COUNT(*) FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial));
             Exec(CitadDb, "DELETE FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s", "@s", strSerial);
         }
@@ -368,24 +382,11 @@ namespace CITAD.Tests
         [Fact]
         public void WarningRegistrationWhoseEditFailsIsReported()
         {
-            const string C_strPage = "Modules/TaoLenhDangKyCanhBao/frmRegWarning.aspx";
-            m_objSite.LogIn("admin", "citad123");
-            string strPage = m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnNew=x"));
-            strPage = m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3000000", Field + "txtWarn_AMT_2=2000000", Field + "txtWarn_AMT_3=1000000"));
-            string strSerial = Attr(Regex.Match(strPage, "<input[^>]*name=\"[^\"]*txtSerial_No\"[^>]*>").Value, "value");
+            string strSerial;
+            string strPage = SaveNewWarningRegistration(out strSerial);
             try
             {
-                using (MySqlConnection con = new MySqlConnection(CitadDb))
-                {
-                    con.Open();
-                    using (MySqlTransaction t = con.BeginTransaction())
-                    using (MySqlCommand cmd = new MySqlCommand("SELECT MSG_KEY FROM TBLREG_WARNING_BALANCE WHERE SERIAL_NO = @s FOR UPDATE", con, t))
-                    {
-                        cmd.Parameters.AddWithValue("@s", strSerial);
-                        cmd.ExecuteScalar();
-                        Assert.Contains("MSG001", m_objSite.Send(C_strPage, Form(strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3500000")));
-                    }
-                }
+                Assert.Contains("MSG001", SendWhileWarningRegistrationLocked(strSerial, strPage, Field + "btnSave=x", Field + "txtWarn_AMT_1=3500000"));
             }
             finally
             {
