@@ -201,6 +201,32 @@ namespace CITAD.Tests
             }
         }
 
+        /// <summary>
+        /// The lookup's report (In bảng kê, menu item 2) of an order queried with its receiving
+        /// bank's code prints that order.
+        /// </summary>
+        [Fact]
+        public void LookupReportOfAnOrderQueriedByItsReceivingBankPrintsIt()
+        {
+            const string C_strLookup = "Modules/TraCuuDuLieu/frmLookUp_Trx.aspx";
+            string strSerial = (DateTime.Now.Ticks % 1000000).ToString("000000") + "01";
+            SaveSentTransfer(strSerial, GlobalDate(), "BK" + strSerial, 1301001, "0000", null);
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = m_objSite.Send(C_strLookup, Form(m_objSite.Send(C_strLookup, null), Field + "txtR_CI_CODE=01301001", Field + "txtSoHieuGD=" + strSerial,
+                    Field + "cboTinhTrang=STMSG15_Value", "__EVENTTARGET=" + Field + "mnuItem", "__EVENTARGUMENT=0"));
+                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>" + strSerial + "<", RegexOptions.Singleline);
+                Assert.True(m.Success, "the order is listed");
+                Assert.EndsWith("XemBaoCao.aspx", m_objSite.Send(C_strLookup, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "mnuItem", "__EVENTARGUMENT=2"), out strPage));
+                Assert.Contains("BK" + strSerial, strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLTRANSACTIONMSG_ORG WHERE MSG_KEY = @k", "@k", "LFO4" + strSerial);
+            }
+        }
+
         private static void FindCancel()
         {
             string strResult = "";

@@ -2169,7 +2169,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                 {
                     if (!string.IsNullOrEmpty(txtR_CI_CODE.Text))
                     {
-                        strExtraCommandSql = strExtraCommandSql + " AND " + strChangeCI + " LIKE '%" + fcnSqlText(txtR_CI_CODE.Text.Trim()) + "%' ";
+                        strExtraCommandSql = strExtraCommandSql + " AND C.CI_CODE LIKE '%" + fcnSqlText(txtR_CI_CODE.Text.Trim()) + "%' ";
                     }
 
                 }
@@ -2177,7 +2177,7 @@ namespace CITAD.Modules.TraCuuDuLieu.Web
                 {
                     if (!string.IsNullOrEmpty(txtO_CI_CODE.Text))
                     {
-                        strExtraCommandSql = strExtraCommandSql + " AND " + strChangeCI + " LIKE '%" + fcnSqlText(txtO_CI_CODE.Text.Trim()) + "%' ";
+                        strExtraCommandSql = strExtraCommandSql + " AND C.CI_CODE LIKE '%" + fcnSqlText(txtO_CI_CODE.Text.Trim()) + "%' ";
                     }
                 }
                 if (!string.IsNullOrEmpty(txtAmount.Text))
