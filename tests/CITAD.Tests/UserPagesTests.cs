@@ -109,6 +109,33 @@ namespace CITAD.Tests
         }
 
         /// <summary>
+        /// On Group_RIGHT.aspx, an action menu whose action list names no action (ACTION_RIGHT
+        /// empty) opens with its name and an empty grid.
+        /// </summary>
+        [Fact]
+        public void GroupRightsOfAnActionMenuWithoutActionsOpenEmpty()
+        {
+            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx", C_strRight = "Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx";
+            Exec(CitadDb, "INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYPE, ACTION_RIGHT, RUN_AT, VISIBLE, PATH, SQ) VALUES (9901, 1, 'Menu khong thao tac', 'No actions', 0, '', 'C', '1', '', 99)");
+            try
+            {
+                SiteClient objSite = new SiteClient();
+                objSite.LogIn("admin", "citad123");
+                string strPage = objSite.Send(C_strList, null);
+                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>QUANTRI<", RegexOptions.Singleline);
+                strPage = objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
+                m = Regex.Match(strPage, "(sel\\|[0-9_]+)&#39;\\)\">Menu khong thao tac<");
+                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "tvwPermission", "__EVENTARGUMENT=" + m.Groups[1].Value));
+                Assert.Matches("lblRight\"[^>]*>Menu khong thao tac<", strPage);
+                Assert.DoesNotContain("$chkUsed", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DELETE FROM TBLMENU_LIST WHERE MENU_ID = 9901");
+            }
+        }
+
+        /// <summary>
         /// On Modules/TaoNguoiSuDung/UserList.aspx, users queried by a part of their ID and then
         /// paged through show the next page of those users only.
         /// </summary>

@@ -269,7 +269,7 @@ Partial Class Group_RIGHT
                 dgvUse.DataSource = datSet.Tables(0)
                 dgvUse.PageIndex = i_PageIndex
                 dgvUse.DataBind()
-                ScriptManager1.SetFocus(dgvUse.HeaderRow.Cells(0))
+                If dgvUse.HeaderRow IsNot Nothing Then ScriptManager1.SetFocus(dgvUse.HeaderRow.Cells(0))
             End If
         Catch ex As Exception
             Call clsCommon.fcnWriteLogFile("PhanQuyenChoNhomNguoiSuDung.subLoadGridFunc", ex.Message)
