@@ -395,23 +395,24 @@ namespace CITAD.Tests
         }
 
         /// <summary>
-        /// An overall limit inquiry that cannot be saved (the key it is given is taken) is
-        /// reported (MSG001) instead of the page failing.
+        /// An overall limit or settlement balance inquiry that cannot be saved (the key it is given
+        /// is taken) is reported (MSG001) instead of the page failing.
         /// </summary>
-        [Fact]
-        public void OverallLimitInquiryThatCannotBeSavedIsReported()
+        [Theory]
+        [InlineData("Modules/VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx", "TBLINQ_OVERALL_LIMIT", "OI", "btnInquiry")]
+        [InlineData("Modules/VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi/frmINQ_Balance.aspx", "TBLINQ_BALANCE", "BI", "btnTrxINQ")]
+        public void InquiryThatCannotBeSavedIsReported(string i_strPage, string i_strTable, string i_strService, string i_strButton)
         {
-            const string C_strPage = "Modules/VanTinHanMucTongThe/frmINQ_Overall_Limit.aspx";
             m_objSite.LogIn("admin", "citad123");
-            string strKey = "OIO" + GlobalDate().Substring(3, 1) + (long.Parse(Scalar(CitadDb, "SELECT COALESCE(MAX(CURRENTKEY), 0) FROM TBLGENKEY")) + 1).ToString("00000000");
-            Exec(CitadDb, "INSERT INTO TBLINQ_OVERALL_LIMIT (MSG_KEY) VALUES (@k)", "@k", strKey);
+            string strKey = i_strService + "O" + GlobalDate().Substring(3, 1) + (long.Parse(Scalar(CitadDb, "SELECT COALESCE(MAX(CURRENTKEY), 0) FROM TBLGENKEY")) + 1).ToString("00000000");
+            Exec(CitadDb, "INSERT INTO " + i_strTable + " (MSG_KEY) VALUES (@k)", "@k", strKey);
             try
             {
-                Assert.Contains("MSG001", m_objSite.Send(C_strPage, Form(m_objSite.Send(C_strPage, null), Field + "btnInquiry=x")));
+                Assert.Contains("MSG001", m_objSite.Send(i_strPage, Form(m_objSite.Send(i_strPage, null), Field + i_strButton + "=x")));
             }
             finally
             {
-                Exec(CitadDb, "DELETE FROM TBLINQ_OVERALL_LIMIT WHERE MSG_KEY = @k", "@k", strKey);
+                Exec(CitadDb, "DELETE FROM " + i_strTable + " WHERE MSG_KEY = @k", "@k", strKey);
             }
         }
     }

@@ -393,10 +393,11 @@ namespace CITAD.Modules.VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.Web
             }
             catch (Exception ex)
             {
-                // Failures are rolled back and logged but not rethrown, so the caller keeps
-                // running after a failed create.
+                // Failures are rolled back, logged and reported; no key is appended, so the caller
+                // stops.
                 v_mdlINQ_BALANCE.Rollback();
                 clsCommon.fcnWriteLogFile("VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.frmINQ_Balance.subCreateINQ_Balance", ex.Message);
+                MessageBox1.Show("MSG001: " + CITAD.Common.clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Warning);
             }
         }
 
@@ -591,12 +592,12 @@ namespace CITAD.Modules.VanTinSoDuTaiKhoanQuyetToanVaHanMucThauChi.Web
 
         protected void btnTrxINQ_Click(object sender, System.EventArgs e)
         {
+            int intCount = m_objCITADSession.Count;
             subCreateINQ_Balance();
-            // A second Commit runs after subCreateINQ_Balance has already committed or rolled
-            // back.
+            if (m_objCITADSession.Count == intCount) return;
+            // A second Commit runs after subCreateINQ_Balance has already committed.
             v_mdlINQ_BALANCE.Commit();
-            // This assumes subCreateINQ_Balance appended the new key. If it failed, this reads
-            // whatever key is last, and with an empty session the index is -1.
+            // subCreateINQ_Balance appended the new key last.
             string strMsgKey = m_objCITADSession.Item(m_objCITADSession.Count - 1);
             TBLINQ_BALANCE tblINQ_BALANCE = v_mdlINQ_BALANCE.GetById(strMsgKey);
 
