@@ -31,8 +31,35 @@ namespace CITAD.Tests
             strPage = Query(strID);
             Assert.Contains("NGAN HANG THU " + strID, strPage);
 
-            m_objSite.Send(C_strList, Form(strPage, Field + "grvCIList$ctl02$chkOne=on", Field + "btnOKDelete=x"));
+            // The list that the delete shows again no longer holds the bank, nor does a new search.
+            Assert.DoesNotContain("NGAN HANG THU " + strID, m_objSite.Send(C_strList, Form(strPage, Field + "grvCIList$ctl02$chkOne=on", Field + "btnOKDelete=x")));
             Assert.DoesNotContain("NGAN HANG THU " + strID, Query(strID));
+        }
+
+        /// <summary>
+        /// Two banks ticked for delete, of which the database refuses the second (a trigger stands
+        /// in for its error): the refusal is shown (MSG001's text) with the list of what is left.
+        /// </summary>
+        [Fact]
+        public void BankThatTheDatabaseRefusesToDeleteIsReportedAndStaysListed()
+        {
+            string strID = "8" + DateTime.Now.ToString("HHmmssf");
+            Exec(CitadDb, "INSERT INTO TBLCI_LIST (CI_ID, CI_CODE, CI_NAME, USED) VALUES (@a, @a, 'NGAN HANG XOA', 'U'), (@b, @b, 'NGAN HANG GIU', 'U')", "@a", strID + "1", "@b", strID + "2");
+            Exec(CitadDb, "CREATE OR REPLACE TRIGGER TRG_CI_LIST_REFUSED BEFORE DELETE ON TBLCI_LIST FOR EACH ROW BEGIN IF OLD.CI_NAME = 'NGAN HANG GIU' THEN SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'refused'; END IF; END");
+            try
+            {
+                m_objSite.LogIn("admin", "citad123");
+                string strPage = Query(strID);
+                strPage = m_objSite.Send(C_strList, Form(strPage, Field + "grvCIList$ctl02$chkOne=on", Field + "grvCIList$ctl03$chkOne=on", Field + "btnOKDelete=x"));
+                Assert.Contains("Có lỗi xảy ra", strPage);
+                Assert.DoesNotContain("NGAN HANG XOA", strPage);
+                Assert.Contains("NGAN HANG GIU", strPage);
+            }
+            finally
+            {
+                Exec(CitadDb, "DROP TRIGGER IF EXISTS TRG_CI_LIST_REFUSED");
+                Exec(CitadDb, "DELETE FROM TBLCI_LIST WHERE CI_ID IN (@a, @b)", "@a", strID + "1", "@b", strID + "2");
+            }
         }
 
         /// <summary>Grid size, key provider and language typed into frmENV_CONTROL.aspx (opened by its address) are saved.</summary>

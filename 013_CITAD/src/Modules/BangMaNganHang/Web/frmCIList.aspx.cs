@@ -110,6 +110,7 @@ namespace CITAD.Modules.BangMaNganHang.Web
         {
             try
             {
+                NHibernateSessionManager.Instance.BeginTransaction();
                 NHibernateSession.Delete("FROM TBLCI_LIST WHERE CI_ID = " + CI_ID);
                 NHibernateSessionManager.Instance.Commit();
             }
@@ -380,14 +381,23 @@ namespace CITAD.Modules.BangMaNganHang.Web
         protected void btnOKDelete_Click(object sender, System.EventArgs e)
         {
             int intCount = 0;
-            foreach (GridViewRow row in grvCIList.Rows)
+            try
             {
-                HtmlInputCheckBox chkBox = (HtmlInputCheckBox)row.FindControl("chkOne");
-                if (chkBox.Checked)
+                foreach (GridViewRow row in grvCIList.Rows)
                 {
-                    subDeleteCI(grvCIList.DataKeys[row.RowIndex]["ID"].ToString());
-                    intCount = intCount + 1;
+                    HtmlInputCheckBox chkBox = (HtmlInputCheckBox)row.FindControl("chkOne");
+                    if (chkBox.Checked)
+                    {
+                        subDeleteCI(grvCIList.DataKeys[row.RowIndex]["ID"].ToString());
+                        intCount = intCount + 1;
+                    }
                 }
+            }
+            catch (Exception)
+            {
+                // subDeleteCI has logged the failure; the rows deleted before it stay deleted, and
+                // the list below shows what is left.
+                MessageBox1.Show(clsCommon.fcnGetMessage("MSG001"), CITAD.Common.MessageBoxType.Error);
             }
             subLoadCIList(0);
         }
