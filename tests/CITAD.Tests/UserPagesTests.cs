@@ -80,7 +80,6 @@ namespace CITAD.Tests
         [Fact]
         public void GroupServiceRightsThatTheDatabaseRefusesAreNotReportedSaved()
         {
-            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx", C_strRight = "Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx";
             SiteClient objSite = new SiteClient();
             objSite.LogIn("admin", "citad123");
             Exec(CitadDb, "DELETE FROM TBLGROUP_RIGHT WHERE GROUP_ID = 9902");
@@ -90,13 +89,9 @@ namespace CITAD.Tests
             Exec(CitadDb, "CREATE OR REPLACE TRIGGER TRG_GROUP_RIGHT_REFUSED BEFORE UPDATE ON TBLGROUP_RIGHT FOR EACH ROW SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'refused'");
             try
             {
-                // The group's Permission (menu item 4), then the service menu 26 in the rights tree, then Save (item 1).
-                string strPage = objSite.Send(C_strList, null);
-                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>NHOMQUYEN<", RegexOptions.Singleline);
-                strPage = objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
-                m = Regex.Match(strPage, "(sel\\|[0-9_]+)&#39;\\)\">Tao lenh chuyen tien<");
-                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "tvwPermission", "__EVENTARGUMENT=" + m.Groups[1].Value));
-                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=1"));
+                // The service menu 26 in the rights tree, then Save (item 1).
+                string strPage = OpenGroupRightsOfMenu(objSite, "NHOMQUYEN", "Tao lenh chuyen tien");
+                strPage = objSite.Send(C_strGroupRight, Form(strPage, "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=1"));
                 Assert.Contains("MSG001", strPage);
                 Assert.DoesNotContain("Hmsg6", strPage);
             }
@@ -115,17 +110,12 @@ namespace CITAD.Tests
         [Fact]
         public void GroupRightsOfAnActionMenuWithoutActionsOpenEmpty()
         {
-            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx", C_strRight = "Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx";
             Exec(CitadDb, "INSERT INTO TBLMENU_LIST (MENU_ID, PARENT_ID, MENU_NAME_V, MENU_NAME_E, MENU_TYPE, ACTION_RIGHT, RUN_AT, VISIBLE, PATH, SQ) VALUES (9901, 1, 'Menu khong thao tac', 'No actions', 0, '', 'C', '1', '', 99)");
             try
             {
                 SiteClient objSite = new SiteClient();
                 objSite.LogIn("admin", "citad123");
-                string strPage = objSite.Send(C_strList, null);
-                Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>QUANTRI<", RegexOptions.Singleline);
-                strPage = objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
-                m = Regex.Match(strPage, "(sel\\|[0-9_]+)&#39;\\)\">Menu khong thao tac<");
-                strPage = objSite.Send(C_strRight, Form(strPage, "__EVENTTARGET=" + Field + "tvwPermission", "__EVENTARGUMENT=" + m.Groups[1].Value));
+                string strPage = OpenGroupRightsOfMenu(objSite, "QUANTRI", "Menu khong thao tac");
                 Assert.Matches("lblRight\"[^>]*>Menu khong thao tac<", strPage);
                 Assert.DoesNotContain("$chkUsed", strPage);
             }
@@ -167,6 +157,19 @@ namespace CITAD.Tests
             }
         }
 
+        private const string C_strGroupList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx";
+        private const string C_strGroupRight = "Modules/PhanQuyenChoNhomNguoiSuDung/Group_RIGHT.aspx";
+
+        /// <summary>The group's Permission (menu item 4) on the group list, then the menu in its rights tree.</summary>
+        private static string OpenGroupRightsOfMenu(SiteClient i_objSite, string i_strGroup, string i_strMenu)
+        {
+            string strPage = i_objSite.Send(C_strGroupList, null);
+            Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>" + i_strGroup + "<", RegexOptions.Singleline);
+            strPage = i_objSite.Send(C_strGroupList, Form(strPage, m.Groups[1].Value + "=on", "__EVENTTARGET=" + Field + "Menu1", "__EVENTARGUMENT=4"));
+            m = Regex.Match(strPage, "(sel\\|[0-9_]+)&#39;\\)\">" + i_strMenu + "<");
+            return i_objSite.Send(C_strGroupRight, Form(strPage, "__EVENTTARGET=" + Field + "tvwPermission", "__EVENTARGUMENT=" + m.Groups[1].Value));
+        }
+
         /// <summary>
         /// Admin ticks a new group with no users on Modules/TaoNhomNguoiSuDung/GroupList.aspx and
         /// confirms its deletion, the group menu's rights set to the ones given (null: as seeded);
@@ -174,7 +177,6 @@ namespace CITAD.Tests
         /// </summary>
         private static string DeleteNewGroup(string i_strRight)
         {
-            const string C_strList = "Modules/TaoNhomNguoiSuDung/GroupList.aspx";
             SiteClient objSite = new SiteClient();
             objSite.LogIn("admin", "citad123");
             string strRight = Scalar(CitadDb, "SELECT ACTION_RIGHT FROM TBLMENU_GROUP WHERE MENU_ID = 14");
@@ -183,10 +185,10 @@ namespace CITAD.Tests
             Exec(CitadDb, "UPDATE TBLMENU_GROUP SET ACTION_RIGHT = @r WHERE MENU_ID = 14", "@r", i_strRight ?? strRight);
             try
             {
-                string strPage = objSite.Send(C_strList, null);
+                string strPage = objSite.Send(C_strGroupList, null);
                 Match m = Regex.Match(strPage, "name=\"([^\"]*\\$chkOne)\"(?:(?!\\$chkOne).)*>NHOMXOA<", RegexOptions.Singleline);
                 Assert.True(m.Success);
-                objSite.Send(C_strList, Form(strPage, m.Groups[1].Value + "=on", Field + "btnOKDelete=x"));
+                objSite.Send(C_strGroupList, Form(strPage, m.Groups[1].Value + "=on", Field + "btnOKDelete=x"));
                 return Scalar(CitadDb, "SELECT COUNT(*) FROM TBLGROUP WHERE GROUP_ID = 9901");
             }
             finally
